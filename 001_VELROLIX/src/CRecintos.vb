@@ -156,7 +156,7 @@ Public Class cRecintos
 
             ' Releases the cursor now instead of leaving it open on the geodatabase until garbage
             ' collection.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pRequiredCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pRequiredCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pRequiredCursor)
 
         Catch ex As Exception
             ' Any failure returns Nothing rather than a partial list, so callers must check for
@@ -230,7 +230,7 @@ Public Class cTab_AvanceObra
                 lTab_AvanceObra.Add(oTab_AvanceObra)
             Loop
 
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pRequiredCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pRequiredCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pRequiredCursor)
 
         Catch ex As Exception
             oTab_AvanceObra = Nothing

@@ -158,7 +158,7 @@ Public Class cElementosGenericos
 
             ' Releases the cursor's COM reference at once instead of waiting for garbage
             ' collection, which would keep geodatabase resources held.
-            Marshal.FinalReleaseComObject(iFeatCur)
+            If Marshal.IsComObject(iFeatCur) Then Marshal.FinalReleaseComObject(iFeatCur)
 
         Catch ex As Exception
 
@@ -168,7 +168,7 @@ Public Class cElementosGenericos
 
             MessageBox.Show("Could not read get Elementos Genericos List: " & ex.Message & ex.StackTrace, "SIGOPRAM")
 
-            Marshal.FinalReleaseComObject(iFeatCur)
+            If Marshal.IsComObject(iFeatCur) Then Marshal.FinalReleaseComObject(iFeatCur)
 
         End Try
 
@@ -295,7 +295,7 @@ Public Class cPerfilsPT
             Loop
 
             ' Released only on success. The Catch branch below does not release this cursor.
-            Marshal.FinalReleaseComObject(oCursor)
+            If Marshal.IsComObject(oCursor) Then Marshal.FinalReleaseComObject(oCursor)
 
 
         Catch ex As Exception

@@ -179,7 +179,7 @@ Public NotInheritable Class ToolBuscaPK
                     IDRamal = pFeature.Value(pFeature.Fields.FindField("IDRamal"))
                 End If
                 ' The cursor is released here, before the project and arc queries that follow.
-                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
 
                 'obtm projecte
                 Dim oProjecte As cProjecte

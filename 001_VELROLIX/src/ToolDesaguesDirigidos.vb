@@ -178,11 +178,11 @@ Public NotInheritable Class ToolDesaguesDirigidos
 
                 oFeat = oFeatCursor.NextFeature
                 If Not oFeat Is Nothing Then
-                    Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeat)
+                    If Runtime.InteropServices.Marshal.IsComObject(oFeat) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeat)
                     MsgBox("Use InsertArc Tool instead")
 
                 Else
-                    Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
+                    If Runtime.InteropServices.Marshal.IsComObject(oFeatCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
                     'añadir al feature buffer
                     If TerminarTramo_("DES", False, Nothing, "", "", Nothing, Nothing, "", "", False) Then
                         g_pNewlinefeedback = Nothing
@@ -191,7 +191,7 @@ Public NotInheritable Class ToolDesaguesDirigidos
                     End If
 
                 End If
-                If Not (oFeatCursor Is Nothing) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
+                If Not (oFeatCursor Is Nothing) AndAlso Runtime.InteropServices.Marshal.IsComObject(oFeatCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
 
             End If
 

@@ -383,7 +383,7 @@ Public NotInheritable Class ToolSetPmin
             If Not pFeatCursor Is Nothing Then
                 ' Releases the COM cursor at once instead of waiting for garbage collection to
                 ' free it.
-                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
             End If
             pFeatCursor = Nothing
 

@@ -171,7 +171,7 @@ Public NotInheritable Class ToolVSP
                     Dim oFcursor As IFeatureCursor
 
                     If oFcursor IsNot Nothing Then
-                        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcursor)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(oFcursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcursor)
                     End If
 
                     oFcursor = SearchFeature(g_oGlobalsArcGis.oArcFClass, g_MousePoint, "", "", iCount)
@@ -181,7 +181,7 @@ Public NotInheritable Class ToolVSP
                     Dim oArcFeat As IFeature = oFcursor.NextFeature
                     Dim sNameRed As String = oArcFeat.Value(oArcFeat.Fields.FindField("RED"))
 
-                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcursor)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(oFcursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcursor)
 
                     Dim oProjecte As cProjecte
 
@@ -203,7 +203,7 @@ Public NotInheritable Class ToolVSP
 
                     g_oGlobalsArcGis.oMxDoc.ActiveView.PartialRefresh(esriViewDrawPhase.esriViewGeography, Nothing, Nothing)
 
-                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcursor)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(oFcursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcursor)
 
                 Else
                     MsgBox("El punto seleccionado ya es un nodo!", MsgBoxStyle.Exclamation, "Imposible introducir nodo")

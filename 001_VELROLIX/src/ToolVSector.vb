@@ -149,16 +149,16 @@ Public NotInheritable Class ToolVSector
             'Si no hay nodo, verificar si hay arco
             Dim intIndexValueField As Integer = -1
             ' The node cursor is released before the variable is reused for the pipe search.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
             pFeatCursor = SearchFeature(g_oGlobalsArcGis.oArcFClass, g_MousePoint, "", "", intIndexValueField)
             Dim pFeatArc As IFeature = pFeatCursor.NextFeature
             If pFeatArc Is Nothing Then
-                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
                 Exit Sub
             End If
             ' The pipe's RED value selects which project the new node belongs to.
             Dim sRed As String = CStr(pFeatArc.Value(pFeatArc.Fields.FindField("RED")))
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
 
             'Agregar como VSC
             'Obtener proyect
@@ -193,7 +193,7 @@ Public NotInheritable Class ToolVSector
             pfeatUpdate.Value(pfeatUpdate.Fields.FindField("Tipus")) = "VSC"
             pfeatUpdate.Value(pfeatUpdate.Fields.FindField("EN_STATUS")) = 1
             pfeatUpdate.Store()
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFCursor)
 
             ' An IDRamal of -1 means the node has no branch, so no equipment is offered for it.
             If lIDRamal <> -1 Then
@@ -252,7 +252,7 @@ Public NotInheritable Class ToolVSector
 
             End If
             ' The node cursor is released whether the user confirms or cancels.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
             g_oGlobalsArcGis.oMxDoc.ActiveView.PartialRefresh(esriViewDrawPhase.esriViewGeography, Nothing, Nothing)
 
         End If

@@ -196,7 +196,7 @@ Public NotInheritable Class Tool_DeleteVentosaDesague
                             Dim vIdPerfilPT As String = oFeature.Value(oFeature.Fields.FindField("ID"))
                             ' Releases the cursor right away instead of leaving it to garbage
                             ' collection.
-                            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(oFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
 
                             g_oGlobalsArcGis.oWorkspace.ExecuteSQL("Delete * From Ventosas Where ID_PerfilPT = " & vIdPerfilPT)
                             g_oGlobalsArcGis.oWorkspace.ExecuteSQL("Delete * From Desagues Where ID_PerfilPT = " & vIdPerfilPT)
@@ -224,7 +224,7 @@ Public NotInheritable Class Tool_DeleteVentosaDesague
                                 End If
                                 g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
                             Else
-                                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
+                                If System.Runtime.InteropServices.Marshal.IsComObject(oFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
                                 MsgBox("Debe clickar sobre un punto del perfil correspondiente a una Ventosa, Desague o Elemento Genérico", MsgBoxStyle.Information, "SIGOPRAM")
                             End If
                         End If

@@ -211,14 +211,14 @@ Public NotInheritable Class Tool_Desagues
                                     g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
                                 Else
                                     MsgBox("No existe ramal o perfil!", MsgBoxStyle.Exclamation, "SIGOPRAM")
-                                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
+                                    If System.Runtime.InteropServices.Marshal.IsComObject(oFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
                                     Exit Sub
                                 End If
                             End If
 
                             ' After an arc hit the handler always returns, so the fallback below
                             ' runs only when no arc was snapped.
-                            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(oFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
                             Exit Sub
                         End If
                     End If

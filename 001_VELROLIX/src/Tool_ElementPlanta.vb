@@ -220,14 +220,14 @@ Public NotInheritable Class Tool_ElementPlanta
                                     g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
                                 Else
                                     MsgBox("No existe ramal o perfil!", MsgBoxStyle.Exclamation, "SIGOPRAM")
-                                    Marshal.FinalReleaseComObject(oArcFCursor)
+                                    If Marshal.IsComObject(oArcFCursor) Then Marshal.FinalReleaseComObject(oArcFCursor)
                                     Exit Sub
                                 End If
                             End If
                             ' The cursor is released and the method returns here even when no
                             ' feature was found, so the combo path never runs after a snap on an
                             ' arc.
-                            Marshal.FinalReleaseComObject(oArcFCursor)
+                            If Marshal.IsComObject(oArcFCursor) Then Marshal.FinalReleaseComObject(oArcFCursor)
                             Exit Sub
                         End If
                     End If

@@ -196,13 +196,13 @@ Public NotInheritable Class Tool_MacizoV
                                     g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
                                 Else
                                     MsgBox("No existe ramal o perfil!", MsgBoxStyle.Exclamation, "SIGOPRAM")
-                                    Marshal.FinalReleaseComObject(oArcFCursor)
+                                    If Marshal.IsComObject(oArcFCursor) Then Marshal.FinalReleaseComObject(oArcFCursor)
                                     Exit Sub
                                 End If
                             End If
                             ' The method returns here even with no feature found, so the combo
                             ' path never follows a snap on an arc.
-                            Marshal.FinalReleaseComObject(oArcFCursor)
+                            If Marshal.IsComObject(oArcFCursor) Then Marshal.FinalReleaseComObject(oArcFCursor)
                             Exit Sub
                         End If
                     End If

@@ -250,7 +250,7 @@ Public NotInheritable Class Tool_MoverElemento
                                 SetSnapEnv(False, True, False, False, False, False, False, False, False, False, False)
                             Else
                                 'Liberamos memoria
-                                If pFeatureCursor IsNot Nothing Then Marshal.FinalReleaseComObject(pFeatureCursor)
+                                If pFeatureCursor IsNot Nothing AndAlso Marshal.IsComObject(pFeatureCursor) Then Marshal.FinalReleaseComObject(pFeatureCursor)
                                 MsgBox("Debe clickar sobre un punto del perfil correspondiente a una Ventosa, Desague o Elemento Genérico", MsgBoxStyle.Information, "SIGOPRAM")
                             End If
                         End If

@@ -248,7 +248,7 @@ Imports ESRI.ArcGIS.Display
                             FeedBackLineDraw2(g_MousePoint)
                             SetSnapEnv(False, True, False, False, False, False, False, False, False, False, False)
                         Else
-                            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
                             MsgBox("Debe clickar sobre un punto de la capa 'Estaciones'", vbInformation, "SIGOPRAM")
                             Exit Sub
                         End If

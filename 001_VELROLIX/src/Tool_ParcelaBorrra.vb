@@ -254,7 +254,7 @@ Public NotInheritable Class Tool_ParcelaBorrra
 
             ' The cursor is released and the selection cleared whether or not a parcel was hit or
             ' the user answered Yes.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oArcFCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(oArcFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oArcFCursor)
 
             g_oGlobalsArcGis.oMxDoc.ActiveView.FocusMap.ClearSelection()
             g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()

@@ -251,14 +251,14 @@ Public NotInheritable Class Tool_Perfil_InsertarNodo
                                     g_oGlobalsArcGis.CenterAtPerfilPK(m_oProjecte, aTabRamal, lpk, Shift = vbShiftMask)
                                 Else
                                     MsgBox("No existe ramal o perfil!", MsgBoxStyle.Exclamation, "SIGOPRAM")
-                                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(FeatureCursor)
+                                    If System.Runtime.InteropServices.Marshal.IsComObject(FeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(FeatureCursor)
                                     Exit Sub
                                 End If
                             End If
 
                             ' Every click that hits the ARCOS layer ends here, so the combo-based
                             ' lookup below never runs after such a hit.
-                            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(FeatureCursor)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(FeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(FeatureCursor)
                             Exit Sub
                         End If
                     End If

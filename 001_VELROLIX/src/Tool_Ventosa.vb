@@ -189,12 +189,12 @@ Public NotInheritable Class Tool_Ventosa
                                     MsgBox("No existe ramal o perfil!", vbExclamation, "SIGOPRAM")
                                     ' Release the cursor before leaving so its COM object is freed
                                     ' now, not at garbage collection.
-                                    Marshal.FinalReleaseComObject(oFeatCursor)
+                                    If Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
                                     Exit Sub
                                 End If
 
                             End If
-                            Marshal.FinalReleaseComObject(oFeatCursor)
+                            If Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
                             ' A snap on the arcs layer always ends here, so the combo-based
                             ' fallback runs only for other snaps or no snap.
                             Exit Sub

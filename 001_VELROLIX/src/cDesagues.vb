@@ -111,7 +111,7 @@ Public Class cDesagues
             End While
 
             ' Releases the COM cursor straight away rather than waiting for garbage collection.
-            Marshal.FinalReleaseComObject(oFeatureCursor)
+            If Marshal.IsComObject(oFeatureCursor) Then Marshal.FinalReleaseComObject(oFeatureCursor)
 
             Return lDesagues
 
@@ -120,7 +120,7 @@ Public Class cDesagues
             lDesagues = Nothing
 
             MessageBox.Show("Could not read get Desagues List: " & ex.Message & ex.StackTrace, "SIGOPRAM")
-            Marshal.FinalReleaseComObject(oFeatureCursor)
+            If Marshal.IsComObject(oFeatureCursor) Then Marshal.FinalReleaseComObject(oFeatureCursor)
         End Try
     End Function
 

@@ -144,7 +144,7 @@ Public Class cEstaciones
                 pFeature = pFeatureCursor.NextFeature
             End While
             'Clean up.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
         Catch ex As Exception
             ' On any error, including a field missing from the class, the caller gets Nothing
             ' rather than the stations read so far.
@@ -219,7 +219,7 @@ Public Class cEstaciones
                 lEstaciones.Add(Estacion)
                 feat = ifc.NextFeature
             End While
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(ifc)
+            If System.Runtime.InteropServices.Marshal.IsComObject(ifc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(ifc)
         Catch ex As Exception
             Estacion = Nothing
             ' As in GetEstaciones, a failure returns Nothing, so callers must check for it before

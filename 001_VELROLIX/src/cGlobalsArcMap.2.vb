@@ -148,7 +148,7 @@ Partial Public Class cGlobalsArcMap
                 sErrorInici = sErrorInici & vbCrLf & " OID= " & oFeature.OID & "Layer:" & sLayer & ")"
             End If
             ' Released before the variable is reused for the start-point search.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pcs)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pcs) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pcs)
 
             'Verificar inicio a3ria debe corresponder a agrupacion...
             pcs = MODGIS_F.SearchFeature(g_oGlobalsArcGis.oParFClass, sIniPoint, "Red='" & aRed & "'", "", -1)
@@ -165,7 +165,7 @@ Partial Public Class cGlobalsArcMap
                 sErrorFinal = sErrorFinal & vbCrLf & " OID= " & oFeature.OID & " Layer:" & sLayer & ")"
                 ErrorFound = True
             End If
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pcs)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pcs) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pcs)
 
             'Lo tenemos todo para poder proceder a mover banderolas y nodos
             If lDicExploPoint.ContainsKey(sExplotacio) = False Then
@@ -186,7 +186,7 @@ Partial Public Class cGlobalsArcMap
 
             g_oGlobalsArcGis.oStatusBar.StepProgressBar()
         Loop
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
+        If System.Runtime.InteropServices.Marshal.IsComObject(oFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
 
         If ErrorFound = True Then
             lres = MsgBox("Se han detectado las siguientes posibles incoherencias en la capa Ejes_3rias:" &
@@ -375,7 +375,7 @@ Partial Public Class cGlobalsArcMap
 
         Next
 
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(fCursor)
+        If System.Runtime.InteropServices.Marshal.IsComObject(fCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(fCursor)
     End Function
 
     ''' <summary>
@@ -412,7 +412,7 @@ Partial Public Class cGlobalsArcMap
         Dim pF As IFeatureCursor
 
         pF = MODGIS_F.SearchFeature(g_oGlobalsArcGis.oEjesMFClass, sIniPoint, "Red='" & aRed & "'", "", itemCount)
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pF)
+        If System.Runtime.InteropServices.Marshal.IsComObject(pF) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pF)
         Dim bInverted As Boolean
 
         If itemCount > 0 Then
@@ -425,7 +425,7 @@ Partial Public Class cGlobalsArcMap
         If itemCount > 0 Then
             bInverted = True
         End If
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pF)
+        If System.Runtime.InteropServices.Marshal.IsComObject(pF) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pF)
 
         Dim pIniColgante As IPoint = GetClosestPointOnNearestPolyline(sIniPoint, ClassUpStream, toleranciaSNap, -1)
         Dim disIniToUp As Double

@@ -48,7 +48,7 @@ Partial Public Class cGlobalsArcMap
             lEjesZM.Add(oFeat.ShapeCopy)
             oFeat = oFeatCur.NextFeature
         End While
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCur)
+        If System.Runtime.InteropServices.Marshal.IsComObject(oFeatCur) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCur)
         ' This project reflects the data before any phase-1 edit. In phase 1 it is used only for
         ' GetClosestNode.
         Dim clsProyecteZM As New cProjecte(g_oGlobals.sConnString, aRed, g_oGlobals, 4, True, False, False, True, False, Nothing, False, False)
@@ -178,8 +178,8 @@ Partial Public Class cGlobalsArcMap
             End If
 
             'Liberamos memoria
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(IFeatureCursor6)
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(IFeatureCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(IFeatureCursor6) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(IFeatureCursor6)
+            If System.Runtime.InteropServices.Marshal.IsComObject(IFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(IFeatureCursor)
 
             ' A repeated Agrupacio only raises a warning. The first line seen is kept in both
             ' dictionaries, and later repeats are ignored in phase 2.
@@ -193,7 +193,7 @@ Partial Public Class cGlobalsArcMap
             g_oGlobalsArcGis.oStatusBar.ProgressBar.Message = "Verificando Ejes_Acometidas"
             g_oGlobalsArcGis.oStatusBar.StepProgressBar()
         End While
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCur)
+        If System.Runtime.InteropServices.Marshal.IsComObject(oFeatCur) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCur)
         ' ENDWHILE
         If mensajeError Then
             ' Cancelling here returns before the transaction starts, so the phase-1 reversals and
@@ -282,7 +282,7 @@ Partial Public Class cGlobalsArcMap
                         Else
                             sIDNOD = IFeature3.Value(IFeature3.Fields.FindField("IDNode"))
                         End If
-                        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(IFeatureCursor)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(IFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(IFeatureCursor)
                         'Modificar el nodo Inicial y el Coste.
                         oFeat.Value(oFeat.Fields.FindField("NINI")) = sIDNOD
                         oFeat.Value(oFeat.Fields.FindField("TUB_Coste")) = coste * polyln2d.Length
@@ -294,7 +294,7 @@ Partial Public Class cGlobalsArcMap
                 g_oGlobalsArcGis.oStatusBar.ProgressBar.Message = "Ajustando arcos acometidas"
                 g_oGlobalsArcGis.oStatusBar.StepProgressBar()
             End While
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCur)
+            If System.Runtime.InteropServices.Marshal.IsComObject(oFeatCur) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCur)
             ' The commit happens only after every arc has been processed, so a failure on any arc
             ' leaves none of them changed.
             g_oGlobalsArcGis.oTransaction.CommitTransaction()
@@ -409,7 +409,7 @@ Partial Public Class cGlobalsArcMap
         Loop
 
         ' Liberar memoria
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+        If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
 
         Return pClosestPoint
     End Function

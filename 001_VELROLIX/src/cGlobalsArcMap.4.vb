@@ -286,11 +286,11 @@ Partial Public Class cGlobalsArcMap
 
             'Release COM objects.
             If fCEst IsNot Nothing Then
-                Marshal.FinalReleaseComObject(fCEst)
+                If Marshal.IsComObject(fCEst) Then Marshal.FinalReleaseComObject(fCEst)
             End If
 
             If featureCursor IsNot Nothing Then
-                Marshal.FinalReleaseComObject(featureCursor)
+                If Marshal.IsComObject(featureCursor) Then Marshal.FinalReleaseComObject(featureCursor)
             End If
 
             ' The equipment is saved after the stations, with the station IDs assigned above.
@@ -302,11 +302,11 @@ Partial Public Class cGlobalsArcMap
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
             If fCEst IsNot Nothing Then
-                Marshal.FinalReleaseComObject(fCEst)
+                If Marshal.IsComObject(fCEst) Then Marshal.FinalReleaseComObject(fCEst)
             End If
 
             If featureCursor IsNot Nothing Then
-                Marshal.FinalReleaseComObject(featureCursor)
+                If Marshal.IsComObject(featureCursor) Then Marshal.FinalReleaseComObject(featureCursor)
             End If
         End Try
 
@@ -415,7 +415,7 @@ Partial Public Class cGlobalsArcMap
             aFpk = fCursor.NextFeature
         Loop
         'NO Existeix "Perfil" del punt
-        Marshal.FinalReleaseComObject(fCursor)
+        If Marshal.IsComObject(fCursor) Then Marshal.FinalReleaseComObject(fCursor)
         ' Only the ground profile lines of the branch found above are searched.
         queryFilter.WhereClause = "Layer='MDT' and Red='" & Replace(sRed, "'", "''") & "' and IDRamal=" & aRamlID
         fCursor = g_oGlobalsArcGis.oPerfilLin.Search(queryFilter, False)
@@ -435,7 +435,7 @@ Partial Public Class cGlobalsArcMap
             End If
             aFpk = fCursor.NextFeature
         Loop
-        Marshal.FinalReleaseComObject(fCursor)
+        If Marshal.IsComObject(fCursor) Then Marshal.FinalReleaseComObject(fCursor)
     End Sub
 
     ''' <summary>

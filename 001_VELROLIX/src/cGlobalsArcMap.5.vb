@@ -329,9 +329,9 @@ Partial Public Class cGlobalsArcMap
                 PAux = -99
             End If
             ' The COM cursors are released explicitly rather than left to garbage collection.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
-            If Not CursorIncultTemp Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(CursorIncultTemp)
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oNodeCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(oCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+            If Not CursorIncultTemp Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(CursorIncultTemp) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(CursorIncultTemp)
+            If System.Runtime.InteropServices.Marshal.IsComObject(oNodeCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oNodeCursor)
             Return PAux
         Catch ex As Exception
             MsgBox(Err.Description & vbCrLf & ex.StackTrace)

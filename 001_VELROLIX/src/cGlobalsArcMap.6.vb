@@ -116,7 +116,7 @@ Partial Public Class cGlobalsArcMap
         Next
 
         Me.oTransaction.CommitTransaction()
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFWCursor)
+        If System.Runtime.InteropServices.Marshal.IsComObject(oFWCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFWCursor)
 
     End Function
 
@@ -204,7 +204,7 @@ Partial Public Class cGlobalsArcMap
 
             Me.oTransaction.CommitTransaction()
 
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oRowSet)
+            If System.Runtime.InteropServices.Marshal.IsComObject(oRowSet) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oRowSet)
         Catch ex As Exception
             ' Any failure rolls back the whole batch, so no partial set of branches is stored.
             Me.oTransaction.AbortTransaction()
@@ -263,7 +263,7 @@ Partial Public Class cGlobalsArcMap
                     pFSource = pFCursorSource.NextFeature()
                 Loop
 
-                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFCursorSource)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pFCursorSource) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFCursorSource)
 
                 If lOIDS.Count > 0 Then
                     ' The arc geometry is used as a copy, and only the point feature is rewritten.
@@ -307,7 +307,7 @@ Partial Public Class cGlobalsArcMap
                 pFDes = pFCursorDes.NextFeature()
             Loop
 
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFCursorDes)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFCursorDes) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFCursorDes)
 
             ' Errors are shown once at the end, and only when requested.
             If bShowErrMsg Then
@@ -442,7 +442,7 @@ Partial Public Class cGlobalsArcMap
                 pFDes = pFCursorDes.NextFeature()
             Loop
 
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFCursorDes)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFCursorDes) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFCursorDes)
 
             ' Only blocks still flagged AddToPlanta, meaning none of the stored features matched
             ' them, are created as new features.

@@ -53,7 +53,7 @@ Partial Public Class cGlobalsArcMap
             pFCursor.InsertFeature(pFeatureBuffer)
         Next
         pFCursor.Flush()
-        Marshal.FinalReleaseComObject(pFCursor)
+        If Marshal.IsComObject(pFCursor) Then Marshal.FinalReleaseComObject(pFCursor)
     End Sub
 
 
@@ -120,7 +120,7 @@ Partial Public Class cGlobalsArcMap
                 pFCursor.InsertFeature(pFeatureBuffer)
             Next
             pFCursor.Flush()
-            Marshal.FinalReleaseComObject(pFCursor)
+            If Marshal.IsComObject(pFCursor) Then Marshal.FinalReleaseComObject(pFCursor)
 
         Catch ex As Exception
             ' Errors are shown to the user and not rethrown, so the caller carries on as if the
@@ -213,7 +213,7 @@ Partial Public Class cGlobalsArcMap
                 End If
                 pFeature = pFCursor.NextFeature
             Loop
-            Marshal.FinalReleaseComObject(pFCursor)
+            If Marshal.IsComObject(pFCursor) Then Marshal.FinalReleaseComObject(pFCursor)
             ' Only items still flagged AddToPlanta reach the insert, so every item matched by OID
             ' above is skipped here. The update cursor has already been released before the insert
             ' cursor is opened on the same class.
@@ -294,7 +294,7 @@ Partial Public Class cGlobalsArcMap
                 End If
                 pFeature = pFCursor.NextFeature
             Loop
-            Marshal.FinalReleaseComObject(pFCursor)
+            If Marshal.IsComObject(pFCursor) Then Marshal.FinalReleaseComObject(pFCursor)
             ' Leftover elements are inserted only after the update cursor above has been released.
             createElementosGenericos(lEG.FindAll(Function(o) o.AddToPlanta), aRed, oTabRamal)
 
@@ -339,7 +339,7 @@ Partial Public Class cGlobalsArcMap
             pFCursor.InsertFeature(pFeatureBuffer)
         Next
         pFCursor.Flush()
-        Marshal.FinalReleaseComObject(pFCursor)
+        If Marshal.IsComObject(pFCursor) Then Marshal.FinalReleaseComObject(pFCursor)
     End Sub
 
     ''' <summary>
@@ -398,7 +398,7 @@ Partial Public Class cGlobalsArcMap
                 End If
                 pFeature = pFCursor.NextFeature
             Loop
-            Marshal.FinalReleaseComObject(pFCursor)
+            If Marshal.IsComObject(pFCursor) Then Marshal.FinalReleaseComObject(pFCursor)
             ' Leftover drains are inserted only after the update cursor above has been released.
             createDesagues(lDesagues.FindAll(Function(o) o.AddToPlanta), aRed, oTabRamal)
         Catch ex As Exception
@@ -440,7 +440,7 @@ Partial Public Class cGlobalsArcMap
             pFCursor.InsertFeature(pFeatureBuffer)
         Next
         pFCursor.Flush()
-        Marshal.FinalReleaseComObject(pFCursor)
+        If Marshal.IsComObject(pFCursor) Then Marshal.FinalReleaseComObject(pFCursor)
     End Sub
 
     ''' <summary>

@@ -180,7 +180,7 @@ Partial Public Class cGlobalsArcMap
         End If
 
         ' Frees the COM cursor now instead of waiting for garbage collection.
-        Marshal.FinalReleaseComObject(oFeatCursor)
+        If Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
 
     End Sub
 
@@ -231,7 +231,7 @@ Partial Public Class cGlobalsArcMap
 
         End If
 
-        Marshal.FinalReleaseComObject(oFeatCursor)
+        If Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
 
     End Sub
 
@@ -290,7 +290,7 @@ Partial Public Class cGlobalsArcMap
                 ' IntR counts the equipment in all four layers and sets the spacing step below.
                 IntR += l_ListaOids.Count
 
-                Marshal.FinalReleaseComObject(oFeatCursor)
+                If Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
                 l_dicFeaturesCAtalogadaEquipos.Add(nomFC, l_ListaOids)
             Next
 

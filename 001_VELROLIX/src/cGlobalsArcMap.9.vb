@@ -148,7 +148,7 @@ Partial Public Class cGlobalsArcMap
                 pFeature = pFeatureCursor.NextFeature
             Loop
 
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
         Catch ex As Exception
             MsgBox("Error creando sguid en " & FCName, vbCritical, "SIGOPRAM")
         End Try
@@ -209,7 +209,7 @@ Partial Public Class cGlobalsArcMap
         Loop
 
 
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pfCursor)
+        If System.Runtime.InteropServices.Marshal.IsComObject(pfCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pfCursor)
 
 
         ' True is returned even when no source gave a TAG for some recintos.
@@ -277,7 +277,7 @@ Partial Public Class cGlobalsArcMap
                     If sTagPunto IsNot DBNull.Value Then
                         pPolygonFeature.Value(pPolygonFeature.Fields.FindField("TAG")) = sTagPunto
                         pPolygonFeature.Store()
-                        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pPointsFromPolygon)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(pPointsFromPolygon) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pPointsFromPolygon)
                         Return True
                     End If
                 Else 'Ha detectado punto en un recinto y la fución de generación
@@ -298,7 +298,7 @@ Partial Public Class cGlobalsArcMap
                             Dim sTAG As String = oHidrante.TAG & "VH" & Right("000" & oToma.TAG_NExplot, 3)
                             pPolygonFeature.Value(pPolygonFeature.Fields.FindField("TAG")) = sTAG
                             pPolygonFeature.Store()
-                            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pPointsFromPolygon)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(pPointsFromPolygon) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pPointsFromPolygon)
                             Return True
 
                         End If

@@ -52,7 +52,7 @@ Partial Public Class cGlobalsArcMap
         oFCursor = oClase.Insert(True)
         oFCursor.InsertFeature(oFBuff)
         oFCursor.Flush()
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(oFCursor)
+        If System.Runtime.InteropServices.Marshal.IsComObject(oFCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(oFCursor)
 
     End Sub
 
@@ -77,7 +77,7 @@ Partial Public Class cGlobalsArcMap
                 feat = fc.NextFeature
 
             End While
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(fc)
+            If System.Runtime.InteropServices.Marshal.IsComObject(fc) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(fc)
 
             Dim sInstruccion As String
 
@@ -106,7 +106,7 @@ Partial Public Class cGlobalsArcMap
                 End If
                 feat = fc.NextFeature
             End While
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(fc)
+            If System.Runtime.InteropServices.Marshal.IsComObject(fc) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(fc)
 
             Dim timgs As String
             If dicEjesRamales.Count > 0 Then
@@ -189,7 +189,7 @@ Partial Public Class cGlobalsArcMap
                 ' The insert cursor is buffered, so Flush is needed to write the features before
                 ' the cursor is released.
                 iFCursor2.Flush()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(iFCursor2)
+                If System.Runtime.InteropServices.Marshal.IsComObject(iFCursor2) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(iFCursor2)
             End If
             ' The message lists each branch id created, one per line.
             If timgs <> "" Then

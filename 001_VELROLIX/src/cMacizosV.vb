@@ -93,7 +93,7 @@ Public Class cMacizosV
                 lMacizosV.Add(oM)
                 pFeature = pFeatCursor.NextFeature()
             Loop
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
         Catch ex As Exception
             oM = Nothing
             lMacizosV = Nothing

@@ -155,7 +155,7 @@ Public Class cParqueSolar
             End While
             ' Releasing the cursor frees its hold on the geodatabase right away instead of
             ' waiting for garbage collection.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(oFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
 
         Catch ex As Exception
             ' On any failure the caller gets Nothing, not an empty list, so callers must test
@@ -194,7 +194,7 @@ Public Class cParqueSolar
         Finally
             ' The cursor is released whether the delete succeeded or not.
             If Not oCurs Is Nothing Then
-                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oCurs)
+                If System.Runtime.InteropServices.Marshal.IsComObject(oCurs) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oCurs)
             End If
         End Try 'Try End
     End Sub
@@ -232,7 +232,7 @@ Public Class cParqueSolar
             MsgBox("Error insertando ParqueSolar: " & exb.Message)
         Finally
             If Not oFeatCursor Is Nothing Then
-                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
+                If System.Runtime.InteropServices.Marshal.IsComObject(oFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
             End If
         End Try
     End Sub

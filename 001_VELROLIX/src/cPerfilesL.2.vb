@@ -225,10 +225,10 @@ Partial Public Class cPerfilesL
         Next
 
         pFeatureBuffer.Flush()
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureBuffer)
+        If System.Runtime.InteropServices.Marshal.IsComObject(pFeatureBuffer) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureBuffer)
 
         pFeatureBufferPt.Flush()
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureBufferPt)
+        If System.Runtime.InteropServices.Marshal.IsComObject(pFeatureBufferPt) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureBufferPt)
 
         g_oGlobalsArcGis.oStatusBar.ProgressBar.Position = 0
         g_oGlobalsArcGis.oStatusBar.PlayProgressAnimation(False)
@@ -260,7 +260,7 @@ Partial Public Class cPerfilesL
                 iPKList.Add(pk)
                 iRow1 = iCursor1.NextRow
             Loop
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(iCursor1)
+            If System.Runtime.InteropServices.Marshal.IsComObject(iCursor1) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(iCursor1)
 
             iPKList.Sort()
 
@@ -376,7 +376,7 @@ Partial Public Class cPerfilesL
             MsgBox("Atención. Está pendiente de implementar inserción correcta del nuevo perfil dentro del grupo de perfiles ya creados. El nuevo perfil ha sido insertado en el punto X=0 , Y=0", MsgBoxStyle.Exclamation, "SIGOPRAM")
         End If
 
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(cFeatCursor)
+        If System.Runtime.InteropServices.Marshal.IsComObject(cFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(cFeatCursor)
 
     End Sub
 

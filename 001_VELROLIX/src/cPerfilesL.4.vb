@@ -115,7 +115,7 @@ Partial Public Class cPerfilesL
                 oFeature = fcur.NextFeature
                 iHoja = iHoja + 1
             End While
-            Marshal.FinalReleaseComObject(fcur)
+            If Marshal.IsComObject(fcur) Then Marshal.FinalReleaseComObject(fcur)
             'Ordena por PK para línea
             lPerfilVertices = lPerfilVertices.OrderBy(Function(w) w.pkIn).ToList
             If bRemoveDuplicatePK Then
@@ -173,7 +173,7 @@ Partial Public Class cPerfilesL
         Catch ex As Exception
             MsgBox("Error buscando la entidad 'Pipe' del pefil longitudinal del ramalID=" & aIDRamal, MsgBoxStyle.Exclamation, "SIGOPRAM")
         Finally
-            Marshal.FinalReleaseComObject(pFeatCursor)
+            If Marshal.IsComObject(pFeatCursor) Then Marshal.FinalReleaseComObject(pFeatCursor)
         End Try
     End Function
 
@@ -253,7 +253,7 @@ Partial Public Class cPerfilesL
                 Next
                 oFeature = fcur.NextFeature
             End While
-            Marshal.FinalReleaseComObject(fcur)
+            If Marshal.IsComObject(fcur) Then Marshal.FinalReleaseComObject(fcur)
 
             Dim oArcRamal = oProjecte.lArcos.FindAll(Function(w) (w.IDRamal = aTabRam.IDRamal))
             ' Vertices at or past the end of the branch's last arc are pulled just inside it.

@@ -701,9 +701,9 @@ Partial Public Class cPerfilesL
             Next
             ' Each cursor must be flushed before it is released, or buffered features are lost.
             FeatCur.Flush()
-            Marshal.FinalReleaseComObject(FeatCur)
+            If Marshal.IsComObject(FeatCur) Then Marshal.FinalReleaseComObject(FeatCur)
             FeatCur2.Flush()
-            Marshal.FinalReleaseComObject(FeatCur2)
+            If Marshal.IsComObject(FeatCur2) Then Marshal.FinalReleaseComObject(FeatCur2)
 
             bOK = True
             If bOK Then

@@ -270,7 +270,7 @@ Partial Public Class cPerfilesL
             pfcursor.DeleteFeature()
             pfeature = pfcursor.NextFeature
         Loop
-        Runtime.InteropServices.Marshal.FinalReleaseComObject(pfcursor)
+        If Runtime.InteropServices.Marshal.IsComObject(pfcursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(pfcursor)
         ' One buffer is reused for every row, so a field not set before an insert keeps the value
         ' from the previous insert.
         Dim pFeatBuff As IFeatureBuffer = pFClass.CreateFeatureBuffer()
@@ -360,7 +360,7 @@ Partial Public Class cPerfilesL
             pfcursor.InsertFeature(pfeature)
         Next
         pfcursor.Flush()
-        Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatBuff)
+        If Runtime.InteropServices.Marshal.IsComObject(pFeatBuff) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatBuff)
 
         'PUNTOS
         IQF = New QueryFilterClass
@@ -373,7 +373,7 @@ Partial Public Class cPerfilesL
             pfcursor.DeleteFeature()
             pfeature = pfcursor.NextFeature
         Loop
-        Runtime.InteropServices.Marshal.FinalReleaseComObject(pfcursor)
+        If Runtime.InteropServices.Marshal.IsComObject(pfcursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(pfcursor)
         pFeatBuff = pFClass.CreateFeatureBuffer()
         pfcursor = pFClass.Insert(True)
         pfeature = DirectCast(pFeatBuff, IFeature)
@@ -458,7 +458,7 @@ Partial Public Class cPerfilesL
             pfcursor.InsertFeature(pfeature)
         Next
         pfcursor.Flush()
-        Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatBuff)
+        If Runtime.InteropServices.Marshal.IsComObject(pFeatBuff) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatBuff)
 
     End Sub
 

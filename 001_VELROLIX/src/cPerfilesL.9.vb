@@ -603,7 +603,7 @@ Partial Public Class cPerfilesL
             fCursor.Flush()
 
             ' Releases the COM cursor right away rather than waiting for garbage collection.
-            Runtime.InteropServices.Marshal.FinalReleaseComObject(fCursor)
+            If Runtime.InteropServices.Marshal.IsComObject(fCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(fCursor)
 
 
         Catch ex As Exception

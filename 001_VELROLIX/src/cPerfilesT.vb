@@ -163,7 +163,7 @@ Public Class cPerfilesT
             End While
             ' Releasing the cursor frees its COM reference at once instead of waiting for
             ' garbage collection.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFC)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFC) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFC)
         Catch ex As Exception
             oPerfT = Nothing
             oListPerfilesT = Nothing

@@ -90,7 +90,7 @@ Public Class cReporting
                 cnn.Execute("DROP TABLE " & TabName, Reflection.Missing.Value)
             Next
             cnn.Close()
-            Marshal.FinalReleaseComObject(cnn)
+            If Marshal.IsComObject(cnn) Then Marshal.FinalReleaseComObject(cnn)
             cnn = Nothing
 
             'Copiar las tablas de la geodatabase a la base de datos de Reporte
@@ -105,13 +105,13 @@ Public Class cReporting
                 cnn.Execute("SELECT * INTO " & TabName & " IN '" & sReportDBPath & "' FROM " & TabName, Reflection.Missing.Value)
             Next
             cnn.Close()
-            Marshal.FinalReleaseComObject(cnn)
+            If Marshal.IsComObject(cnn) Then Marshal.FinalReleaseComObject(cnn)
 
         Catch ex As Exception
             MsgBox("Error Importando tablas para informe" & vbCrLf & ex.Message & vbCrLf & ex.StackTrace, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "SIGOPRAM")
             If Not cnn Is Nothing Then
                 cnn.Close()
-                Marshal.FinalReleaseComObject(cnn)
+                If Marshal.IsComObject(cnn) Then Marshal.FinalReleaseComObject(cnn)
             End If
         End Try
 

@@ -179,7 +179,7 @@ Public Class SDODefaultsManager
         Finally
             ' The cursor is a COM object, so it is released even when loading fails.
             If pCurDef IsNot Nothing Then
-                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCurDef)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pCurDef) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCurDef)
             End If
 
         End Try

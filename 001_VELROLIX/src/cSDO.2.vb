@@ -116,9 +116,9 @@ Partial Public Class cSDO
                 oFeat = oFCurs.NextFeature
             Loop
             ' The cursor is released on both the normal and the exception path.
-            If Not oFCurs Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCurs)
+            If Not oFCurs Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFCurs) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCurs)
         Catch ex As Exception
-            If Not oFCurs Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCurs)
+            If Not oFCurs Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFCurs) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCurs)
             oSDOEjesZM = Nothing
             ' After any exception the caller receives Nothing instead of the features read so far.
             lEjesZM = Nothing

@@ -498,13 +498,13 @@ Partial Public Class cSDO
 
             ' Releasing the COM objects frees the geodatabase, which a later write or copy needs.
             ' The same release runs on the error path.
-            If Not oFC Is Nothing Then Marshal.FinalReleaseComObject(oFC)
-            If Not oFeatCursor Is Nothing Then Marshal.FinalReleaseComObject(oFeatCursor)
+            If Not oFC Is Nothing AndAlso Marshal.IsComObject(oFC) Then Marshal.FinalReleaseComObject(oFC)
+            If Not oFeatCursor Is Nothing AndAlso Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
 
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
-            If Not oFC Is Nothing Then Marshal.FinalReleaseComObject(oFC)
-            If Not oFeatCursor Is Nothing Then Marshal.FinalReleaseComObject(oFeatCursor)
+            If Not oFC Is Nothing AndAlso Marshal.IsComObject(oFC) Then Marshal.FinalReleaseComObject(oFC)
+            If Not oFeatCursor Is Nothing AndAlso Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
             Exit Sub
 
         End Try

@@ -94,7 +94,7 @@ Partial Public Class cSDO
 
                 ' Releases the cursor before the variable is reused for the linear layers.
                 If Cursor IsNot Nothing Then
-                    Marshal.FinalReleaseComObject(Cursor)
+                    If Marshal.IsComObject(Cursor) Then Marshal.FinalReleaseComObject(Cursor)
                 End If
 
                 If elemento = "Hidrantes_SDO" Or elemento = "TramosTuberias_SDO" Then
@@ -122,7 +122,7 @@ Partial Public Class cSDO
                                 Feature = Cursor.NextFeature
                             End While
                             If Cursor IsNot Nothing Then
-                                Marshal.FinalReleaseComObject(Cursor)
+                                If Marshal.IsComObject(Cursor) Then Marshal.FinalReleaseComObject(Cursor)
                             End If
                         Next
                     ElseIf elemento = "TramosTuberias_SDO" Then

@@ -85,7 +85,7 @@ Partial Public Class cSDO
             End Try
             ' Releases the COM wrapper now rather than at garbage collection. This way the feature
             ' class is not held open while the next one is opened or copied.
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
             'Ahora cargamos todas las SDO a la geodatabase SDO
             'Primero Ejes_zm_SDO
@@ -121,7 +121,7 @@ Partial Public Class cSDO
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Ejes_ZM_SDO|" & sPathSDOgdb & "/GEO|" & "Ejes_ZM_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Ejes_Desagues_SDO")
@@ -144,7 +144,7 @@ Partial Public Class cSDO
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Ejes_Desagues_SDO|" & sPathSDOgdb & "/GEO|" & "Ejes_Desagues_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("pk_SDO")
@@ -173,7 +173,7 @@ Partial Public Class cSDO
                     MsgBox("Error creando FeatureClass pk_SDO", MsgBoxStyle.Exclamation, "SIGOPRAM")
                 End Try
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
             Try
                 ' Keep this list in step with TramosTuberiasLin_SDO below. It gets the same fields
@@ -203,7 +203,7 @@ Partial Public Class cSDO
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\TramosTuberias_SDO|" & sPathSDOgdb & "/GEO|" & "TramosTuberias_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("TramosTuberiasLin_SDO")
@@ -230,7 +230,7 @@ Partial Public Class cSDO
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
 
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Terciarias_SDO")
@@ -257,7 +257,7 @@ Partial Public Class cSDO
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
 
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("TerciariasPPIs_SDO")
@@ -285,7 +285,7 @@ Partial Public Class cSDO
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\TerciariasPPIs_SDO|" & sPathSDOgdb & "/GEO|" & "TerciariasPPIs_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Acometidas_SDO")
@@ -311,7 +311,7 @@ Partial Public Class cSDO
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Acometidas_SDO|" & sPathSDOgdb & "/GEO|" & "Acometidas_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Estaciones_SDO")
@@ -347,7 +347,7 @@ Partial Public Class cSDO
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Estaciones_SDO|" & sPathSDOgdb & "/GEO|" & "Estaciones_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Seccionamientos_SDO")
@@ -371,7 +371,7 @@ Partial Public Class cSDO
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Seccionamientos_SDO|" & sPathSDOgdb & "/GEO|" & "Seccionamientos_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Parcelas_SDO")
@@ -418,7 +418,7 @@ Partial Public Class cSDO
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
 
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
 
             Try
@@ -449,7 +449,7 @@ Partial Public Class cSDO
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Recintos_SDO|" & sPathSDOgdb & "/GEO|" & "Recintos_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
 
         Catch ex As Exception
             ' Shows the message and stack trace of whatever ended the run. Classes after the
@@ -457,7 +457,7 @@ Partial Public Class cSDO
             ' again, and classes already extended are left as they are because each step only adds
             ' what is missing.
             MsgBox(ex.Message & vbCrLf & ex.StackTrace, MsgBoxStyle.OkOnly)
-            If oTest IsNot Nothing Then Marshal.FinalReleaseComObject(oTest)
+            If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
         End Try
 
     End Sub

@@ -53,7 +53,7 @@ Partial Public Class cSDO
         ' COM reference is freed now instead of waiting for garbage collection, because an
         ' open ArcObjects feature class can keep locks on the geodatabase. oFc must not be
         ' used after this line.
-        If Not oFc Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
+        If Not oFc Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
 
         ' Always True, so a caller cannot tell a schema update from a template copy or a
         ' failed copy.
@@ -287,7 +287,7 @@ Partial Public Class cSDO
             g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sInputFeatures)
         End Try
         ' Skipped when the open failed. Otherwise the reference is freed before returning.
-        If Not oFc Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
+        If Not oFc Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
 
         Return True
     End Function
@@ -507,7 +507,7 @@ Partial Public Class cSDO
             g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sInputFeatures)
         End Try
         ' Skipped when the open failed. Otherwise the reference is freed before returning.
-        If Not oFc Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
+        If Not oFc Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
 
         Return True
     End Function
@@ -621,7 +621,7 @@ Partial Public Class cSDO
             g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sInputFeatures)
         End Try
         ' Skipped when the open failed. Otherwise the reference is freed before returning.
-        If Not oFc Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
+        If Not oFc Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
 
         Return True
     End Function

@@ -107,7 +107,7 @@ Partial Public Class cSDO
             ' oFC is still Nothing when OpenFeatureClass threw, so it is released only if it was
             ' opened. FinalReleaseComObject drops every runtime reference, so oFC must not be used
             ' after this line.
-            If oFC IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
+            If oFC IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oFC) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
 
             ' True is also returned after the copy path, and the fields are not checked again
             ' after the copy. Only an exception from the copy or the release reaches the outer
@@ -283,15 +283,15 @@ Partial Public Class cSDO
             Next
 
             oCursor.Flush()
-            If oFC IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
-            If oCursor IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+            If oFC IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oFC) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
+            If oCursor IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
 
         Catch ex As Exception
             ' The error is shown and not rethrown, so the caller gets no sign that the append
             ' failed. No Flush runs on this path.
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
-            If oFC IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
-            If oCursor IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+            If oFC IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oFC) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
+            If oCursor IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
         End Try
     End Sub
 
@@ -407,13 +407,13 @@ Partial Public Class cSDO
             Next
 
             oCursor.Flush()
-            If oFC IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
-            If oCursor IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+            If oFC IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oFC) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
+            If oCursor IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
 
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
-            If oFC IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
-            If oCursor IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+            If oFC IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oFC) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
+            If oCursor IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
         End Try
 
     End Sub
@@ -501,13 +501,13 @@ Partial Public Class cSDO
 
 
             oCursor.Flush()
-            If oFC IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
-            If oCursor IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+            If oFC IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oFC) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
+            If oCursor IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
 
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
-            If oFC IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
-            If oCursor IsNot Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+            If oFC IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oFC) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
+            If oCursor IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
 
         End Try
 

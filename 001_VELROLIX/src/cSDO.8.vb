@@ -71,20 +71,20 @@ Partial Public Class cSDO
                 ' Releasing the COM objects straight away frees the ArcObjects resources held on
                 ' the class and the cursor without waiting for garbage collection. The same
                 ' release is repeated in the Catch block so that it also happens on failure.
-                Marshal.FinalReleaseComObject(oFClass)
+                If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
             End If
             If (oFCursor IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFCursor)
+                If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
             End If
 
 
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
             If (oFClass IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFClass)
+                If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
             End If
             If (oFCursor IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFCursor)
+                If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
             End If
         End Try
 
@@ -158,20 +158,20 @@ Partial Public Class cSDO
 
             oFCursor.Flush()
             If (oFClass IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFClass)
+                If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
             End If
             If (oFCursor IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFCursor)
+                If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
             End If
 
 
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
             If (oFClass IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFClass)
+                If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
             End If
             If (oFCursor IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFCursor)
+                If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
             End If
         End Try
 
@@ -241,20 +241,20 @@ Partial Public Class cSDO
 
             oFCursor.Flush()
             If (oFClass IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFClass)
+                If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
             End If
             If (oFCursor IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFCursor)
+                If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
             End If
 
 
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
             If (oFClass IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFClass)
+                If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
             End If
             If (oFCursor IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFCursor)
+                If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
             End If
         End Try
 
@@ -337,19 +337,19 @@ Partial Public Class cSDO
                 ' The objects are released at the end of each pass, so the second class gets
                 ' freshly opened objects.
                 If (oFClass IsNot Nothing) Then
-                    Marshal.FinalReleaseComObject(oFClass)
+                    If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
                 End If
                 If (oFCursor IsNot Nothing) Then
-                    Marshal.FinalReleaseComObject(oFCursor)
+                    If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
                 End If
             Next
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
             If (oFClass IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFClass)
+                If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
             End If
             If (oFCursor IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFCursor)
+                If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
             End If
         End Try
 
@@ -424,20 +424,20 @@ Partial Public Class cSDO
 
             oFCursor.Flush()
             If (oFClass IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFClass)
+                If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
             End If
             If (oFCursor IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFCursor)
+                If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
             End If
 
 
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
             If (oFClass IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFClass)
+                If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
             End If
             If (oFCursor IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFCursor)
+                If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
             End If
         End Try
 
@@ -586,10 +586,10 @@ Partial Public Class cSDO
 
             oFCursor.Flush()
             If (oFClass IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFClass)
+                If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
             End If
             If (oFCursor IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFCursor)
+                If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
             End If
 
 
@@ -599,10 +599,10 @@ Partial Public Class cSDO
             End If
             MsgBox(strError + vbCrLf + ex.Message & vbCrLf & ex.StackTrace)
             If (oFClass IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFClass)
+                If Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
             End If
             If (oFCursor IsNot Nothing) Then
-                Marshal.FinalReleaseComObject(oFCursor)
+                If Marshal.IsComObject(oFCursor) Then Marshal.FinalReleaseComObject(oFCursor)
             End If
         End Try
 

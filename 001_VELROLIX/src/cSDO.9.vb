@@ -195,12 +195,12 @@ Partial Public Class cSDO
 
             ' Once FinalReleaseComObject runs, the feature class and cursor wrappers cannot be
             ' used again in this method.
-            If Not oFClass Is Nothing Then Marshal.FinalReleaseComObject(oFClass)
-            If Not pTinCursor Is Nothing Then Marshal.FinalReleaseComObject(pTinCursor)
+            If Not oFClass Is Nothing AndAlso Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
+            If Not pTinCursor Is Nothing AndAlso Marshal.IsComObject(pTinCursor) Then Marshal.FinalReleaseComObject(pTinCursor)
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & ex.StackTrace)
-            If Not oFClass Is Nothing Then Marshal.FinalReleaseComObject(oFClass)
-            If Not pTinCursor Is Nothing Then Marshal.FinalReleaseComObject(pTinCursor)
+            If Not oFClass Is Nothing AndAlso Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
+            If Not pTinCursor Is Nothing AndAlso Marshal.IsComObject(pTinCursor) Then Marshal.FinalReleaseComObject(pTinCursor)
         End Try
     End Sub
 
@@ -304,12 +304,12 @@ Partial Public Class cSDO
             Next
             pTinCursor.Flush()
 
-            If Not oFClass Is Nothing Then Marshal.FinalReleaseComObject(oFClass)
-            If Not pTinCursor Is Nothing Then Marshal.FinalReleaseComObject(pTinCursor)
+            If Not oFClass Is Nothing AndAlso Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
+            If Not pTinCursor Is Nothing AndAlso Marshal.IsComObject(pTinCursor) Then Marshal.FinalReleaseComObject(pTinCursor)
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & ex.StackTrace)
-            If Not oFClass Is Nothing Then Marshal.FinalReleaseComObject(oFClass)
-            If Not pTinCursor Is Nothing Then Marshal.FinalReleaseComObject(pTinCursor)
+            If Not oFClass Is Nothing AndAlso Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
+            If Not pTinCursor Is Nothing AndAlso Marshal.IsComObject(pTinCursor) Then Marshal.FinalReleaseComObject(pTinCursor)
         End Try
     End Sub
 
@@ -445,8 +445,8 @@ Partial Public Class cSDO
 
             ' The feature class and cursor are released here, before the equipment table is
             ' opened. The feature rows are already flushed by this point.
-            If Not oFClass Is Nothing Then Marshal.FinalReleaseComObject(oFClass)
-            If Not pTinCursor Is Nothing Then Marshal.FinalReleaseComObject(pTinCursor)
+            If Not oFClass Is Nothing AndAlso Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
+            If Not pTinCursor Is Nothing AndAlso Marshal.IsComObject(pTinCursor) Then Marshal.FinalReleaseComObject(pTinCursor)
 
             'añadimos equpamientos seccionamientos...
             Dim oTabla As ESRI.ArcGIS.Geodatabase.ITable = Me.oSDOFWS.OpenTable("Equips_Seccionaments")
@@ -549,13 +549,13 @@ Partial Public Class cSDO
             oCursor.Flush()
 
 
-            If Not oTabla Is Nothing Then Marshal.FinalReleaseComObject(oTabla)
-            If Not oCursor Is Nothing Then Marshal.FinalReleaseComObject(oCursor)
+            If Not oTabla Is Nothing AndAlso Marshal.IsComObject(oTabla) Then Marshal.FinalReleaseComObject(oTabla)
+            If Not oCursor Is Nothing AndAlso Marshal.IsComObject(oCursor) Then Marshal.FinalReleaseComObject(oCursor)
 
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & ex.StackTrace)
-            If Not oFClass Is Nothing Then Marshal.FinalReleaseComObject(oFClass)
-            If Not pTinCursor Is Nothing Then Marshal.FinalReleaseComObject(pTinCursor)
+            If Not oFClass Is Nothing AndAlso Marshal.IsComObject(oFClass) Then Marshal.FinalReleaseComObject(oFClass)
+            If Not pTinCursor Is Nothing AndAlso Marshal.IsComObject(pTinCursor) Then Marshal.FinalReleaseComObject(pTinCursor)
         End Try
     End Sub
 

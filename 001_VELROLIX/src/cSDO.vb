@@ -294,7 +294,7 @@ Partial Public Class cSDO
             If Not cursor Is Nothing Then
                 ' ArcObjects cursors hold geodatabase resources until they are released, so the
                 ' cursor is freed on both paths.
-                Marshal.FinalReleaseComObject(cursor)
+                If Marshal.IsComObject(cursor) Then Marshal.FinalReleaseComObject(cursor)
             End If
             If hasError Then
                 MsgBox(sErrorMsg, MsgBoxStyle.Critical, "SIGOPRAM")
@@ -302,7 +302,7 @@ Partial Public Class cSDO
 
         Catch ex As Exception
             If Not cursor Is Nothing Then
-                Marshal.FinalReleaseComObject(cursor)
+                If Marshal.IsComObject(cursor) Then Marshal.FinalReleaseComObject(cursor)
             End If
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
         End Try
@@ -439,11 +439,11 @@ Partial Public Class cSDO
                 feature = ICursorPK.NextFeature
             End While
             If Not ICursorPK Is Nothing Then
-                Marshal.FinalReleaseComObject(ICursorPK)
+                If Marshal.IsComObject(ICursorPK) Then Marshal.FinalReleaseComObject(ICursorPK)
             End If
         Catch ex As Exception
             If Not ICursorPK Is Nothing Then
-                Marshal.FinalReleaseComObject(ICursorPK)
+                If Marshal.IsComObject(ICursorPK) Then Marshal.FinalReleaseComObject(ICursorPK)
             End If
             ' On any read error the caller gets Nothing instead of a partial list.
             oPK = Nothing

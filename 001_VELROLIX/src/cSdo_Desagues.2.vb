@@ -132,12 +132,12 @@ Partial Public Class cSDO
 
             ' Releases the COM objects at once so the geodatabase locks on Estaciones_SDO are
             ' dropped without waiting for garbage collection.
-            If oSDOFC IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFC)
-            If oSDOFCur IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFCur)
+            If oSDOFC IsNot Nothing AndAlso Marshal.IsComObject(oSDOFC) Then Marshal.FinalReleaseComObject(oSDOFC)
+            If oSDOFCur IsNot Nothing AndAlso Marshal.IsComObject(oSDOFCur) Then Marshal.FinalReleaseComObject(oSDOFCur)
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & ex.StackTrace)
-            If oSDOFC IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFC)
-            If oSDOFCur IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFCur)
+            If oSDOFC IsNot Nothing AndAlso Marshal.IsComObject(oSDOFC) Then Marshal.FinalReleaseComObject(oSDOFC)
+            If oSDOFCur IsNot Nothing AndAlso Marshal.IsComObject(oSDOFCur) Then Marshal.FinalReleaseComObject(oSDOFCur)
         End Try
     End Sub
 #End Region
@@ -201,12 +201,12 @@ Partial Public Class cSDO
             Next
             oSDOFCur.Flush()
 
-            If oSDOFC IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFC)
-            If oSDOFCur IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFCur)
+            If oSDOFC IsNot Nothing AndAlso Marshal.IsComObject(oSDOFC) Then Marshal.FinalReleaseComObject(oSDOFC)
+            If oSDOFCur IsNot Nothing AndAlso Marshal.IsComObject(oSDOFCur) Then Marshal.FinalReleaseComObject(oSDOFCur)
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & ex.StackTrace)
-            If oSDOFC IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFC)
-            If oSDOFCur IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFCur)
+            If oSDOFC IsNot Nothing AndAlso Marshal.IsComObject(oSDOFC) Then Marshal.FinalReleaseComObject(oSDOFC)
+            If oSDOFCur IsNot Nothing AndAlso Marshal.IsComObject(oSDOFCur) Then Marshal.FinalReleaseComObject(oSDOFCur)
         End Try
     End Sub
 
@@ -342,12 +342,12 @@ Partial Public Class cSDO
             Next
             oSDOFCur.Flush()
 
-            If oSDOFC IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFC)
-            If oSDOFCur IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFCur)
+            If oSDOFC IsNot Nothing AndAlso Marshal.IsComObject(oSDOFC) Then Marshal.FinalReleaseComObject(oSDOFC)
+            If oSDOFCur IsNot Nothing AndAlso Marshal.IsComObject(oSDOFCur) Then Marshal.FinalReleaseComObject(oSDOFCur)
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & ex.StackTrace)
-            If oSDOFC IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFC)
-            If oSDOFCur IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFCur)
+            If oSDOFC IsNot Nothing AndAlso Marshal.IsComObject(oSDOFC) Then Marshal.FinalReleaseComObject(oSDOFC)
+            If oSDOFCur IsNot Nothing AndAlso Marshal.IsComObject(oSDOFCur) Then Marshal.FinalReleaseComObject(oSDOFCur)
         End Try
     End Sub
 
@@ -480,12 +480,12 @@ Partial Public Class cSDO
             Next
             oSDOFCur.Flush()
 
-            If oSDOFC IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFC)
-            If oSDOFCur IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFCur)
+            If oSDOFC IsNot Nothing AndAlso Marshal.IsComObject(oSDOFC) Then Marshal.FinalReleaseComObject(oSDOFC)
+            If oSDOFCur IsNot Nothing AndAlso Marshal.IsComObject(oSDOFCur) Then Marshal.FinalReleaseComObject(oSDOFCur)
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & ex.StackTrace)
-            If oSDOFC IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFC)
-            If oSDOFCur IsNot Nothing Then Marshal.FinalReleaseComObject(oSDOFCur)
+            If oSDOFC IsNot Nothing AndAlso Marshal.IsComObject(oSDOFC) Then Marshal.FinalReleaseComObject(oSDOFC)
+            If oSDOFCur IsNot Nothing AndAlso Marshal.IsComObject(oSDOFCur) Then Marshal.FinalReleaseComObject(oSDOFCur)
         End Try
     End Sub
 

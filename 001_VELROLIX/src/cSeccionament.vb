@@ -92,7 +92,7 @@ Public Class cSeccionament
             Loop
             ' Releases the cursor's COM reference as soon as the loop ends rather than waiting for
             ' garbage collection.
-            FinalReleaseComObject(oFeatCursor)
+            If IsComObject(oFeatCursor) Then FinalReleaseComObject(oFeatCursor)
 
         Catch ex As Exception
             oSeccionament = Nothing

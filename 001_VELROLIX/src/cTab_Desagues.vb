@@ -38,11 +38,11 @@ Public Class cTab_Desagues
                 pCursor.InsertRow(pRowbuffer)
             Next
             g_oGlobalsArcGis.oTransaction.CommitTransaction()
-            Marshal.FinalReleaseComObject(pCursor)
+            If Marshal.IsComObject(pCursor) Then Marshal.FinalReleaseComObject(pCursor)
         Catch ex As Exception
             g_oGlobalsArcGis.oTransaction.AbortTransaction()
             If Not pCursor Is Nothing Then
-                Marshal.FinalReleaseComObject(pCursor)
+                If Marshal.IsComObject(pCursor) Then Marshal.FinalReleaseComObject(pCursor)
             End If
             MsgBox(ex.Message & vbNewLine & ex.StackTrace)
         End Try
@@ -77,7 +77,7 @@ Public Class cTab_Desagues
                 pRow = pCursor.NextRow
                 lDesagues.Add(oTub)
             End While
-            Marshal.FinalReleaseComObject(pCursor)
+            If Marshal.IsComObject(pCursor) Then Marshal.FinalReleaseComObject(pCursor)
         Catch ex As Exception
             oTub = Nothing
             lDesagues = Nothing

@@ -57,7 +57,7 @@ Public Class cTab_Energia
             Loop
             ' Frees the COM cursor now instead of waiting for garbage collection, which can keep
             ' the geodatabase table held open.
-            Runtime.InteropServices.Marshal.FinalReleaseComObject(cursor)
+            If Runtime.InteropServices.Marshal.IsComObject(cursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(cursor)
         Catch ex As Exception
             ' On any failure the caller gets Nothing after the message, never partly filled
             ' values.
@@ -84,7 +84,7 @@ Public Class cTab_Energia
         unrow.Value(unrow.Fields.FindField("FCosteGlobal")) = Me.FCosteGlobal
         unrow.Value(unrow.Fields.FindField("PINDisponible")) = Me.PINDisponible
         unrow.Store()
-        Runtime.InteropServices.Marshal.FinalReleaseComObject(unCursor)
+        If Runtime.InteropServices.Marshal.IsComObject(unCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(unCursor)
 
     End Sub
 End Class

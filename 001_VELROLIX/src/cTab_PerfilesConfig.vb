@@ -244,7 +244,7 @@ Public Class cTab_PerfilesConfig
 
             ' The cursor is a COM object and holds a reference on the table until it is released.
             ' This release runs only when the loop finishes without an exception.
-            Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+            If Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
         Catch ex As Exception
             ' Clearing the list makes the function return Nothing rather than the rows gathered
             ' before the failure.
@@ -311,7 +311,7 @@ Public Class cTab_PerfilesConfig
         ' Store commits the row created by CreateRow. The insert cursor opened above is not used
         ' to write it, and it is released right after.
         oRow.Store()
-        Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+        If Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
 
     End Sub
 End Class

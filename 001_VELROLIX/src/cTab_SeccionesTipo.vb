@@ -768,12 +768,12 @@ Public Class cTab_SeccionesTipo
 
                 Next
                 .oTransaction.CommitTransaction()
-                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oup_cursor)
+                If System.Runtime.InteropServices.Marshal.IsComObject(oup_cursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oup_cursor)
             End With
         Catch ex As Exception
             ModVar.g_oGlobalsArcGis.oTransaction.AbortTransaction()
             If Not oup_cursor Is Nothing Then
-                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oup_cursor)
+                If System.Runtime.InteropServices.Marshal.IsComObject(oup_cursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oup_cursor)
             End If
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
         End Try
@@ -899,7 +899,7 @@ Public Class cTab_SeccionesTipo
                 myList.Add(st)
             End While
 
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursorTramo)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursorTramo) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursorTramo)
 
             ' OrderBy is stable, so sections with equal names keep their table order.
             If OrderByNom Then

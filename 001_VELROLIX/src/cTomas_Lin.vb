@@ -194,12 +194,12 @@ Public Class cTomas_Lin
             If Not oFilConjuge Is Nothing Then
                 ' Releases the COM cursor at once instead of waiting for garbage collection. The
                 ' catch does the same, so the cursor is released on both paths.
-                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFilConjuge)
+                If System.Runtime.InteropServices.Marshal.IsComObject(oFilConjuge) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFilConjuge)
             End If
             GetTomasLin = objTomasLin
         Catch ex As Exception
             If Not oFilConjuge Is Nothing Then
-                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFilConjuge)
+                If System.Runtime.InteropServices.Marshal.IsComObject(oFilConjuge) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFilConjuge)
             End If
             ' lOBJECTID holds the last ObjectID read, which is 0 if the failure happens before the
             ' first row. The function result is never assigned on this path, so the caller

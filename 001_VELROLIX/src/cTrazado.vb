@@ -601,7 +601,7 @@ Public Class cTrazado
                         CurArcafeature.Store()
                         CurArcafeature = CurArcafeatureCursor.NextFeature
                     End While
-                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(CurArcafeatureCursor)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(CurArcafeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(CurArcafeatureCursor)
 
                 End If
             End If
@@ -610,7 +610,7 @@ Public Class cTrazado
         End While
 
 
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureCursor)
+        If System.Runtime.InteropServices.Marshal.IsComObject(oFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureCursor)
 
         Dim osPolycurveBrige As IPolycurve2
         osPolycurveBrige = EJEGeo
@@ -695,7 +695,7 @@ Public Class cTrazado
             End If
         End While
 
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureCursor)
+        If System.Runtime.InteropServices.Marshal.IsComObject(oFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureCursor)
 
         ' Runs before the commit, while the transaction is still open.
         g_oGlobalsArcGis.SincronizaRamal(oProjecte.sRED, -1, Nothing)

@@ -163,14 +163,14 @@ Public Class cVentosas
                 oFeature = oFCursor.NextFeature()
             Loop
             ' The cursor is released on both the success path and the error path.
-            FinalReleaseComObject(oFCursor)
+            If IsComObject(oFCursor) Then FinalReleaseComObject(oFCursor)
             Return lVentosas
 
         Catch ex As Exception
             oVentosas = Nothing
             lVentosas = Nothing
             MsgBox("Could not recover the ventosas list: " & ex.Message & ex.StackTrace, MsgBoxStyle.OkOnly, "SIGOPRAM")
-            FinalReleaseComObject(oFCursor)
+            If IsComObject(oFCursor) Then FinalReleaseComObject(oFCursor)
         End Try
 
     End Function

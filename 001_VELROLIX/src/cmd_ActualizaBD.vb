@@ -162,7 +162,7 @@ Public NotInheritable Class cmd_ActualizaBD
                 oEstacFeature = oEstacFCursor.NextFeature
             Loop
             ' The feature class is released before the next class in the list is opened.
-            Marshal.FinalReleaseComObject(oEstacFeatClass)
+            If Marshal.IsComObject(oEstacFeatClass) Then Marshal.FinalReleaseComObject(oEstacFeatClass)
         Next
 
         'OK 20141022 Lee Hidrantes y llena la nueva tabla SDO.HidrantesLin_SDo
@@ -202,7 +202,7 @@ Public NotInheritable Class cmd_ActualizaBD
             End If
             oHidranTFeature = oHidranTFCursor.NextFeature
         Loop
-        Marshal.FinalReleaseComObject(oHidranTFeatClass)
+        If Marshal.IsComObject(oHidranTFeatClass) Then Marshal.FinalReleaseComObject(oHidranTFeatClass)
 
         'Actualiza/relocaliza Tomas_Lin
         oHidranTFeatClass = oSDO.oSDOFWS.OpenFeatureClass("Tomas_Lin_SDO")
@@ -254,7 +254,7 @@ Public NotInheritable Class cmd_ActualizaBD
             End If
             oHidranTFeature = oHidranTFCursor.NextFeature
         Loop
-        Marshal.FinalReleaseComObject(oHidranTFeatClass)
+        If Marshal.IsComObject(oHidranTFeatClass) Then Marshal.FinalReleaseComObject(oHidranTFeatClass)
 
         'Elimina y sustituye la Linea de Tomas
         oSDO.deleteSDO_FClasses(True, False)

@@ -86,7 +86,7 @@ Reintenta:
         Loop
         ' The cursor is released now because the variable is reused for the next layer. This keeps
         ' the COM cursor from holding the table until garbage collection.
-        If Not pCursor Is Nothing Then Marshal.FinalReleaseComObject(pCursor)
+        If Not pCursor Is Nothing AndAlso Marshal.IsComObject(pCursor) Then Marshal.FinalReleaseComObject(pCursor)
 
         pFeatureLayer = GetFlayer(g_oGlobalsArcGis.oMxDoc, "Desagues", g_oGlobals.sSimulName, "")
         pFSelection = pFeatureLayer
@@ -98,7 +98,7 @@ Reintenta:
             pFeature.Store()
             pFeature = pCursor.NextFeature
         Loop
-        If Not pCursor Is Nothing Then Marshal.FinalReleaseComObject(pCursor)
+        If Not pCursor Is Nothing AndAlso Marshal.IsComObject(pCursor) Then Marshal.FinalReleaseComObject(pCursor)
 
         pFeatureLayer = GetFlayer(g_oGlobalsArcGis.oMxDoc, "ElementosGenericos", g_oGlobals.sSimulName, "")
         pFSelection = pFeatureLayer
@@ -110,7 +110,7 @@ Reintenta:
             pFeature.Store()
             pFeature = pCursor.NextFeature
         Loop
-        If Not pCursor Is Nothing Then Marshal.FinalReleaseComObject(pCursor)
+        If Not pCursor Is Nothing AndAlso Marshal.IsComObject(pCursor) Then Marshal.FinalReleaseComObject(pCursor)
 
 
         pFeatureLayer = GetFlayer(g_oGlobalsArcGis.oMxDoc, "Seccionamientos", g_oGlobals.sSimulName, "")
@@ -123,7 +123,7 @@ Reintenta:
             pFeature.Store()
             pFeature = pCursor.NextFeature
         Loop
-        If Not pCursor Is Nothing Then Marshal.FinalReleaseComObject(pCursor)
+        If Not pCursor Is Nothing AndAlso Marshal.IsComObject(pCursor) Then Marshal.FinalReleaseComObject(pCursor)
 
     End Sub
 End Class

@@ -716,7 +716,7 @@ FINAL_PRO:
 
         Next
         oCursor.Flush()
-        Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+        If Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
         ' LOCAL workspaces use the Access-style UPDATE ... INNER JOIN syntax. Others use the
         ' UPDATE ... FROM form.
         If g_oGlobalsArcGis.sWorkSpaceType <> "LOCAL" Then

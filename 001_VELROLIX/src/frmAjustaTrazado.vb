@@ -152,7 +152,7 @@ Public Class frmAjustaTrazado
         End If
 
         'Liberamos el cursor para su reutilización
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
+        If System.Runtime.InteropServices.Marshal.IsComObject(oFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
         Dim oPoly As IGeometry = oFeature.Shape
 
 
@@ -224,7 +224,7 @@ Public Class frmAjustaTrazado
                         Dim dummy As IPointCollection = oPoly
                         dummy.QueryPoint(0, oNodePos)
                     End If
-                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(oFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
                 End If
                 ' The distance is planar and Z is ignored. Example: a move of 0.3 m east and 0.4 m
                 ' north is 0.5 m. With a tolerance of 0.5 it passes, because the test is strictly
@@ -259,7 +259,7 @@ Public Class frmAjustaTrazado
                             g_oGlobalsArcGis.oTransaction.AbortTransaction()
                             Return False
                         End If
-                        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursorExist)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(oFCursorExist) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursorExist)
 
 
                         ' This keeps the in-memory node in step with the stored feature. oProjecte
@@ -376,7 +376,7 @@ Public Class frmAjustaTrazado
                         End While
                     End If
                     'Liberamos el cursor para poder usarlo con el siguiente nodo (si existe)
-                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursorArcos)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(oFCursorArcos) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursorArcos)
                     oFeatureND = oFCursorND.NextFeature
                 End If 'After searching for nodes
             Else
@@ -384,7 +384,7 @@ Public Class frmAjustaTrazado
             End If
         End While
 
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursorND)
+        If System.Runtime.InteropServices.Marshal.IsComObject(oFCursorND) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursorND)
 
         'Geometria del Eje_M
         Dim oPolycurve As IPolycurve2 = oPoly
@@ -472,7 +472,7 @@ Public Class frmAjustaTrazado
         End While
 
         'Liberamos el ultimo cursor usado en el proceso de ajuste. 
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
+        If System.Runtime.InteropServices.Marshal.IsComObject(oFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
         ' The commit comes only after both the node moves and the arc reshaping, so a branch is
         ' either fully adjusted or left as it was.
         g_oGlobalsArcGis.oTransaction.CommitTransaction()

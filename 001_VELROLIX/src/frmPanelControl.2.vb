@@ -100,7 +100,7 @@ Partial Public Class frmPanelControl
                 Loop
                 ' The search cursor is released at once, because it is opened again for every
                 ' valve.
-                Call System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcCursor)
+                If System.Runtime.InteropServices.Marshal.IsComObject(oFcCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcCursor)
 
                 ' ShapeCopy gives a copy of the arc geometry, so working on it leaves the arc
                 ' feature unchanged.
@@ -267,8 +267,8 @@ Partial Public Class frmPanelControl
 
                 ' The insert cursor is buffered, so rows reach the table only at this Flush.
                 oFeatureCursor.Flush()
-                If oFeatureClass IsNot Nothing Then Call System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureClass)
-                If oFeatureCursor IsNot Nothing Then Call System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureCursor)
+                If oFeatureClass IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFeatureClass) Then Call System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureClass)
+                If oFeatureCursor IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFeatureCursor) Then Call System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureCursor)
                 ' The element lists are saved after grouping, so they carry the idEstacion values
                 ' assigned above.
                 g_oGlobalsArcGis.SaveVentosas(lVentosas, s, oProjecte.lTab_Ramals, True)
@@ -278,8 +278,8 @@ Partial Public Class frmPanelControl
 
             Catch ex As Exception
                 Call MsgBox(ex.Message & vbNewLine & ex.StackTrace)
-                If oFeatureClass IsNot Nothing Then Call System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureClass)
-                If oFeatureCursor IsNot Nothing Then Call System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureCursor)
+                If oFeatureClass IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFeatureClass) Then Call System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureClass)
+                If oFeatureCursor IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFeatureCursor) Then Call System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureCursor)
             End Try
         Next
 

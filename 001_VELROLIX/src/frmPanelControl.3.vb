@@ -52,7 +52,7 @@ Partial Public Class frmPanelControl
             End While
 
         Next
-        If Not HlPrFCursor Is Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(HlPrFCursor)
+        If Not HlPrFCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(HlPrFCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(HlPrFCursor)
 
         MsgBox("Cálculo de sobre presiones [NOD_SP] terminado!", MsgBoxStyle.Information, "SIGOPRAM")
     End Sub
@@ -129,13 +129,13 @@ Partial Public Class frmPanelControl
             ' The insert cursor was opened with buffering, so rows are only written once Flush
             ' runs.
             oInsert.Flush()
-            If Not oFClass Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFClass)
-            If Not oInsert Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oInsert)
+            If Not oFClass Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFClass) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFClass)
+            If Not oInsert Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oInsert) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oInsert)
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
             If Not oInsert Is Nothing Then oInsert.Flush()
-            If Not oFClass Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFClass)
-            If Not oInsert Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oInsert)
+            If Not oFClass Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFClass) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFClass)
+            If Not oInsert Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oInsert) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oInsert)
         End Try
     End Sub
 

@@ -157,7 +157,7 @@ Public Class frmPerfilesTrans
 
                 End If
                 ' The cursor is released at once so it does not keep the feature class open.
-                If Not m_oFCursor Is Nothing Then FinalReleaseComObject(m_oFCursor)
+                If Not m_oFCursor Is Nothing AndAlso IsComObject(m_oFCursor) Then FinalReleaseComObject(m_oFCursor)
             Else
                 PictureBox1.CreateGraphics.Clear(PictureBox1.BackColor)
             End If
@@ -423,7 +423,7 @@ Public Class frmPerfilesTrans
                 lFeatureCursor.InsertRow(lRowBuffer)
             Next
             lFeatureCursor.Flush()
-            FinalReleaseComObject(lFeatureCursor)
+            If IsComObject(lFeatureCursor) Then FinalReleaseComObject(lFeatureCursor)
         Catch ex As Exception
             MsgBox(ex.Message & ex.StackTrace)
         End Try

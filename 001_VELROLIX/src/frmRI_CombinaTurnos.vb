@@ -425,7 +425,7 @@ Public Class frmRI_CombinaTurnos
         Call NetClass_CalcurarPresionesEscenarioUser_(m_oprojecte.sRED, True, True)
         g_CreateEnetInputFile = False
         '
-        Runtime.InteropServices.Marshal.FinalReleaseComObject(cursor)
+        If Runtime.InteropServices.Marshal.IsComObject(cursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(cursor)
     End Sub
     '
     Private Sub optTurnos_CheckedChanged(sender As Object, e As EventArgs) Handles optTurnos.MouseClick, optSectores.MouseClick

@@ -280,7 +280,7 @@ Public Class frmTab_Ramals
                 oICursor.InsertRow(oRowB)
             Next
             ' Releasing the cursor here flushes the buffered rows before SincronizaRamales runs.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oICursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(oICursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oICursor)
 
 
             ' The project's in-memory list must match the new table before synchronising.

@@ -270,7 +270,7 @@ Public Class frmTuberias
         ConfigDatagrid()
         ' Releases the cursor's COM reference as soon as reading ends, rather than waiting for
         ' garbage collection.
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCur)
+        If System.Runtime.InteropServices.Marshal.IsComObject(pCur) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCur)
 
         'Ahora actualizao los checklistbox a partir del codigo de las listas que tenemos
         ilist.Sort()

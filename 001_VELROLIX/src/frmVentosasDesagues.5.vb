@@ -299,7 +299,7 @@ Partial Public Class frmVentosasDesagues
                     pIFeatCursor.InsertFeature(ptFeat)
                     ' Releasing the cursor frees its hold on the feature class before the next
                     ' branch opens new cursors on it.
-                    Marshal.FinalReleaseComObject(pIFeatCursor)
+                    If Marshal.IsComObject(pIFeatCursor) Then Marshal.FinalReleaseComObject(pIFeatCursor)
 
                 Next
 
@@ -397,7 +397,7 @@ Partial Public Class frmVentosasDesagues
                 ptFeat = pIFeatCursor.NextFeature
             Loop
 
-            Marshal.FinalReleaseComObject(pIFeatCursor)
+            If Marshal.IsComObject(pIFeatCursor) Then Marshal.FinalReleaseComObject(pIFeatCursor)
 
             ' ****************************
             ' FINAL BORRA VENTOSAS Y DESAGUES
@@ -495,7 +495,7 @@ Partial Public Class frmVentosasDesagues
 
             Next
 
-            Marshal.FinalReleaseComObject(pIFeatCursor)
+            If Marshal.IsComObject(pIFeatCursor) Then Marshal.FinalReleaseComObject(pIFeatCursor)
 
 
             ' These are saved only after the profile points have been inserted and the cursor

@@ -98,8 +98,7 @@ Partial Public Class frmVentosasDesagues
 
         Try
             ' The Excel workspace factory is created from its ProgID at run time.
-            Dim FactoryType As Type = Type.GetTypeFromProgID("esriDataSourcesOleDB.ExcelWorkspaceFactory")
-            pWSFact = System.Activator.CreateInstance(FactoryType)
+            pWSFact = CreateObject("esriDataSourcesOleDB.ExcelWorkspaceFactory")
 
             'Open the Excel workspace as an OLE DB Workspace:
             pWs = pWSFact.OpenFromFile(thexlsPath, 0)
@@ -266,24 +265,24 @@ Partial Public Class frmVentosasDesagues
             End While
 
             ' The COM references are released at once instead of waiting for garbage collection.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pWs)
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFWs)
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pTb)
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pWs) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pWs)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFWs) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFWs)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pTb) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pTb)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCursor)
             ' pRow is Nothing when the loop ends normally; it is only set here after an early
             ' exit.
-            If Not pRow Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pRow)
+            If Not pRow Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pRow) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pRow)
 
             Return True
 
         Catch ex As Exception
 
             MessageBox.Show("Error en fichero Excel en línea " & lRec & ", campo [" + sfieldname2 + "]", "SIGOPRAM", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pWs)
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFWs)
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pTb)
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCursor)
-            If Not pRow Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pRow)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pWs) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pWs)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFWs) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFWs)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pTb) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pTb)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCursor)
+            If Not pRow Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pRow) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pRow)
             Return False
         End Try
     End Function
@@ -485,7 +484,7 @@ Partial Public Class frmVentosasDesagues
 
                 pRow = pSCursor.NextRow
             End While
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pSCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pSCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pSCursor)
 
             Return lEGs
 

@@ -163,7 +163,7 @@ Partial Module modGIS_Editor
                         sExplotacio = CStr(NodFeature.Value(NodFeature.Fields.FindField("EXPLOTACIO")))
                         pFeatureCursor = Nothing
                     End If
-                    If Not pFeatureCursor Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+                    If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
                     ' With no parcel under the end point, sAgrupacio stays Nothing, which VB
                     ' compares as an empty string. Cancel stops with sNewExplot cleared. OK moves
                     ' the holding into AgrupIni and stops if that fails.
@@ -196,12 +196,12 @@ Partial Module modGIS_Editor
                     If Not NodFeature Is Nothing Then
                         ID_PAR = CStr(NodFeature.Value(NodFeature.Fields.FindField("ID_PAR")))
                     End If
-                    If Not pFeatureCursor Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+                    If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
 
                 End If
 
 
-                If Not pFeatureCursor Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+                If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
                 ' The start point sets TipusNode. It is 1 on an existing node (its data is reused
                 ' and no node is created), 2 on an existing arc (the arc is split and a node is
                 ' created), and 0 on nothing (a new network whose first node is "RES").
@@ -223,10 +223,10 @@ Partial Module modGIS_Editor
                     dPkNodo = CType(NodIniFeature.Value(NodIniFeature.Fields.FindField("pk")), Double)
                     g_theEditingSUBRed = ID_NumNumNODN2
                     'destriyo el puntero
-                    If Not pFeatureCursor Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+                    If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
                     pFeatureCursor = Nothing
                 Else
-                    If Not pFeatureCursor Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+                    If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
                     pFeatureCursor = Nothing
                     pFeatureCursor = MODGIS_F.SearchFeature(g_oGlobalsArcGis.oArcFClass, Nod1Point, "", "", -1)
                     NodIniFeature = pFeatureCursor.NextFeature
@@ -268,7 +268,7 @@ Partial Module modGIS_Editor
                         End If
                     End If
                     'destriyo el puntero
-                    If Not pFeatureCursor Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+                    If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
 
                 End If
                 ' The parameters are looked up by network name in Meta. For a new network no row
@@ -380,7 +380,7 @@ Partial Module modGIS_Editor
                             ''' Cortamos.
                             Call CutArcoInPoint(NodFeature, CType(Nod1Point, IPoint))
 
-                            If Not pFeatureCursor Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+                            If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
 
                             pFeatureCursor = MODGIS_F.SearchFeature(g_oGlobalsArcGis.oArcFClass, Nod1Point, "", "", -1)
                             Dim dLen_3D As Double
@@ -478,7 +478,7 @@ Partial Module modGIS_Editor
                                 NodFeature = pFeatureCursor.NextFeature
                             End While
                         End If
-                        If Not pFeatureCursor Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+                        If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
 
                         If TipusNode = 0 Or TipusNode = 2 Then
                             ' CStr follows the current culture, so a decimal comma is turned into
@@ -634,7 +634,7 @@ Partial Module modGIS_Editor
                     TableCursor.Value(TableCursor.Fields.FindField("LMinZanja")) = 6
                     TableCursor.Store()
 
-                    If Not v_meta Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(v_meta)
+                    If Not v_meta Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(v_meta) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(v_meta)
                     ' Single quotes in the name are doubled so the filter expression stays valid.
                     g_NodosQueryDef = g_NodosQueryDef & " Or Nodos.RED = '" & Replace(sNomRed, "'", "''") & "'"
                     g_ArcosQueryDef = g_ArcosQueryDef & " OR Arcos.RED = '" & Replace(sNomRed, "'", "''") & "'"

@@ -108,7 +108,7 @@ Partial Module modGIS_Editor
                   End If
                End If
 
-               Marshal.FinalReleaseComObject(oNodFCursor)
+               If Marshal.IsComObject(oNodFCursor) Then Marshal.FinalReleaseComObject(oNodFCursor)
             Else
                ' construimos el diccionario con las coordenadas de los extremos del tramo
                oIPoint = New Point
@@ -170,7 +170,7 @@ Partial Module modGIS_Editor
                   End If
                   oArcFeat = oArcFCursor.NextFeature
                End While
-               Marshal.FinalReleaseComObject(oArcFCursor)
+               If Marshal.IsComObject(oArcFCursor) Then Marshal.FinalReleaseComObject(oArcFCursor)
             End If
 
             ' Endpoints and collected nodes are added after the crossings, so they become split
@@ -371,7 +371,7 @@ Partial Module modGIS_Editor
          spaFilter = New QueryFilter
 
          ' Buscamos el nodo inicial
-         If oNewFeatureNodCursor IsNot Nothing Then Marshal.FinalReleaseComObject(oNewFeatureNodCursor)
+         If oNewFeatureNodCursor IsNot Nothing AndAlso Marshal.IsComObject(oNewFeatureNodCursor) Then Marshal.FinalReleaseComObject(oNewFeatureNodCursor)
          ' The where clause excludes the part's end node so that both ends do not resolve to the
          ' same node. NextFeature must return a node here, which is why nodes are created at every
          ' split point first.
@@ -379,7 +379,7 @@ Partial Module modGIS_Editor
          oNewFeatureNodFromSearch = oNewFeatureNodCursor.NextFeature()
          vIniPoint = CStr(oNewFeatureNodFromSearch.Value(oNewFeatureNodFromSearch.Fields.FindField("IDNode")))
          newTIPUS_INI = CStr(oNewFeatureNodFromSearch.Value(oNewFeatureNodFromSearch.Fields.FindField("Tipus")))
-         If oNewFeatureNodCursor IsNot Nothing Then Marshal.FinalReleaseComObject(oNewFeatureNodCursor)
+         If oNewFeatureNodCursor IsNot Nothing AndAlso Marshal.IsComObject(oNewFeatureNodCursor) Then Marshal.FinalReleaseComObject(oNewFeatureNodCursor)
 
          ' Obtenemos el nodo por su extremo final
          oIPointCollection.QueryPoint(oIPointCollection.PointCount - 1, thePoint)
@@ -405,7 +405,7 @@ Partial Module modGIS_Editor
                oNewFeatureNodFromSearch.Store()
             End If
          End If
-         If oNewFeatureNodCursor IsNot Nothing Then Marshal.FinalReleaseComObject(oNewFeatureNodCursor)
+         If oNewFeatureNodCursor IsNot Nothing AndAlso Marshal.IsComObject(oNewFeatureNodCursor) Then Marshal.FinalReleaseComObject(oNewFeatureNodCursor)
 
          ' Insertamos el arco
          oNewFeatureBuffer.Shape = oPolyline
@@ -461,7 +461,7 @@ Partial Module modGIS_Editor
             oProj.lArcos.Add(oTmpArc)
          End If
 
-         If oNewFeatureNodCursor IsNot Nothing Then Marshal.FinalReleaseComObject(oNewFeatureNodCursor)
+         If oNewFeatureNodCursor IsNot Nothing AndAlso Marshal.IsComObject(oNewFeatureNodCursor) Then Marshal.FinalReleaseComObject(oNewFeatureNodCursor)
 
          ' Reconnection is skipped when the end node type is "MAL", and a warning is shown when
          ' the end node ID is -1.
@@ -508,7 +508,7 @@ Partial Module modGIS_Editor
                   ' the type of the node at the arc's former start.
                   spaFilter.WhereClause = "IDNode = '" & CStr(newIDNodeIni) & "'"
                   spaFilter.SubFields = ""
-                  If oNodUpdateCursor IsNot Nothing Then Marshal.FinalReleaseComObject(oNodUpdateCursor)
+                  If oNodUpdateCursor IsNot Nothing AndAlso Marshal.IsComObject(oNodUpdateCursor) Then Marshal.FinalReleaseComObject(oNodUpdateCursor)
                   oNodUpdateCursor = g_oGlobalsArcGis.oNodFClass.Update(spaFilter, False)
                   oNodFeatureFromUpdate = oNodUpdateCursor.NextFeature()
                   ' actualizamos el tipo del arco automáticamente
@@ -535,20 +535,20 @@ Partial Module modGIS_Editor
                   ' An update cursor keeps its filter once opened, so a new cursor is opened for
                   ' each step of the walk.
                   spaFilter.WhereClause = "NFin = '" & CStr(newIDNodeIni) & "' And CONECT = 'NO'"
-                  If oUpdateCursor IsNot Nothing Then Marshal.FinalReleaseComObject(oUpdateCursor)
+                  If oUpdateCursor IsNot Nothing AndAlso Marshal.IsComObject(oUpdateCursor) Then Marshal.FinalReleaseComObject(oUpdateCursor)
                   oUpdateCursor = g_oGlobalsArcGis.oArcFClass.Update(spaFilter, False)
                   oNewFeatureNodFromUpdate = oUpdateCursor.NextFeature()
                End While
 
-               If oUpdateCursor IsNot Nothing Then Marshal.FinalReleaseComObject(oUpdateCursor)
-               If oNodUpdateCursor IsNot Nothing Then Marshal.FinalReleaseComObject(oNodUpdateCursor)
+               If oUpdateCursor IsNot Nothing AndAlso Marshal.IsComObject(oUpdateCursor) Then Marshal.FinalReleaseComObject(oUpdateCursor)
+               If oNodUpdateCursor IsNot Nothing AndAlso Marshal.IsComObject(oNodUpdateCursor) Then Marshal.FinalReleaseComObject(oNodUpdateCursor)
             Else
                MsgBox(g_oRegional.GetRegionalText("spmsg129", "", "", "", ""), MsgBoxStyle.Exclamation, "SIGOPRAM")
             End If
          End If
       Next
       ' Releasing the cursor flushes any arcs still buffered.
-      Marshal.FinalReleaseComObject(oInsertCursor)
+      If Marshal.IsComObject(oInsertCursor) Then Marshal.FinalReleaseComObject(oInsertCursor)
 
    End Function
 
