@@ -12,14 +12,6 @@ Imports ESRI.ArcGIS.DataSourcesGDB
 
 
 Partial Public Class cSDO
-    Public Property oProjecte As cProjecte
-    Public Property oSDOFWS As Geodatabase.IFeatureWorkspace
-    Public Property lTramosTuberias As List(Of cSdo_TramosTuberia)
-    ''' <summary>
-    ''' SetPublica reads this list and matches entries by IDramal. If no entry matches, the element
-    ''' is not published.
-    ''' </summary>
-    Public Property lSDO_publica As List(Of cSDO_Publica)
 
 
     ''' <summary>

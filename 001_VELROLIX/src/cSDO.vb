@@ -40,6 +40,10 @@ Partial Public Class cSDO
     Public Property lTramosTuberias As List(Of cSdo_TramosTuberia)
     Public Property lErrors As New List(Of String)
     Public lEjesZM As List(Of cSDO_Ejes_ZM)
+    ''' <summary>
+    ''' SetPublica reads this list and matches entries by IDramal. If no entry matches, the element
+    ''' is not published.
+    ''' </summary>
     Public Property lSDO_publica As New List(Of cSDO_Publica)
     Public lDensidadPPIs As New List(Of cSDO_DensidadPPIs)
     Public lSelectedTAGs_Obra As New List(Of String)

@@ -489,41 +489,6 @@ Partial Public Class cSDO
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Keeps filtered stations whose IDFuncion is "VV", compared case-insensitively. Only station
-    ''' fields and idEstacion are copied. It always returns a list, possibly empty.
-    ''' </summary>
-    Private Function createList_SDO_Ventosas(lSdoEstaciones As List(Of cSdo_Estaciones)) As List(Of cSdo_Ventosas)
-        Dim lSdosVentosas As New List(Of cSdo_Ventosas)
-        Dim arjEstacion As cSdo_Ventosas = Nothing
-        For Each SdoEstacion As cSdo_Estaciones In lSdoEstaciones
-            If (lSelectedTAGs_Obra.Count > 0 AndAlso lSelectedTAGs_Obra.Contains(SdoEstacion.tag_obra)) Or lSelectedTAGs_Obra.Count = 0 Then
-                arjEstacion = New cSdo_Ventosas
-                If SdoEstacion.IDFuncion = "VV" Then
-                    arjEstacion.shape = SdoEstacion.shape
-                    arjEstacion.sguidestacio = SdoEstacion.sguidestacio
-                    arjEstacion.tag = SdoEstacion.tag
-                    arjEstacion.tag_obra = SdoEstacion.tag_obra
-                    arjEstacion.clave_obra = SdoEstacion.clave_obra
-                    arjEstacion.IDRamal = SdoEstacion.IDRamal
-                    arjEstacion.pk = SdoEstacion.pk
-                    arjEstacion.red = SdoEstacion.red
-                    arjEstacion.Ramal = SdoEstacion.Ramal
-                    arjEstacion.Ramal_explotacio = SdoEstacion.Ramal_explotacio
-                    arjEstacion.IDFuncion = SdoEstacion.IDFuncion
-                    arjEstacion.NEquips = SdoEstacion.NEquips
-                    arjEstacion.publicar = SdoEstacion.publicar
-                    arjEstacion.contratista = SdoEstacion.contratista
-                    arjEstacion.projecte = SdoEstacion.projecte
-                    arjEstacion.obra = SdoEstacion.obra
-
-                    arjEstacion.idEstacion = SdoEstacion.ID
-                    lSdosVentosas.Add(arjEstacion)
-                End If
-            End If
-        Next
-        Return lSdosVentosas
-    End Function
 
 #End Region
 

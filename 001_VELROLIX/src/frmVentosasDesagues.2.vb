@@ -5,8 +5,6 @@ Imports ESRI.ArcGIS.ArcMapUI
 Partial Public Class frmVentosasDesagues
     Inherits System.Windows.Forms.Form
 
-    Public Property m_oProjecte As cProjecte
-
     '---------HANDLERS-----------------------------------
     Private Sub frmVentosasDesagues_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' These handlers are on shared global events, so they must be removed in FormClosed with
