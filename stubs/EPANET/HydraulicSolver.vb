@@ -7,8 +7,8 @@
 Friend Class HydraulicSolver
 
     Private Const G As Double = 9.81
-    Private Const CBIG As Double = 100000000.0     ' resistance of a closed link, m per m3/s
-    Private Const GMIN As Double = 0.0000001       ' smallest head-loss gradient used, m per m3/s
+    Private Const CBIG As Double = 10000000000.0   ' resistance of a closed link, m per m3/s
+    Private Const GMIN As Double = 0.000001        ' smallest head-loss gradient used, m per m3/s
     Private Const HTOL As Double = 0.0005          ' head tolerance of the status checks, m
     Private Const QTOL As Double = 0.000001        ' flow tolerance of the status checks, m3/s
     Private Const NU_WATER As Double = 0.000001003 ' kinematic viscosity of water at 20 °C, m2/s
@@ -107,6 +107,7 @@ Friend Class HydraulicSolver
             If nodes(i).Kind <> ENNodeKind.Junction Then
                 Dim net As Double = 0
                 For Each k In links
+                    If k.Status = ENLinkStatus.Closed Then Continue For
                     If k.N1 = i + 1 Then net -= k.Flow
                     If k.N2 = i + 1 Then net += k.Flow
                 Next
