@@ -241,7 +241,8 @@ Friend Class HydraulicSolver
             sumQ += Math.Abs(q)
             k.Flow = q
         Next
-        relErr = If(sumQ > 0, sumDq / sumQ, sumDq)
+        ' Relative flow change; a network at rest (no flow anywhere) is measured against QTOL per link.
+        relErr = sumDq / Math.Max(sumQ, QTOL * Math.Max(1, links.Count))
         Return True
     End Function
 
