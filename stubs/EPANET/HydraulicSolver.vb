@@ -28,6 +28,8 @@ Friend Class HydraulicSolver
     ''' <summary>Initial statuses and flows (the toolkit's ENinitH).</summary>
     Sub Init()
         For Each k In m_Net.Links
+            k.UserClosed = k.InitClosed
+            k.Setting = k.InitSetting
             If k.UserClosed Then
                 k.Status = ENLinkStatus.Closed
             ElseIf k.Kind = ENLinkKind.PRV OrElse k.Kind = ENLinkKind.PSV Then

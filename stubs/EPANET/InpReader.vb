@@ -1,6 +1,6 @@
 ' Stand-in for the EPANET 2 toolkit: reads an EPANET input (.inp) file into an ENNetwork. Sections used:
 ' [JUNCTIONS] [RESERVOIRS] [TANKS] [PIPES] [PUMPS] [VALVES] [DEMANDS] [STATUS] [PATTERNS] [CURVES] [EMITTERS]
-' [OPTIONS] [TIMES]; the others (controls, rules, energy, quality, map sections, ...) are skipped. SI flow units only.
+' [RULES] [OPTIONS] [TIMES]; the others (controls, energy, quality, map sections, ...) are skipped. SI flow units only.
 Imports System.Globalization
 Imports System.IO
 
@@ -82,7 +82,14 @@ Friend Class InpReader
         For Each l In lines.Where(Function(w) w.Section = "EMITTERS")
             ReadEmitter(l)
         Next
+        For Each l In lines.Where(Function(w) w.Section = "RULES")
+            If Not m_Net.Rules.AddLine(l.Tokens) Then Fail(201, l, "syntax error")
+        Next
 
+        For Each k In m_Net.Links
+            k.InitClosed = k.UserClosed
+            k.InitSetting = k.Setting
+        Next
         If m_FirstError = 0 AndAlso m_Net.Nodes.Count - m_Net.JunctionCount = 0 Then Fail(224, Nothing, "no tanks or reservoirs")
         If m_FirstError = 0 AndAlso m_Net.Nodes.Count < 2 Then Fail(223, Nothing, "not enough nodes")
         If m_FirstError <> 0 Then Return 200

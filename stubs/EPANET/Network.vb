@@ -55,6 +55,8 @@ Friend Class ENLink
     Public Setting As Double       ' pumps: speed; PRV/PSV: pressure (m); TCV: loss coefficient
     Public Curve As Integer        ' pumps: head curve index
     Public UserClosed As Boolean   ' closed in [PIPES]/[STATUS]: no status check reopens it
+    Public InitClosed As Boolean   ' UserClosed and Setting as read from the file (ENinitH restores them)
+    Public InitSetting As Double
     ' State of the hydraulic solution.
     Public Status As ENLinkStatus
     Public Flow As Double          ' m3/s
@@ -70,6 +72,7 @@ Friend Class ENNetwork
     Public CurveIDs As New List(Of String)
     Public Curves As New List(Of List(Of Double()))  ' points {x (flow units), y (m)}
     Public JunctionCount As Integer
+    Public Rules As New RuleSet
 
     ' [OPTIONS]
     Public FlowFactor As Double = 0.001      ' file flow units -> m3/s (LPS)

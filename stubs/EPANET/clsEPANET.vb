@@ -3,7 +3,7 @@
 ' 100 and up = errors) and ByRef outputs. A plain managed solver (InpReader, HydraulicSolver) reads the .inp file
 ' and solves heads and flows per hydraulic time step. Node indexes run from 1: junctions first, then reservoirs
 ' and tanks; links in file order. Values are in the file's flow units (SI only), metres and metres of pressure.
-' Not modelled: controls and rules, tank level changes (tanks are fixed heads), water quality, energy,
+' Rules act at the hydraulic time steps. Not modelled: simple [CONTROLS], tank level changes (tanks are fixed heads), water quality, energy,
 ' the binary output file, US customary units, POWER pumps, FCV/PBV/GPV (open valves with their minor loss).
 Imports System.IO
 Imports System.Text
@@ -122,6 +122,8 @@ Public Class clsEPANET
         If Not s_HydInit Then Return 103
         tstep = 0
         If s_Time >= s_Net.Duration Then Return 0
+        ' Rule-based controls act on the solution just found and hold from the next period on.
+        If s_Net.Rules.Count > 0 Then s_Net.Rules.Apply(s_Net)
         Dim dt As Integer = Math.Min(Math.Max(1, s_Net.HydStep), s_Net.Duration - s_Time)
         Dim ps As Integer = Math.Max(1, s_Net.PatternStep)
         Dim toPattern As Integer = ps - ((s_Time + s_Net.PatternStart) Mod ps)
