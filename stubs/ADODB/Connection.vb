@@ -99,6 +99,15 @@ Namespace ADODB
         ''' <summary>Runs one Jet statement with its parameters bound in order.</summary>
         Friend Function Run(ByVal sSql As String, ByVal lParams As Parameters, ByRef nAffected As Integer) As Recordset
             CheckOpen()
+            Try
+                Return RunSql(sSql, lParams, nAffected)
+            Catch ex As SqliteException
+                ' Database errors reach the caller as the library's errors do.
+                Throw New COMException(ex.Message & " [" & sSql & "]", &H80004005)
+            End Try
+        End Function
+
+        Private Function RunSql(ByVal sSql As String, ByVal lParams As Parameters, ByRef nAffected As Integer) As Recordset
             Dim mInto = JetSql.MatchSelectInto(sSql)
             If mInto IsNot Nothing Then
                 nAffected = SelectInto(mInto)
