@@ -3,7 +3,22 @@ Namespace ESRI.ArcGIS.Geometry
 
     Public Class Envelope
         Inherits GeometryCore
-        Implements IEnvelope
+        Implements IEnvelope, IArea
+
+        Public ReadOnly Property Area As Double Implements IArea.Area
+            Get
+                If IsEmpty Then Return 0
+                Return Width * Height
+            End Get
+        End Property
+
+        Public ReadOnly Property Centroid As IPoint Implements IArea.Centroid
+            Get
+                Dim c = GeomOps.NewPoint((m_XMin + m_XMax) / 2, (m_YMin + m_YMax) / 2)
+                c.m_SR = m_SR
+                Return c
+            End Get
+        End Property
 
         Friend m_XMin As Double = Double.NaN
         Friend m_YMin As Double = Double.NaN
@@ -99,7 +114,6 @@ Namespace ESRI.ArcGIS.Geometry
         End Property
 
         Friend Overrides Function AllPoints() As List(Of Point)
-            ' Projection and transforms act on the corners; they are written back afterwards by the callers below.
             Return New List(Of Point)
         End Function
 

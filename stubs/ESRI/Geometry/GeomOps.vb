@@ -4,7 +4,8 @@ Namespace ESRI.ArcGIS.Geometry
 
     Friend Module GeomOps
 
-        Friend Const XYTolerance As Double = 0.0001
+        ''' <summary>The host's usual XY tolerance in map units (metres).</summary>
+        Friend Const XYTolerance As Double = 0.001
 
         Friend Function NewPoint(x As Double, y As Double, Optional z As Double = Double.NaN, Optional m As Double = Double.NaN) As Point
             Dim p As New Point

@@ -201,7 +201,15 @@ Namespace ESRI.ArcGIS.Geometry
         Friend Function Intersect(g As GeometryCore, other As IGeometry, resultDimension As esriGeometryDimension) As IGeometry
             Dim a = ToNts(CType(g, IGeometry)), b = ToNts(other)
             Dim r As NG.Geometry
-            If resultDimension = esriGeometryDimension.esriGeometry1Dimension AndAlso a.Dimension = NG.Dimension.Surface AndAlso b.Dimension = NG.Dimension.Surface Then
+            If a.Dimension = NG.Dimension.Point OrElse b.Dimension = NG.Dimension.Point Then
+                ' Points meet another geometry within the XY tolerance, as in the host.
+                Dim pts = If(a.Dimension = NG.Dimension.Point, a, b), rest = If(a.Dimension = NG.Dimension.Point, b, a)
+                Dim keep As New List(Of NG.Geometry)
+                For i = 0 To pts.NumGeometries - 1
+                    If pts.GetGeometryN(i).Distance(rest) <= GeomOps.XYTolerance Then keep.Add(pts.GetGeometryN(i))
+                Next
+                r = Factory.BuildGeometry(keep)
+            ElseIf resultDimension = esriGeometryDimension.esriGeometry1Dimension AndAlso a.Dimension = NG.Dimension.Surface AndAlso b.Dimension = NG.Dimension.Surface Then
                 r = a.Boundary.Intersection(b.Boundary)
             ElseIf resultDimension = esriGeometryDimension.esriGeometry0Dimension AndAlso a.Dimension = NG.Dimension.Curve AndAlso b.Dimension = NG.Dimension.Curve Then
                 r = a.Intersection(b)
@@ -239,7 +247,9 @@ Namespace ESRI.ArcGIS.Geometry
         End Function
 
         Friend Function Disjoint(g As GeometryCore, other As IGeometry) As Boolean
-            Return ToNts(CType(g, IGeometry)).Disjoint(ToNts(other))
+            Dim a = ToNts(CType(g, IGeometry)), b = ToNts(other)
+            If a.Dimension = NG.Dimension.Point OrElse b.Dimension = NG.Dimension.Point Then Return a.Distance(b) > GeomOps.XYTolerance
+            Return a.Disjoint(b)
         End Function
 
         Friend Function Contains(g As GeometryCore, other As IGeometry) As Boolean

@@ -284,7 +284,7 @@ Namespace ESRI.ArcGIS.Geometry
 
     Public Class Ring
         Inherits Path
-        Implements IRing
+        Implements IRing, IArea
 
         Public Overrides ReadOnly Property GeometryType As esriGeometryType
             Get
@@ -307,6 +307,34 @@ Namespace ESRI.ArcGIS.Geometry
         Friend ReadOnly Property IsClosed As Boolean
             Get
                 Return Verts.Count > 1 AndAlso GeomOps.SameXY(Verts(0), Verts(Verts.Count - 1))
+            End Get
+        End Property
+
+        Public ReadOnly Property Area As Double Implements IArea.Area
+            Get
+                Return SignedArea()
+            End Get
+        End Property
+
+        ''' <summary>Centre of gravity of the area the ring encloses.</summary>
+        Public ReadOnly Property Centroid As IPoint Implements IArea.Centroid
+            Get
+                Dim pts = DensifiedVertices(0.0001)
+                Dim a = 0.0, cx = 0.0, cy = 0.0
+                For i = 0 To pts.Count - 1
+                    Dim p = pts(i), q = pts((i + 1) Mod pts.Count)
+                    Dim f = p.m_X * q.m_Y - q.m_X * p.m_Y
+                    a += f : cx += (p.m_X + q.m_X) * f : cy += (p.m_Y + q.m_Y) * f
+                Next
+                Dim c As Point
+                If Math.Abs(a) < 1.0E-300 Then
+                    c = GeomOps.EmptyPoint(m_SR)
+                    If pts.Count > 0 Then c.m_X = pts(0).m_X : c.m_Y = pts(0).m_Y
+                Else
+                    c = GeomOps.NewPoint(cx / (3 * a), cy / (3 * a))
+                    c.m_SR = m_SR
+                End If
+                Return c
             End Get
         End Property
 
