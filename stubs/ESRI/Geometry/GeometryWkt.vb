@@ -276,10 +276,10 @@ Namespace ESRI.ArcGIS.Geometry
                 Next
             End Sub
 
-            Private Shared Function ArcThrough(a As Point, b As Point, c As Point) As ArcInfo
+            Private Shared Function ArcThrough(a As Point, b As Point, c As Point) As CurveArcData
                 If GeomOps.SameXY(a, c) Then
                     ' Full circle: b is the opposite point.
-                    Return New ArcInfo With {.Center = GeomOps.NewPoint((a.m_X + b.m_X) / 2, (a.m_Y + b.m_Y) / 2), .CCW = True}
+                    Return New CurveArcData With {.Center = GeomOps.NewPoint((a.m_X + b.m_X) / 2, (a.m_Y + b.m_Y) / 2), .CCW = True}
                 End If
                 Dim d = 2 * (a.m_X * (b.m_Y - c.m_Y) + b.m_X * (c.m_Y - a.m_Y) + c.m_X * (a.m_Y - b.m_Y))
                 If Math.Abs(d) < 1.0E-18 Then Return Nothing
@@ -287,7 +287,7 @@ Namespace ESRI.ArcGIS.Geometry
                 Dim ux = (a2 * (b.m_Y - c.m_Y) + b2 * (c.m_Y - a.m_Y) + c2 * (a.m_Y - b.m_Y)) / d
                 Dim uy = (a2 * (c.m_X - b.m_X) + b2 * (a.m_X - c.m_X) + c2 * (b.m_X - a.m_X)) / d
                 Dim cross = (b.m_X - a.m_X) * (c.m_Y - b.m_Y) - (b.m_Y - a.m_Y) * (c.m_X - b.m_X)
-                Return New ArcInfo With {.Center = GeomOps.NewPoint(ux, uy), .CCW = cross > 0}
+                Return New CurveArcData With {.Center = GeomOps.NewPoint(ux, uy), .CCW = cross > 0}
             End Function
 
             ''' <summary>One curve: a plain coordinate list, CIRCULARSTRING or COMPOUNDCURVE.</summary>

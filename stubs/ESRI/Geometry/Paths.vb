@@ -5,11 +5,11 @@ Imports System.ComponentModel
 Namespace ESRI.ArcGIS.Geometry
 
     ''' <summary>Circular-arc data of the segment that follows a vertex (Nothing there means a straight line).</summary>
-    Friend Class ArcInfo
+    Friend Class CurveArcData
         Friend Center As Point
         Friend CCW As Boolean
-        Friend Function Copy() As ArcInfo
-            Return New ArcInfo With {.Center = GeomOps.CopyPoint(Center, Nothing), .CCW = CCW}
+        Friend Function Copy() As CurveArcData
+            Return New CurveArcData With {.Center = GeomOps.CopyPoint(Center, Nothing), .CCW = CCW}
         End Function
     End Class
 
@@ -19,7 +19,7 @@ Namespace ESRI.ArcGIS.Geometry
 
         Friend Verts As New List(Of Point)
         ''' <summary>One entry per segment (Verts.Count - 1 entries).</summary>
-        Friend Arcs As New List(Of ArcInfo)
+        Friend Arcs As New List(Of CurveArcData)
 
         Public Overrides ReadOnly Property GeometryType As esriGeometryType
             Get
@@ -102,10 +102,10 @@ Namespace ESRI.ArcGIS.Geometry
         ''' <summary>Appends the segment (or puts it first when before is 0); a gap to the current end is bridged by a line.</summary>
         Public Sub AddSegment(inSegment As ISegment, Optional ByRef before As Object = Nothing, Optional ByRef after As Object = Nothing) Implements ISegmentCollection.AddSegment
             Dim s = CType(inSegment, SegmentCore)
-            Dim info As ArcInfo = Nothing
+            Dim info As CurveArcData = Nothing
             If TypeOf s Is CircularArc Then
                 Dim c = CType(s, CircularArc)
-                info = New ArcInfo With {.Center = GeomOps.CopyPoint(c.m_Center, Nothing), .CCW = c.m_CCW}
+                info = New CurveArcData With {.Center = GeomOps.CopyPoint(c.m_Center, Nothing), .CCW = c.m_CCW}
             End If
             If m_SR Is Nothing Then m_SR = s.m_SR
             Dim idx = GeomOps.IndexArg(before, after)
@@ -153,7 +153,7 @@ Namespace ESRI.ArcGIS.Geometry
             For i = 0 To n - 1
                 If i < index OrElse i >= index + count Then keep.Add(i)
             Next
-            Dim nv As New List(Of Point), na As New List(Of ArcInfo)
+            Dim nv As New List(Of Point), na As New List(Of CurveArcData)
             For j = 0 To keep.Count - 1
                 nv.Add(Verts(keep(j)))
                 If j > 0 Then na.Add(If(keep(j) = keep(j - 1) + 1, Arcs(keep(j - 1)), Nothing))

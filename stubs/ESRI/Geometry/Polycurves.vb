@@ -265,7 +265,7 @@ Namespace ESRI.ArcGIS.Geometry
                 Dim pts = p.DensifiedVertices(Math.Max(maxAllowableOffset / 2, 0.000001))
                 Dim kept = GeomOps.DouglasPeucker(pts, maxAllowableOffset)
                 p.Verts = kept
-                p.Arcs = New List(Of ArcInfo)
+                p.Arcs = New List(Of CurveArcData)
                 For i = 1 To kept.Count - 1
                     p.Arcs.Add(Nothing)
                 Next
