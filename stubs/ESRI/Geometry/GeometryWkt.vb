@@ -162,6 +162,25 @@ Namespace ESRI.ArcGIS.Geometry
             Return CType(g, IGeometry)
         End Function
 
+        ''' <summary>The NetTopologySuite geometry of a WKT text of this writer (arcs as chords), for spatial tests
+        ''' on stored shapes; Nothing for blank text.</summary>
+        Public Function ToNtsGeometry(wkt As String) As NetTopologySuite.Geometries.Geometry
+            Dim g = FromWkt(wkt)
+            If g Is Nothing Then Return Nothing
+            Return NtsBridge.ToNts(g)
+        End Function
+
+        ''' <summary>The geometry type a WKT text of this writer stands for (curves included).</summary>
+        Public Function ShapeType(wkt As String) As esriGeometryType
+            If String.IsNullOrWhiteSpace(wkt) Then Return esriGeometryType.esriGeometryNull
+            Dim t = wkt.TrimStart().ToUpperInvariant()
+            If t.StartsWith("MULTIPOINT") Then Return esriGeometryType.esriGeometryMultipoint
+            If t.StartsWith("POINT") Then Return esriGeometryType.esriGeometryPoint
+            If t.StartsWith("POLYGON") OrElse t.StartsWith("MULTIPOLYGON") OrElse t.StartsWith("CURVEPOLYGON") OrElse t.StartsWith("MULTISURFACE") Then Return esriGeometryType.esriGeometryPolygon
+            If t.StartsWith("GEOMETRYCOLLECTION") Then Return esriGeometryType.esriGeometryBag
+            Return esriGeometryType.esriGeometryPolyline
+        End Function
+
         Private Class Reader
             Private ReadOnly m_Tokens As New List(Of String)
             Private m_Pos As Integer
