@@ -277,10 +277,12 @@ Namespace ESRI.ArcGIS.Geometry
                 Return l
             End Function
 
+            ''' <summary>Appends a run of straight segments; its first point is dropped when it repeats the path's end
+            ''' (the joint between two pieces of a compound curve).</summary>
             Private Shared Sub AppendLine(p As Path, pts As List(Of Point))
-                For Each q In pts
-                    If p.Verts.Count > 0 AndAlso GeomOps.SameXY(p.Verts(p.Verts.Count - 1), q) Then Continue For
-                    p.InsertVertex(-1, q)
+                For i = 0 To pts.Count - 1
+                    If i = 0 AndAlso p.Verts.Count > 0 AndAlso GeomOps.SameXY(p.Verts(p.Verts.Count - 1), pts(0)) Then Continue For
+                    p.InsertVertex(-1, pts(i))
                 Next
             End Sub
 

@@ -193,7 +193,8 @@ Namespace ESRI.ArcGIS.Geometry
         ' ---- operators ----
 
         Friend Function Buffer(g As GeometryCore, distance As Double) As IGeometry
-            Return FromNts(ToNts(CType(g, IGeometry)).Buffer(distance), esriGeometryDimension.esriGeometry2Dimension, g)
+            ' Round ends and corners with 32 chords per quarter circle.
+            Return FromNts(ToNts(CType(g, IGeometry)).Buffer(distance, 32), esriGeometryDimension.esriGeometry2Dimension, g)
         End Function
 
         ''' <summary>The intersection's parts of the requested dimension; a 1-dimensional intersection of two areas is
