@@ -298,7 +298,8 @@ Namespace ESRI.ArcGIS.Geometry
             splitPoints.Next(sp, pIdx, vIdx)
             While sp IsNot Nothing
                 Dim hit = NearestOnCurve(pc, sp.X, sp.Y, esriSegmentExtension.esriNoExtension)
-                If hit.P IsNot Nothing AndAlso Not Double.IsNaN(hit.Distance) AndAlso (cutoffDistance < 0 OrElse hit.Distance <= cutoffDistance) Then
+                If hit.P IsNot Nothing AndAlso Not Double.IsNaN(hit.Distance) AndAlso (cutoffDistance < 0 OrElse hit.Distance <= cutoffDistance) AndAlso
+                   pc.Parts(hit.Part).Arcs.Count > 0 Then
                     Dim part = pc.Parts(hit.Part)
                     Dim v As Point = If(projectOnto, hit.P, CopyPoint(sp, Nothing))
                     If projectOnto = False Then
