@@ -1,0 +1,21 @@
+' Stand-in for the host library: namespaces that the add-in imports but from which it uses no type.
+Namespace ESRI.ArcGIS.SystemUI
+End Namespace
+Namespace ESRI.ArcGIS.Geoprocessor
+End Namespace
+Namespace ESRI.ArcGIS.ArcCatalog
+End Namespace
+Namespace ESRI.ArcGIS.ArcMap
+End Namespace
+Namespace ESRI.ArcGIS.Catalog.DatabaseExplorer
+End Namespace
+Namespace ESRI.ArcGIS.Catalog.DDL
+End Namespace
+Namespace ESRI.ArcGIS.GeoDatabaseExtensions
+End Namespace
+Namespace ESRI.ArcGIS.GeoDatabaseDistributed
+End Namespace
+Namespace ESRI.ArcGIS.GeoprocessingUI
+End Namespace
+Namespace ESRI.ArcGIS.esriEditEventSystem
+End Namespace
