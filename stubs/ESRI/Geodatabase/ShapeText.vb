@@ -1,8 +1,7 @@
 ' Stand-in for the host's geometry storage in a geodatabase: the SHAPE column holds the geometry as WKT text with
 ' Z and M ("POINT ZM (x y z m)", "MULTILINESTRING ZM ((...))", ...), written and read by the geometry stand-in's WKT
-' writer and reader. Spatial filters test the stored WKT against the filter geometry with NetTopologySuite.
+' writer and reader (GeometryWkt). Spatial filters test each stored shape against the filter geometry.
 Imports ESRI.ArcGIS.Geometry
-Imports NetTopologySuite.IO
 
 Namespace ESRI.ArcGIS.Geodatabase
 
@@ -18,24 +17,15 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return GeometryWkt.FromWkt(wkt)
         End Function
 
-        Private Shared Function Nts(wkt As String) As NetTopologySuite.Geometries.Geometry
-            Return New WKTReader().Read(wkt)
-        End Function
-
-        ''' <summary>A test of a stored SHAPE value (WKT text) against a filter geometry.</summary>
+        ''' <summary>A test of a stored SHAPE value (WKT text) against a filter geometry: intersects is "not disjoint",
+        ''' as the geometry stand-in's relational operator tells.</summary>
         Friend Shared Function RelationTest(filterGeometry As IGeometry, rel As esriSpatialRelEnum) As Func(Of Object, Boolean)
-            Dim fg As NetTopologySuite.Geometries.Geometry = Nts(ToWkt(filterGeometry))
-            Dim env As NetTopologySuite.Geometries.Envelope = fg.EnvelopeInternal
+            Dim op As IRelationalOperator = CType(filterGeometry, IRelationalOperator)
             Return Function(raw As Object) As Boolean
                        If raw Is Nothing OrElse TypeOf raw Is DBNull Then Return False
-                       Dim g As NetTopologySuite.Geometries.Geometry
-                       Try
-                           g = Nts(CStr(raw))
-                       Catch ex As ParseException
-                           Return False
-                       End Try
-                       If Not env.Intersects(g.EnvelopeInternal) Then Return False
-                       Return fg.Intersects(g)
+                       Dim g As IGeometry = FromWkt(CStr(raw))
+                       If g Is Nothing OrElse g.IsEmpty Then Return False
+                       Return Not op.Disjoint(g)
                    End Function
         End Function
 
@@ -44,8 +34,9 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim t As String = wkt.TrimStart().ToUpperInvariant()
             If t.StartsWith("MULTIPOINT") Then Return esriGeometryType.esriGeometryMultipoint
             If t.StartsWith("POINT") Then Return esriGeometryType.esriGeometryPoint
-            If t.StartsWith("MULTILINESTRING") OrElse t.StartsWith("LINESTRING") Then Return esriGeometryType.esriGeometryPolyline
-            If t.StartsWith("MULTIPOLYGON") OrElse t.StartsWith("POLYGON") Then Return esriGeometryType.esriGeometryPolygon
+            If t.StartsWith("MULTILINESTRING") OrElse t.StartsWith("LINESTRING") OrElse t.StartsWith("MULTICURVE") OrElse
+               t.StartsWith("COMPOUNDCURVE") OrElse t.StartsWith("CIRCULARSTRING") Then Return esriGeometryType.esriGeometryPolyline
+            If t.StartsWith("MULTIPOLYGON") OrElse t.StartsWith("POLYGON") OrElse t.StartsWith("CURVEPOLYGON") Then Return esriGeometryType.esriGeometryPolygon
             Return esriGeometryType.esriGeometryNull
         End Function
     End Class

@@ -147,6 +147,20 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return rows
         End Function
 
+        ''' <summary>A column read as stored: wrapped so that the driver does not convert it by its declared type
+        ''' (a SHAPE column declared POINT would otherwise come back as a number).</summary>
+        Friend Shared Function RawColumn(name As String) As String
+            Return "coalesce(" & JetSql.QuoteIdent(name) & ", NULL)"
+        End Function
+
+        Friend Shared Function RawColumns(flds As IFields) As String
+            Dim cols As New List(Of String)
+            For i As Integer = 0 To flds.FieldCount - 1
+                cols.Add(RawColumn(flds.Field(i).Name))
+            Next
+            Return If(cols.Count = 0, "*", String.Join(", ", cols))
+        End Function
+
         Private Shared Function RawValue(r As SqliteDataReader, i As Integer) As Object
             If r.IsDBNull(i) Then Return DBNull.Value
             Try

@@ -141,7 +141,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         ''' <summary>The rows that a filter selects (all rows for Nothing), in OBJECTID order.</summary>
         Friend Function Select_(filter As IQueryFilter, Optional oids As ICollection(Of Integer) = Nothing) As List(Of GdbRow)
             Dim flds As Fields = FieldList
-            Dim sql As String = "SELECT * FROM " & QName
+            Dim sql As String = "SELECT " & GdbStore.RawColumns(flds) & " FROM " & QName
             Dim conds As New List(Of String)
             If filter IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(filter.WhereClause) Then
                 conds.Add("(" & JetSql.TranslateExpression(filter.WhereClause) & ")")
@@ -167,7 +167,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Friend Function RowByOid(oid As Integer) As GdbRow
             Dim flds As Fields = FieldList
-            Dim found As List(Of Object()) = Store.Query("SELECT * FROM " & QName & " WHERE OBJECTID = @p0", oid)
+            Dim found As List(Of Object()) = Store.Query("SELECT " & GdbStore.RawColumns(flds) & " FROM " & QName & " WHERE OBJECTID = @p0", oid)
             If found.Count = 0 Then
                 Throw New Runtime.InteropServices.COMException("A requested row object could not be located.", &H80040952)
             End If
@@ -324,7 +324,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                     Case "POLYLINE", "LINESTRING", "MULTILINESTRING" : Return esriGeometryType.esriGeometryPolyline
                     Case "POLYGON", "MULTIPOLYGON" : Return esriGeometryType.esriGeometryPolygon
                 End Select
-                Dim first As Object = Store.Scalar("SELECT " & JetSql.QuoteIdent(FieldList.Field(si).Name) & " FROM " & QName &
+                Dim first As Object = Store.Scalar("SELECT " & GdbStore.RawColumn(FieldList.Field(si).Name) & " FROM " & QName &
                                                    " WHERE " & JetSql.QuoteIdent(FieldList.Field(si).Name) & " IS NOT NULL LIMIT 1")
                 If first Is Nothing OrElse TypeOf first Is DBNull Then Return esriGeometryType.esriGeometryNull
                 Return ShapeText.WktType(CStr(first))

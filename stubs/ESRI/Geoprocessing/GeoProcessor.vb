@@ -112,10 +112,13 @@ Namespace ESRI.ArcGIS.Geoprocessing
 
             ' The rows, with new OBJECTIDs numbered from 1 in the source's order.
             Dim cols As New List(Of String)
+            Dim raws As New List(Of String)
             For i As Integer = 0 To src.FieldList.FieldCount - 1
-                If src.FieldList.Field(i).Type <> esriFieldType.esriFieldTypeOID Then cols.Add(JetSql.QuoteIdent(src.FieldList.Field(i).Name))
+                If src.FieldList.Field(i).Type = esriFieldType.esriFieldTypeOID Then Continue For
+                cols.Add(JetSql.QuoteIdent(src.FieldList.Field(i).Name))
+                raws.Add(GdbStore.RawColumn(src.FieldList.Field(i).Name))
             Next
-            Dim sel As String = "SELECT " & If(cols.Count = 0, "1", String.Join(", ", cols)) & " FROM " & JetSql.QuoteIdent(src.TableName)
+            Dim sel As String = "SELECT " & If(cols.Count = 0, "1", String.Join(", ", raws)) & " FROM " & JetSql.QuoteIdent(src.TableName)
             If Not String.IsNullOrWhiteSpace(where) Then sel &= " WHERE " & JetSql.TranslateExpression(where)
             If src.HasOID Then sel &= " ORDER BY OBJECTID"
             Dim ins As String = "INSERT INTO " & JetSql.QuoteIdent(outName) & " (" & String.Join(", ", cols) & ") VALUES (" &
