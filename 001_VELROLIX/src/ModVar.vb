@@ -31,9 +31,6 @@ Module ModVar
     Public g_AppWindow As System.Windows.Forms.IWin32Window
 
     ' ---- Proyecto ----
-    ''' <summary>Projects already built, by network, so commands can reuse them.</summary>
-    Public gm_dicProjectes As New Dictionary(Of String, cProjecte)
-    Public g_oProjecte As cProjecte
     Public g_Tipo_proj As TipoProj
 
     ' ---- Rutas y conexión (copias de g_oGlobals para el código antiguo) ----
@@ -77,27 +74,6 @@ Module ModVar
     Public g_ENResultsDic4 As Dictionary(Of String, Object)
     Public g_ENResultsDic5 As Dictionary(Of String, Object)
     Public g_ENResultsDic6 As Dictionary(Of String, Object)
-
-    ' ---- Formularios (una sola instancia de cada uno) ----
-    Public theAjustaPminForm As frmAjustaPMin
-    Public theAjustaTrazadoForm As frmAjustaTrazado
-    Public theBuscarPKForm As frmBuscarPK
-    Public theChartCalibracionForm As frmChartCalibracion
-    Public theHidrantesForm As frmHidrantes
-    Public theParqueSolarForm As frmParqueSolar
-    Public thePerfilesTransForm As frmPerfilesTrans
-    Public theRICombinaTurnosForm As frmRI_CombinaTurnos
-    Public theSDOPublicarForm As frmSDOPublicar
-    Public theSeccionesTipoForm As frm_SeccionesTipo
-    Public theSetPMinForm As frmSetPmin
-    Public theSetRadioCurvaturaForm As frmSetRadioCurvatura
-    Public theTab_DesaguesForm As FrmTab_Desagues
-    Public theTab_GoterosForm As frmTab_Goteros
-    Public theTab_RamalsForm As frmTab_Ramals
-    Public theTab_VentosasForm As frmTab_Ventosas
-    Public theTuberiasForm As frmTuberias
-    Public theTuberiasInfoForm As frmTuberiasInfo
-    Public theVentosasDesaguesForm As frmVentosasDesagues
 
     ''' <summary>
     ''' Opens the geodatabase at sGeoPath into g_workspace (legacy code runs its SQL there).
