@@ -109,7 +109,6 @@ Partial Public Class cGlobalsArcMap
         oIRUFClass = OpenProjectFClass("IRU")
         If oArcFClass Is Nothing Or oNodFClass Is Nothing Then Return False
 
-        oSRVector = CType(oArcFClass, IGeoDataset).SpatialReference
         OpenMDT()
 
         ' Copias para el código antiguo.
@@ -147,10 +146,9 @@ Partial Public Class cGlobalsArcMap
         If Not oMDT Is Nothing AndAlso oMDT.RasterDataset.CompleteName = oGlobals.sMDTPath Then Exit Sub
         Try
             Dim oRWSF As IWorkspaceFactory = New RasterWorkspaceFactoryClass
-            Dim oRWS As IRasterWorkspace = oRWSF.OpenFromFile(Path.GetDirectoryName(oGlobals.sMDTPath), 0)
-            Dim oRDS As IRasterDataset = oRWS.OpenRasterDataset(Path.GetFileName(oGlobals.sMDTPath))
+            Dim oRWS As IRasterWorkspace = oRWSF.OpenFromFile(IO.Path.GetDirectoryName(oGlobals.sMDTPath), 0)
+            Dim oRDS As IRasterDataset = oRWS.OpenRasterDataset(IO.Path.GetFileName(oGlobals.sMDTPath))
             oMDT = oRDS.CreateDefaultRaster
-            oSRRaster = CType(oRDS, IGeoDataset).SpatialReference
         Catch ex As Exception
             Trace.WriteLine(oGlobals.sMDTPath & ": " & ex.Message, "OpenMDT")
             oMDT = Nothing

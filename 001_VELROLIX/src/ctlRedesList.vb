@@ -5,9 +5,9 @@ Imports ESRI.ArcGIS.Geodatabase
 ''' <summary>
 ''' Network selector of the toolbar (theRedesListCtrl). cbxSimuls lists the networks of the open
 ''' project (Meta.nomRed); the commands read the selected one. Changing the selection tells the
-''' open forms through cGlobalEvents.CambiaRedEvent.
+''' open forms through cGlobalEvents.CambiaRedEvent (ctlRedesList.Events.vb).
 ''' </summary>
-Public Class ctlRedesList
+Partial Public Class ctlRedesList
     Inherits System.Windows.Forms.UserControl
 
     Friend WithEvents cbxSimuls As System.Windows.Forms.ComboBox
@@ -67,10 +67,5 @@ Public Class ctlRedesList
         lRedes.Sort(StringComparer.OrdinalIgnoreCase)
         Return lRedes
     End Function
-
-    Private Sub cbxSimuls_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbxSimuls.SelectedIndexChanged
-        If cbxSimuls.SelectedIndex < 0 Then Exit Sub
-        cGlobalEvents.CambiaRedEvent(Me, cbxSimuls.Text, "CambiaRed")
-    End Sub
 
 End Class
