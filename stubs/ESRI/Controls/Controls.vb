@@ -76,6 +76,8 @@ Namespace ESRI.ArcGIS.Controls
         Property Enabled As Boolean
         ''' <summary>In pixels of the map window.</summary>
         Property Tolerance As Double
+        ''' <summary>What to snap to: vertices, ends of parts and/or edges (flags).</summary>
+        Property SnappingType As esriSnappingType
         ReadOnly Property PointSnapper As IPointSnapper
     End Interface
 
@@ -132,6 +134,7 @@ Namespace ESRI.ArcGIS.Controls
 
         Public Property Enabled As Boolean = True Implements ISnappingEnvironment.Enabled
         Public Property Tolerance As Double = 10 Implements ISnappingEnvironment.Tolerance
+        Public Property SnappingType As esriSnappingType = esriSnappingType.esriSnappingTypeVertex Or esriSnappingType.esriSnappingTypeEdge Implements ISnappingEnvironment.SnappingType
 
         Public ReadOnly Property PointSnapper As IPointSnapper Implements ISnappingEnvironment.PointSnapper
             Get
@@ -155,6 +158,9 @@ Namespace ESRI.ArcGIS.Controls
             If point Is Nothing OrElse Not Enabled Then Return Nothing
             Dim tol As Double = Tolerance * m_map.AppDisplay.Transformation.UnitsPerPixel
             Dim px As Double = point.X, py As Double = point.Y
+            Dim vertices As Boolean = (SnappingType And esriSnappingType.esriSnappingTypeVertex) <> 0
+            Dim ends As Boolean = (SnappingType And esriSnappingType.esriSnappingTypeEndpoint) <> 0
+            Dim edges As Boolean = (SnappingType And esriSnappingType.esriSnappingTypeEdge) <> 0
 
             Dim bestVertex As Double = Double.MaxValue, vx, vy As Double, vLayer As String = Nothing
             Dim bestEdge As Double = Double.MaxValue, ex, ey As Double, eLayer As String = Nothing
@@ -167,10 +173,11 @@ Namespace ESRI.ArcGIS.Controls
                     For Each part As List(Of Double()) In GeometryParts.Of(f.Shape)
                         For i As Integer = 0 To part.Count - 1
                             Dim d As Double = Dist(px, py, part(i)(0), part(i)(1))
-                            If d <= tol AndAlso d < bestVertex Then
+                            Dim isEnd As Boolean = (i = 0 OrElse i = part.Count - 1)
+                            If (vertices OrElse (ends AndAlso isEnd)) AndAlso d <= tol AndAlso d < bestVertex Then
                                 bestVertex = d : vx = part(i)(0) : vy = part(i)(1) : vLayer = fl.Name
                             End If
-                            If i > 0 Then
+                            If edges AndAlso i > 0 Then
                                 Dim qx, qy As Double
                                 NearestOnSegment(px, py, part(i - 1)(0), part(i - 1)(1), part(i)(0), part(i)(1), qx, qy)
                                 d = Dist(px, py, qx, qy)

@@ -27,6 +27,8 @@ Namespace ESRI.ArcGIS.Framework
         ReadOnly Property StatusBar As IStatusBar
         ReadOnly Property Caption As String
         ReadOnly Property Display As IAppDisplay
+        ''' <summary>The active tool (a tool object of an add-in) or Nothing; set Nothing to deactivate the tool.</summary>
+        Property CurrentTool As Object
         Function FindExtensionByName(ByVal extensionName As String) As IExtension
     End Interface
 
@@ -209,6 +211,23 @@ Namespace ESRI.ArcGIS.ArcMapUI
             Get
                 Return m_document.Map.AppDisplay
             End Get
+        End Property
+
+        Private m_currentTool As Object
+
+        ''' <summary>Raised when CurrentTool changes, with the tool that was active before.</summary>
+        Public Event CurrentToolChanged(ByVal previousTool As Object)
+
+        Public Property CurrentTool As Object Implements ESRI.ArcGIS.Framework.IApplication.CurrentTool
+            Get
+                Return m_currentTool
+            End Get
+            Set(value As Object)
+                If value Is m_currentTool Then Exit Property
+                Dim previous As Object = m_currentTool
+                m_currentTool = value
+                RaiseEvent CurrentToolChanged(previous)
+            End Set
         End Property
 
         ''' <summary>Adds an extension that the host created and started.</summary>
