@@ -25,6 +25,7 @@ Friend Class HostWindow
     ''' <summary>Every button and menu entry of a command, with its command, for the Enabled/Checked poll.</summary>
     Private ReadOnly m_items As New List(Of KeyValuePair(Of ToolStripItem, BaseCommand))
     Private m_layersShown As New List(Of ILayer)
+    Private ReadOnly m_split As SplitContainer
 
     Public ReadOnly MapPanel As MapPanel
 
@@ -37,7 +38,8 @@ Friend Class HostWindow
         KeyPreview = False
 
         MapPanel = New MapPanel(app) With {.Dock = DockStyle.Fill}
-        Dim split As New SplitContainer() With {.Dock = DockStyle.Fill, .SplitterDistance = 200, .FixedPanel = FixedPanel.Panel1}
+        m_split = New SplitContainer() With {.Dock = DockStyle.Fill, .SplitterDistance = 200, .FixedPanel = FixedPanel.Panel1}
+        Dim split As SplitContainer = m_split
         m_layerList.Dock = DockStyle.Fill
         m_layerList.CheckOnClick = True
         split.Panel1.Controls.Add(m_layerList)
@@ -91,14 +93,14 @@ Friend Class HostWindow
         Next
         For Each t As ESRI.ArcGIS.Geodatabase.ITable In map.StandaloneTables
             Dim ds As ESRI.ArcGIS.Geodatabase.IDataset = TryCast(t, ESRI.ArcGIS.Geodatabase.IDataset)
-            m_layerList.Items.Add("[table] " & If(ds Is Nothing, "?", ds.Name), False)
             m_layersShown.Add(Nothing)
+            m_layerList.Items.Add("[table] " & If(ds Is Nothing, "?", ds.Name))
         Next
     End Sub
 
     Private Sub AddLayerEntry(ByVal layer As ILayer, ByVal indent As String)
-        m_layerList.Items.Add(indent & layer.Name, layer.Visible)
         m_layersShown.Add(layer)
+        m_layerList.SetItemChecked(m_layerList.Items.Add(indent & layer.Name), layer.Visible)
         Dim composite As ICompositeLayer = TryCast(layer, ICompositeLayer)
         If composite Is Nothing Then Exit Sub
         For i As Integer = 0 To composite.Count - 1
@@ -145,7 +147,7 @@ Friend Class HostWindow
         Next
         ' Toolbars stack under the menu bar, the first one on top.
         For Each bar As BaseToolbar In Enumerable.Reverse(toolbars)
-            Dim strip As New ToolStrip() With {.Dock = DockStyle.Top, .GripStyle = ToolStripGripStyle.Hidden}
+            Dim strip As New ToolStrip() With {.Dock = DockStyle.Top, .GripStyle = ToolStripGripStyle.Hidden, .LayoutStyle = ToolStripLayoutStyle.Flow}
             strip.Items.Add(New ToolStripLabel(SafeText(Function() bar.Caption, bar.GetType().Name) & ":") With {.ForeColor = Color.DimGray})
             For i As Integer = 0 To bar.ItemCount - 1
                 Dim item As CommandBarItem = bar.Item(i)
@@ -155,7 +157,10 @@ Friend Class HostWindow
             Controls.Add(strip)
             strip.BringToFront()
         Next
+        ' Docking goes from the back of the z-order to the front: menu bar and status bar first, the map last.
+        m_status.SendToBack()
         m_menuBar.SendToBack()
+        m_split.BringToFront()
 
         For Each menu As BaseMenu In addIn.Menus(onToolbars)
             Dim entry As New ToolStripMenuItem(SafeText(Function() menu.Caption, menu.GetType().Name))
