@@ -181,6 +181,7 @@ Namespace ESRI.ArcGIS.CatalogUI
                                                    End Using
                                                End Sub
                 AddHandler names.SelectedIndexChanged, Sub() If names.SelectedItem IsNot Nothing Then nameBox.Text = CStr(names.SelectedItem)
+                AddHandler names.DoubleClick, Sub() If names.SelectedItem IsNot Nothing Then f.DialogResult = DialogResult.OK
                 fill()
 
                 Dim owner As IWin32Window = If(parentWindow = 0, Nothing, Control.FromHandle(New IntPtr(parentWindow)))
