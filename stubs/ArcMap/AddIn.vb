@@ -109,11 +109,11 @@ Friend Class AddIn
 
     ''' <summary>
     ''' Creates and starts the add-in's extensions: the class named by selector (a ProgId or class name) when given,
-    ''' else every public class implementing IExtension and every class registered as an extension.
+    ''' else every public class implementing IExtension (StartRegisteredExtensions starts those registered as
+    ''' extensions, after registration).
     ''' Each gets Startup(application) and is added to the application's extensions.
     ''' </summary>
     Public Function StartExtensions(ByVal selector As String) As List(Of IExtension)
-        Dim started As New List(Of IExtension)
         Dim candidates As New List(Of String)
         If Not String.IsNullOrEmpty(selector) Then
             candidates.Add(selector)
@@ -122,10 +122,21 @@ Friend Class AddIn
                 If t.IsClass AndAlso t.IsPublic AndAlso Not t.IsAbstract AndAlso GetType(IExtension).IsAssignableFrom(t) _
                    AndAlso t.GetConstructor(Type.EmptyTypes) IsNot Nothing Then candidates.Add(ProgIdOf(t))
             Next
-            For Each t As Type In Registered(MxExtension.Category)
-                If Not candidates.Contains(ProgIdOf(t)) Then candidates.Add(ProgIdOf(t))
-            Next
         End If
+        Return Start(candidates)
+    End Function
+
+    ''' <summary>Starts the classes registered as extensions (MxExtension) that are not started yet.</summary>
+    Public Function StartRegisteredExtensions() As List(Of IExtension)
+        Dim candidates As New List(Of String)
+        For Each t As Type In Registered(MxExtension.Category)
+            If Not m_app.Extensions.Any(Function(e) e.GetType() Is t) Then candidates.Add(ProgIdOf(t))
+        Next
+        Return Start(candidates)
+    End Function
+
+    Private Function Start(ByVal candidates As List(Of String)) As List(Of IExtension)
+        Dim started As New List(Of IExtension)
         For Each progId As String In candidates
             Dim ext As IExtension = TryCast(Create(progId), IExtension)
             If ext Is Nothing Then

@@ -59,8 +59,10 @@ Module Program
             Console.Error.WriteLine("ArcMap: cannot load the add-in " & addInName & ": " & ex.Message)
         End Try
         If addIn IsNot Nothing Then
-            addIn.RegisterAll()
+            ' The extension starts first, so that registration and every OnCreate find the add-in's globals filled.
             Dim started = addIn.StartExtensions(extension)
+            addIn.RegisterAll()
+            If String.IsNullOrEmpty(extension) Then started.AddRange(addIn.StartRegisteredExtensions())
             Console.Error.WriteLine("ArcMap: started extensions: " & If(started.Count = 0, "(none)", String.Join(", ", started.ConvertAll(Function(e) e.GetType().FullName))))
             window.LoadAddIn(addIn)
         End If
