@@ -162,6 +162,25 @@ Namespace ESRI.ArcGIS.Geometry
             Return CType(g, IGeometry)
         End Function
 
+        ''' <summary>The NetTopologySuite geometry of a WKT text of this writer (arcs as chords), for spatial tests
+        ''' on stored shapes; Nothing for blank text.</summary>
+        Public Function ToNtsGeometry(wkt As String) As NetTopologySuite.Geometries.Geometry
+            Dim g = FromWkt(wkt)
+            If g Is Nothing Then Return Nothing
+            Return NtsBridge.ToNts(g)
+        End Function
+
+        ''' <summary>The geometry type a WKT text of this writer stands for (curves included).</summary>
+        Public Function ShapeType(wkt As String) As esriGeometryType
+            If String.IsNullOrWhiteSpace(wkt) Then Return esriGeometryType.esriGeometryNull
+            Dim t = wkt.TrimStart().ToUpperInvariant()
+            If t.StartsWith("MULTIPOINT") Then Return esriGeometryType.esriGeometryMultipoint
+            If t.StartsWith("POINT") Then Return esriGeometryType.esriGeometryPoint
+            If t.StartsWith("POLYGON") OrElse t.StartsWith("MULTIPOLYGON") OrElse t.StartsWith("CURVEPOLYGON") OrElse t.StartsWith("MULTISURFACE") Then Return esriGeometryType.esriGeometryPolygon
+            If t.StartsWith("GEOMETRYCOLLECTION") Then Return esriGeometryType.esriGeometryBag
+            Return esriGeometryType.esriGeometryPolyline
+        End Function
+
         Private Class Reader
             Private ReadOnly m_Tokens As New List(Of String)
             Private m_Pos As Integer
@@ -258,10 +277,12 @@ Namespace ESRI.ArcGIS.Geometry
                 Return l
             End Function
 
+            ''' <summary>Appends a run of straight segments; its first point is dropped when it repeats the path's end
+            ''' (the joint between two pieces of a compound curve).</summary>
             Private Shared Sub AppendLine(p As Path, pts As List(Of Point))
-                For Each q In pts
-                    If p.Verts.Count > 0 AndAlso GeomOps.SameXY(p.Verts(p.Verts.Count - 1), q) Then Continue For
-                    p.InsertVertex(-1, q)
+                For i = 0 To pts.Count - 1
+                    If i = 0 AndAlso p.Verts.Count > 0 AndAlso GeomOps.SameXY(p.Verts(p.Verts.Count - 1), pts(0)) Then Continue For
+                    p.InsertVertex(-1, pts(i))
                 Next
             End Sub
 
@@ -276,10 +297,10 @@ Namespace ESRI.ArcGIS.Geometry
                 Next
             End Sub
 
-            Private Shared Function ArcThrough(a As Point, b As Point, c As Point) As ArcInfo
+            Private Shared Function ArcThrough(a As Point, b As Point, c As Point) As CurveArcData
                 If GeomOps.SameXY(a, c) Then
                     ' Full circle: b is the opposite point.
-                    Return New ArcInfo With {.Center = GeomOps.NewPoint((a.m_X + b.m_X) / 2, (a.m_Y + b.m_Y) / 2), .CCW = True}
+                    Return New CurveArcData With {.Center = GeomOps.NewPoint((a.m_X + b.m_X) / 2, (a.m_Y + b.m_Y) / 2), .CCW = True}
                 End If
                 Dim d = 2 * (a.m_X * (b.m_Y - c.m_Y) + b.m_X * (c.m_Y - a.m_Y) + c.m_X * (a.m_Y - b.m_Y))
                 If Math.Abs(d) < 1.0E-18 Then Return Nothing
@@ -287,7 +308,7 @@ Namespace ESRI.ArcGIS.Geometry
                 Dim ux = (a2 * (b.m_Y - c.m_Y) + b2 * (c.m_Y - a.m_Y) + c2 * (a.m_Y - b.m_Y)) / d
                 Dim uy = (a2 * (c.m_X - b.m_X) + b2 * (a.m_X - c.m_X) + c2 * (b.m_X - a.m_X)) / d
                 Dim cross = (b.m_X - a.m_X) * (c.m_Y - b.m_Y) - (b.m_Y - a.m_Y) * (c.m_X - b.m_X)
-                Return New ArcInfo With {.Center = GeomOps.NewPoint(ux, uy), .CCW = cross > 0}
+                Return New CurveArcData With {.Center = GeomOps.NewPoint(ux, uy), .CCW = cross > 0}
             End Function
 
             ''' <summary>One curve: a plain coordinate list, CIRCULARSTRING or COMPOUNDCURVE.</summary>
