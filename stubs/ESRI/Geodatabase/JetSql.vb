@@ -8,7 +8,7 @@
 '   #m/d/yyyy [h:mm:ss]#        -> 'yyyy-MM-dd HH:mm:ss'     (Jet date literals; dates are stored as this text)
 '   a & b                       -> a || b                    (string joining)
 '   x LIKE '*a?b*'              -> x LIKE '%a_b%'            (Jet wildcards * ? #)
-'   True / False                -> 1 / 0 ;  a Mod b -> a % b ;  DISTINCTROW -> DISTINCT
+'   True / False                -> -1 / 0 (Jet's values; the add-in stores True as -1 too);  a Mod b -> a % b ;  DISTINCTROW -> DISTINCT
 '   DELETE * FROM t / DELETE t.* FROM t -> DELETE FROM t
 '   51_Name (identifier that starts with a digit) -> "51_Name"
 '   Left( Right( IsNull(        -> JetLeft( JetRight( JetIsNull(   (words that SQLite reserves)
@@ -225,7 +225,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                     Dim callFollows As Boolean = nx >= 0 AndAlso toks(nx).IsOp("(")
                     Select Case t.Text.ToUpperInvariant()
                         Case "TRUE"
-                            outp.Add(New Tok(TokKind.Number, "1"))
+                            outp.Add(New Tok(TokKind.Number, "-1"))
                         Case "FALSE"
                             outp.Add(New Tok(TokKind.Number, "0"))
                         Case "MOD"

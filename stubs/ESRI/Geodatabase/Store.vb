@@ -81,6 +81,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Friend ReadOnly Conn As SqliteConnection
         Friend InTransaction As Boolean
         Private ReadOnly m_fields As New Dictionary(Of String, Fields)(StringComparer.OrdinalIgnoreCase)
+        Private m_schemaVersion As Long = -1
 
         Private Sub New(file As String)
             FilePath = file
@@ -197,6 +198,12 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
 
         Friend Function GetFields(table As String) As Fields
+            ' A schema change made anywhere (ExecuteSQL, another connection) drops the cached field lists.
+            Dim ver As Long = Convert.ToInt64(Scalar("PRAGMA schema_version"))
+            If ver <> m_schemaVersion Then
+                m_fields.Clear()
+                m_schemaVersion = ver
+            End If
             Dim f As Fields = Nothing
             If m_fields.TryGetValue(table, f) Then Return f
             f = New Fields
