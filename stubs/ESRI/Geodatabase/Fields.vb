@@ -11,7 +11,8 @@
 '   INTEGER, INT, LONG, BIGINT, COUNTER           -> esriFieldTypeInteger (Integer)
 '   SINGLE, FLOAT, REAL                           -> esriFieldTypeSingle (Single)
 '   DOUBLE, NUMERIC, DECIMAL, NUMBER, CURRENCY    -> esriFieldTypeDouble (Double)
-'   TEXT(n), VARCHAR(n), CHAR(n), NVARCHAR(n), STRING(n) -> esriFieldTypeString, length n (255 without n)
+'   TEXT(n), VARCHAR(n), CHAR(n), NVARCHAR(n), STRING(n) -> esriFieldTypeString, length n (a longer value is refused);
+'                                                  without (n) the length reads 255 and is not enforced
 '   MEMO, LONGTEXT, CLOB                          -> esriFieldTypeString, length 2147483647
 '   DATE, DATETIME, TIMESTAMP                     -> esriFieldTypeDate, stored as text 'yyyy-MM-dd HH:mm:ss'
 '   BLOB                                          -> esriFieldTypeBlob (Byte())
@@ -31,6 +32,8 @@ Namespace ESRI.ArcGIS.Geodatabase
         Private m_length As Integer
         Private m_nullable As Boolean = True
         Friend DeclaredType As String = ""
+        ' True when the declared type gave a length, as TEXT(50): longer values are refused, as the host does.
+        Friend EnforcesLength As Boolean
 
         Public ReadOnly Property Name As String Implements IField.Name
             Get
@@ -140,7 +143,10 @@ Namespace ESRI.ArcGIS.Geodatabase
                         f.m_type = esriFieldType.esriFieldTypeString
                 End Select
             End If
-            If f.m_type = esriFieldType.esriFieldTypeString Then f.m_length = If(size > 0, size, 255)
+            If f.m_type = esriFieldType.esriFieldTypeString Then
+                f.m_length = If(size > 0, size, 255)
+                f.EnforcesLength = size > 0 AndAlso size < Integer.MaxValue
+            End If
             Return f
         End Function
 

@@ -7,15 +7,16 @@ Imports ESRI.ArcGIS.Geometry
 
 Namespace ESRI.ArcGIS.Geodatabase
 
+    ''' <summary>A row of a table, or a buffer for one (IRow, IObject, IRowBuffer).</summary>
     Friend Class GdbRow
-        Implements IFeature, IFeatureBuffer
+        Implements IObject
 
         Friend ReadOnly Owner As GdbTable
         Friend ReadOnly FieldSet As Fields
         Friend ReadOnly Values() As Object
         Friend ReadOnly Dirty() As Boolean
         Friend IsBuffer As Boolean
-        Private ReadOnly m_shapeIndex As Integer
+        Protected ReadOnly m_shapeIndex As Integer
         Private m_rawShape As Object
         Private m_shapeLoaded As Boolean
 
@@ -61,7 +62,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             End If
         End Sub
 
-        Private Function GetAt(i As Integer) As Object
+        Protected Function GetAt(i As Integer) As Object
             If i = m_shapeIndex Then
                 If Not m_shapeLoaded Then
                     m_shapeLoaded = True
@@ -75,7 +76,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return Values(i)
         End Function
 
-        Private Sub SetAt(i As Integer, v As Object)
+        Protected Sub SetAt(i As Integer, v As Object)
             If FieldSet.Field(i).Type = esriFieldType.esriFieldTypeOID AndAlso Not IsBuffer Then
                 Throw New Runtime.InteropServices.COMException("The OBJECTID field cannot be changed.", &H80040654)
             End If
@@ -109,10 +110,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 SetAt(Index, v)
             End Set
         End Property
-
-        Private Sub SetValueAt(Index As Integer, v As Object) Implements IFeature.set_Value
-            SetAt(Index, v)
-        End Sub
 
         ' ---- IRow / IObject ----
 
@@ -150,6 +147,21 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Public Sub Delete() Implements IRow.Delete
             Owner.DeleteOid(OidValue)
+        End Sub
+
+    End Class
+
+    ''' <summary>A feature of a feature class, or a buffer for one (IFeature, IFeatureBuffer).</summary>
+    Friend Class GdbFeature
+        Inherits GdbRow
+        Implements IFeature, IFeatureBuffer
+
+        Friend Sub New(owner As GdbTable, flds As Fields, raw() As Object)
+            MyBase.New(owner, flds, raw)
+        End Sub
+
+        Private Sub SetValueAt(Index As Integer, v As Object) Implements IFeature.set_Value
+            SetAt(Index, v)
         End Sub
 
         ' ---- IFeature / IFeatureBuffer ----
@@ -234,7 +246,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
 
         Public Function NextFeature() As IFeature Implements IFeatureCursor.NextFeature
-            Return NextOne()
+            Return CType(NextOne(), IFeature)
         End Function
 
         Private Function InsertOne(buffer As Object) As Object

@@ -287,7 +287,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                     If TypeOf v Is Boolean Then Return If(CBool(v), "True", "False")
                     If TypeOf v Is Date Then Return JetSql.FormatDate(CDate(v))
                     Dim s As String = CStr(v)
-                    If fld.Length > 0 AndAlso s.Length > fld.Length Then
+                    If TypeOf fld Is Field AndAlso CType(fld, Field).EnforcesLength AndAlso s.Length > fld.Length Then
                         Throw New Runtime.InteropServices.COMException("The value is longer than the field " & fld.Name & " allows.", &H80041044)
                     End If
                     Return s

@@ -6,8 +6,9 @@ Imports ESRI.ArcGIS.Geometry
 
 Namespace ESRI.ArcGIS.Geodatabase
 
+    ''' <summary>A table (ITable, IObjectClass, IDataset); a table with a SHAPE column is a GdbFeatureClass.</summary>
     Friend Class GdbTable
-        Implements ITable, IFeatureClass, IDataset
+        Implements ITable, IObjectClass, IDataset
 
         Friend ReadOnly Store As GdbStore
         Friend ReadOnly Workspace As IWorkspace
@@ -18,6 +19,20 @@ Namespace ESRI.ArcGIS.Geodatabase
             Me.Workspace = workspace
             Me.TableName = tableName
         End Sub
+
+        ''' <summary>The table object for a stored table: a feature class when it has a SHAPE column.</summary>
+        Friend Shared Function Create(store As GdbStore, workspace As IWorkspace, tableName As String) As GdbTable
+            Dim t As New GdbTable(store, workspace, tableName)
+            If t.IsFeatureClass Then Return New GdbFeatureClass(store, workspace, tableName)
+            Return t
+        End Function
+
+        Friend Function MakeRow(flds As Fields, raw() As Object) As GdbRow
+            For i As Integer = 0 To flds.FieldCount - 1
+                If flds.Field(i).Type = esriFieldType.esriFieldTypeGeometry Then Return New GdbFeature(Me, flds, raw)
+            Next
+            Return New GdbRow(Me, flds, raw)
+        End Function
 
         Friend ReadOnly Property FieldList As Fields
             Get
@@ -45,7 +60,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
-        Private ReadOnly Property QName As String
+        Protected ReadOnly Property QName As String
             Get
                 Return JetSql.QuoteIdent(TableName)
             End Get
@@ -160,7 +175,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim si As Integer = ShapeIndex
             For Each raw As Object() In Store.Query(sql)
                 If test IsNot Nothing AndAlso Not test(raw(si)) Then Continue For
-                rows.Add(New GdbRow(Me, flds, raw))
+                rows.Add(MakeRow(flds, raw))
             Next
             Return rows
         End Function
@@ -171,7 +186,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             If found.Count = 0 Then
                 Throw New Runtime.InteropServices.COMException("A requested row object could not be located.", &H80040952)
             End If
-            Return New GdbRow(Me, flds, found(0))
+            Return MakeRow(flds, found(0))
         End Function
 
         Friend Function Count(filter As IQueryFilter) As Integer
@@ -239,7 +254,9 @@ Namespace ESRI.ArcGIS.Geodatabase
             For i As Integer = 0 To raw.Length - 1
                 raw(i) = DBNull.Value
             Next
-            Return New GdbRow(Me, flds, raw) With {.IsBuffer = True}
+            Dim b As GdbRow = MakeRow(flds, raw)
+            b.IsBuffer = True
+            Return b
         End Function
 
         Friend Function NewStoredRow() As GdbRow
@@ -276,6 +293,17 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function RowCount(QueryFilter As IQueryFilter) As Integer Implements ITable.RowCount
             Return Count(QueryFilter)
         End Function
+
+    End Class
+
+    ''' <summary>A feature class (IFeatureClass): a table with a SHAPE column.</summary>
+    Friend Class GdbFeatureClass
+        Inherits GdbTable
+        Implements IFeatureClass
+
+        Friend Sub New(store As GdbStore, workspace As IWorkspace, tableName As String)
+            MyBase.New(store, workspace, tableName)
+        End Sub
 
         ' ---- IFeatureClass ----
 
@@ -330,9 +358,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return ShapeText.WktType(CStr(first))
             End Get
         End Property
-
-        ' ---- IObjectClass members reached through IFeatureClass ----
-
     End Class
 
     ''' <summary>The name object of a table (IDataset.FullName): opening it gives the table back.</summary>

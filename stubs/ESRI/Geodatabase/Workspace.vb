@@ -44,7 +44,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             If t Is Nothing Then
                 Throw New Runtime.InteropServices.COMException("Cannot open the table: " & name & " (not found in " & m_path & ")", &H80040351)
             End If
-            Dim tbl As New GdbTable(Store, Me, t)
+            Dim tbl As GdbTable = GdbTable.Create(Store, Me, t)
             If wantFeatureClass AndAlso Not tbl.IsFeatureClass Then
                 Throw New Runtime.InteropServices.COMException("The table " & name & " is not a feature class (no SHAPE column).", &H80040351)
             End If
