@@ -82,6 +82,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Friend InTransaction As Boolean
         Private ReadOnly m_fields As New Dictionary(Of String, Fields)(StringComparer.OrdinalIgnoreCase)
         Private m_schemaVersion As Long = -1
+        Private m_identity As String
 
         Private Sub New(file As String)
             FilePath = file
@@ -96,13 +97,31 @@ Namespace ESRI.ArcGIS.Geodatabase
             If full Is Nothing Then Return New GdbStore(":memory:")
             SyncLock s_open
                 Dim st As GdbStore = Nothing
-                If Not s_open.TryGetValue(full, st) Then
+                ' A file deleted or replaced since it was opened (a test or a copy writing a new geo.mdb at the same
+                ' path) gets a new connection; the old one would still read the old file.
+                If s_open.TryGetValue(full, st) AndAlso Not st.InTransaction AndAlso
+                   (Not File.Exists(full) OrElse FileIdentity(full) <> st.m_identity) Then
+                    s_open.Remove(full)
+                    st = Nothing
+                End If
+                If st Is Nothing Then
                     If Not File.Exists(full) Then Throw New Runtime.InteropServices.COMException("Geodatabase not found: " & dbFile, &H80040228)
                     st = New GdbStore(full)
+                    st.m_identity = FileIdentity(full)
                     s_open(full) = st
                 End If
                 Return st
             End SyncLock
+        End Function
+
+        ' The device and inode of a file ("" when they cannot be read).
+        Private Shared Function FileIdentity(p As String) As String
+            Try
+                Dim info As New Mono.Unix.UnixFileInfo(p)
+                Return info.Device & ":" & info.Inode
+            Catch ex As Exception
+                Return ""
+            End Try
         End Function
 
         ''' <summary>A fresh in-memory database (raster attribute tables, spreadsheet sheets).</summary>
