@@ -139,31 +139,48 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
 
         Friend Function Execute(sql As String, ParamArray args() As Object) As Integer
-            Using cmd As SqliteCommand = NewCommand(sql, args)
-                Return cmd.ExecuteNonQuery()
-            End Using
+            Try
+                Using cmd As SqliteCommand = NewCommand(sql, args)
+                    Return cmd.ExecuteNonQuery()
+                End Using
+            Catch ex As SqliteException
+                Throw SqlError(ex, sql)
+            End Try
         End Function
 
         Friend Function Scalar(sql As String, ParamArray args() As Object) As Object
-            Using cmd As SqliteCommand = NewCommand(sql, args)
-                Return cmd.ExecuteScalar()
-            End Using
+            Try
+                Using cmd As SqliteCommand = NewCommand(sql, args)
+                    Return cmd.ExecuteScalar()
+                End Using
+            Catch ex As SqliteException
+                Throw SqlError(ex, sql)
+            End Try
+        End Function
+
+        ' A SQLite error as the host reports a failed statement: a COM error naming the statement.
+        Private Shared Function SqlError(ex As SqliteException, sql As String) As Exception
+            Return New Runtime.InteropServices.COMException("An invalid SQL statement was used. " & ex.Message.Replace(vbLf, " ") & " [" & sql & "]", ex)
         End Function
 
         ''' <summary>Runs a query and returns every row, each value as SQLite stored it (Int64, Double, String, Byte(), DBNull).</summary>
         Friend Function Query(sql As String, ParamArray args() As Object) As List(Of Object())
             Dim rows As New List(Of Object())
-            Using cmd As SqliteCommand = NewCommand(sql, args)
-                Using r As SqliteDataReader = cmd.ExecuteReader()
-                    While r.Read()
-                        Dim vals(r.FieldCount - 1) As Object
-                        For i As Integer = 0 To r.FieldCount - 1
-                            vals(i) = RawValue(r, i)
-                        Next
-                        rows.Add(vals)
-                    End While
+            Try
+                Using cmd As SqliteCommand = NewCommand(sql, args)
+                    Using r As SqliteDataReader = cmd.ExecuteReader()
+                        While r.Read()
+                            Dim vals(r.FieldCount - 1) As Object
+                            For i As Integer = 0 To r.FieldCount - 1
+                                vals(i) = RawValue(r, i)
+                            Next
+                            rows.Add(vals)
+                        End While
+                    End Using
                 End Using
-            End Using
+            Catch ex As SqliteException
+                Throw SqlError(ex, sql)
+            End Try
             Return rows
         End Function
 

@@ -31,12 +31,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
 
         Public Sub ExecuteSQL(sqlStmt As String) Implements IWorkspace.ExecuteSQL
-            Dim sql As String = JetSql.TranslateStatement(sqlStmt)
-            Try
-                Store.Execute(sql)
-            Catch ex As Mono.Data.Sqlite.SqliteException
-                Throw New Runtime.InteropServices.COMException(ex.Message & " [" & sqlStmt & "]", &H80040358)
-            End Try
+            Store.Execute(JetSql.TranslateStatement(sqlStmt))
         End Sub
 
         Friend Function OpenClass(name As String, wantFeatureClass As Boolean) As GdbTable
