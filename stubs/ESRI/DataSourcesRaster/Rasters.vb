@@ -279,7 +279,7 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
             End Get
         End Property
 
-        Public ReadOnly Property DatasetType As esriDatasetType Implements IDataset.Type
+        Public ReadOnly Property Type As esriDatasetType Implements IDataset.Type
             Get
                 Return esriDatasetType.esriDTRasterDataset
             End Get

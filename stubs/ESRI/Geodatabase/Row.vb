@@ -77,9 +77,8 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
 
         Protected Sub SetAt(i As Integer, v As Object)
-            If FieldSet.Field(i).Type = esriFieldType.esriFieldTypeOID AndAlso Not IsBuffer Then
-                Throw New Runtime.InteropServices.COMException("The OBJECTID field cannot be changed.", &H80040654)
-            End If
+            ' A stored row keeps its OBJECTID: a value set on that field is not written.
+            If FieldSet.Field(i).Type = esriFieldType.esriFieldTypeOID AndAlso Not IsBuffer Then Return
             If i = m_shapeIndex Then m_shapeLoaded = True
             ' Check the value against the field now, as the host does when a value is set.
             GdbStore.ToDb(v, FieldSet.Field(i))

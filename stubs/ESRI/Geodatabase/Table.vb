@@ -1,5 +1,6 @@
 ' Stand-in for the host's tables and feature classes (ITable, IFeatureClass, IObjectClass, IClass, IDataset): each is
-' one SQLite table (layout in Fields.vb). Searches read their rows at once into the cursor, so a cursor never holds
+' one SQLite table (layout in Fields.vb). Members carry the interface member names and are public, so that late-bound
+' calls on Object variables find them as they find the host's. Searches read their rows at once into the cursor, so a cursor never holds
 ' the database while the add-in writes through another one; inserts, updates and deletes go to SQLite at once.
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geometry
@@ -11,12 +12,12 @@ Namespace ESRI.ArcGIS.Geodatabase
         Implements ITable, IObjectClass, IDataset
 
         Friend ReadOnly Store As GdbStore
-        Friend ReadOnly Workspace As IWorkspace
+        Private ReadOnly m_workspace As IWorkspace
         Friend ReadOnly TableName As String
 
         Friend Sub New(store As GdbStore, workspace As IWorkspace, tableName As String)
             Me.Store = store
-            Me.Workspace = workspace
+            m_workspace = workspace
             Me.TableName = tableName
         End Sub
 
@@ -139,13 +140,13 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
-        Private ReadOnly Property IDataset_Workspace As IWorkspace Implements IDataset.Workspace
+        Public ReadOnly Property Workspace As IWorkspace Implements IDataset.Workspace
             Get
-                Return Workspace
+                Return m_workspace
             End Get
         End Property
 
-        Public ReadOnly Property DatasetType As esriDatasetType Implements IDataset.Type
+        Public ReadOnly Property Type As esriDatasetType Implements IDataset.Type
             Get
                 Return If(IsFeatureClass, esriDatasetType.esriDTFeatureClass, esriDatasetType.esriDTTable)
             End Get
@@ -278,15 +279,15 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return RowByOid(OID)
         End Function
 
-        Private Function ITable_Search(QueryFilter As IQueryFilter, Recycling As Boolean) As ICursor Implements ITable.Search
+        Public Function Search(QueryFilter As IQueryFilter, Recycling As Boolean) As ICursor Implements ITable.Search
             Return New GdbCursor(Me, Select_(QueryFilter), GdbCursor.CursorMode.Search)
         End Function
 
-        Private Function ITable_Update(QueryFilter As IQueryFilter, Recycling As Boolean) As ICursor Implements ITable.Update
+        Public Function Update(QueryFilter As IQueryFilter, Recycling As Boolean) As ICursor Implements ITable.Update
             Return New GdbCursor(Me, Select_(QueryFilter), GdbCursor.CursorMode.Update)
         End Function
 
-        Private Function ITable_Insert(useBuffering As Boolean) As ICursor Implements ITable.Insert
+        Public Function Insert(useBuffering As Boolean) As ICursor Implements ITable.Insert
             Return New GdbCursor(Me, Nothing, GdbCursor.CursorMode.Insert)
         End Function
 
@@ -319,15 +320,15 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return RowByOid(ID)
         End Function
 
-        Public Function Search(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Search
+        Public Shadows Function Search(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Search
             Return New GdbCursor(Me, Select_(filter), GdbCursor.CursorMode.Search)
         End Function
 
-        Public Function Update(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Update
+        Public Shadows Function Update(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Update
             Return New GdbCursor(Me, Select_(filter), GdbCursor.CursorMode.Update)
         End Function
 
-        Public Function Insert(useBuffering As Boolean) As IFeatureCursor Implements IFeatureClass.Insert
+        Public Shadows Function Insert(useBuffering As Boolean) As IFeatureCursor Implements IFeatureClass.Insert
             Return New GdbCursor(Me, Nothing, GdbCursor.CursorMode.Insert)
         End Function
 
