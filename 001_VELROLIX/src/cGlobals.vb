@@ -58,7 +58,8 @@ Public Class cGlobals
         sVersion = My.Settings.sVersion
         sSubVersion = My.Settings.sSubVersio
         If sDatos = "" Then
-            sDatos = Path.Combine(Path.GetDirectoryName(GetType(cGlobals).Assembly.Location), "Datos")
+            ' CodeBase is the add-in's own folder, also when the host loads a shadow copy of it.
+            sDatos = Path.Combine(Path.GetDirectoryName(New Uri(GetType(cGlobals).Assembly.CodeBase).LocalPath), "Datos")
         End If
         sDatosPath = sDatos
         sLyrsPath = Path.Combine(sDatosPath, "Lyrs")

@@ -73,8 +73,8 @@ Partial Public Class cGlobalsArcMap
             If g_oLicense Is Nothing Then Return False
             If Not g_oLicense.bLicenciaValida And Not g_oLicense.bDemoMode Then Return False
         End If
-        If oGlobals.sGeoPath Is Nothing OrElse Not File.Exists(oGlobals.sGeoPath) Then
-            If Not oStatusBar Is Nothing Then oStatusBar.Message(0) = "No hay proyecto: " & oGlobals.sGeoPath
+        If oGlobals.sGeoPath Is Nothing Then
+            StatusMessage("No hay proyecto abierto.")
             Return False
         End If
 
@@ -85,7 +85,9 @@ Partial Public Class cGlobalsArcMap
                 sWorkSpaceType = IIf(oWorkspace.Type = esriWorkspaceType.esriRemoteDatabaseWorkspace, "SDE", "LOCAL")
             End If
         Catch ex As Exception
-            MsgBox("No se puede abrir " & oGlobals.sGeoPath & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "SIGOPRAM")
+            Trace.WriteLine(ex.Message, "GetProjectFClasses")
+            StatusMessage("No se puede abrir " & oGlobals.sGeoPath)
+            oWorkspace = Nothing
             Return False
         End Try
 
@@ -118,6 +120,11 @@ Partial Public Class cGlobalsArcMap
         g_strWSType = sWorkSpaceType
         Return True
     End Function
+
+    ''' <summary>Shows sMsg in the host's status bar, when there is one.</summary>
+    Private Sub StatusMessage(ByVal sMsg As String)
+        If Not oStatusBar Is Nothing Then oStatusBar.Message(0) = sMsg
+    End Sub
 
     ''' <summary>Opens a personal (.mdb) or file (.gdb) geodatabase.</summary>
     Public Shared Function OpenGeoWorkspace(ByVal sPath As String) As IWorkspace
