@@ -81,6 +81,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Friend ReadOnly Conn As SqliteConnection
         Friend InTransaction As Boolean
         Private ReadOnly m_fields As New Dictionary(Of String, Fields)(StringComparer.OrdinalIgnoreCase)
+        Private m_schemaVersion As Long = -1
 
         Private Sub New(file As String)
             FilePath = file
@@ -147,6 +148,20 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return rows
         End Function
 
+        ''' <summary>A column read as stored: wrapped so that the driver does not convert it by its declared type
+        ''' (a SHAPE column declared POINT would otherwise come back as a number).</summary>
+        Friend Shared Function RawColumn(name As String) As String
+            Return "coalesce(" & JetSql.QuoteIdent(name) & ", NULL)"
+        End Function
+
+        Friend Shared Function RawColumns(flds As IFields) As String
+            Dim cols As New List(Of String)
+            For i As Integer = 0 To flds.FieldCount - 1
+                cols.Add(RawColumn(flds.Field(i).Name))
+            Next
+            Return If(cols.Count = 0, "*", String.Join(", ", cols))
+        End Function
+
         Private Shared Function RawValue(r As SqliteDataReader, i As Integer) As Object
             If r.IsDBNull(i) Then Return DBNull.Value
             Try
@@ -183,6 +198,12 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
 
         Friend Function GetFields(table As String) As Fields
+            ' A schema change made anywhere (ExecuteSQL, another connection) drops the cached field lists.
+            Dim ver As Long = Convert.ToInt64(Scalar("PRAGMA schema_version"))
+            If ver <> m_schemaVersion Then
+                m_fields.Clear()
+                m_schemaVersion = ver
+            End If
             Dim f As Fields = Nothing
             If m_fields.TryGetValue(table, f) Then Return f
             f = New Fields
