@@ -79,7 +79,7 @@ Friend Class HostWindow
             ex = ex.InnerException
         Loop
         Console.Error.WriteLine("ArcMap: " & what & ": " & ex.ToString())
-        m_message.Text = what & ": " & ex.Message
+        m_message.Text = (what & ": " & ex.Message).Replace(vbCr, " ").Replace(vbLf, " ")
     End Sub
 
     ' ---- layers ----
@@ -341,6 +341,7 @@ Friend Class HostWindow
 
     Protected Overrides Sub OnShown(e As EventArgs)
         MyBase.OnShown(e)
+        m_split.SplitterDistance = 220
         MapPanel.ZoomToFullExtent()
         MapPanel.Focus()
     End Sub
