@@ -90,6 +90,9 @@ Namespace ESRI.ArcGIS.Geodatabase
             Conn = New SqliteConnection("Data Source=" & file & ";Version=3;")
             Conn.Open()
             Execute("PRAGMA busy_timeout = 10000")
+            ' No disk flush at each commit: the add-in writes feature by feature outside transactions, and a flush per
+            ' row makes a thousand rows take many seconds. Data written is still in the file for every other reader.
+            Execute("PRAGMA synchronous = OFF")
         End Sub
 
         Friend Shared Function Open(dbFile As String) As GdbStore
