@@ -1,5 +1,5 @@
 ' Stand-in for the host library's raster data (ESRI.ArcGIS.DataSourcesRaster, plus Pnt/PntClass and the raster
-' dataset of ESRI.ArcGIS.Geodatabase): a raster dataset is an ESRI ASCII grid file (".asc": ncols, nrows,
+' dataset of ESRI.ArcGIS.Geodatabase): a raster dataset is an ASCII grid file (".asc": ncols, nrows,
 ' xllcorner|xllcenter, yllcorner|yllcenter, cellsize, NODATA_value, then the rows from north to south), one band.
 ' A raster workspace is a folder; OpenRasterDataset("name") finds "name" or "name.asc" in it without regard to case.
 ' IRasterEdit.Write puts a pixel block into the grid and writes the grid file back.
