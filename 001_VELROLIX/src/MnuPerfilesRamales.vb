@@ -6,7 +6,7 @@ Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.ArcMapUI
 
-<Guid("8e7d9589-9451-4c41-8f35-23ad57065c65"), ClassInterface(ClassInterfaceType.None), ProgId("VELROLIX.MnuPerfilesRamales"), ComClass(MnuPerfilesRamales.ClassId, MnuPerfilesRamales.InterfaceId, MnuPerfilesRamales.EventsId)> _
+<ProgId("VELROLIX.MnuPerfilesRamales"), ComClass(MnuPerfilesRamales.ClassId, MnuPerfilesRamales.InterfaceId, MnuPerfilesRamales.EventsId)> _
 Public NotInheritable Class MnuPerfilesRamales
 	Inherits BaseMenu
 

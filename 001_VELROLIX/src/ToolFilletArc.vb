@@ -13,8 +13,7 @@ Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
-<Guid("ecce7722-20af-4c91-87a1-a4f8ed0a5b4a"), ClassInterface(ClassInterfaceType.None), _
-ComClass(ToolFilletArc.ClassId, ToolFilletArc.InterfaceId, ToolFilletArc.EventsId), _
+<ComClass(ToolFilletArc.ClassId, ToolFilletArc.InterfaceId, ToolFilletArc.EventsId), _
 ProgId("VELROLIX.ToolFilletArc")> _
 Public NotInheritable Class ToolFilletArc
     Inherits BaseTool

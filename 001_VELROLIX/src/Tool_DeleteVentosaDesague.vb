@@ -15,7 +15,7 @@ Imports System.Math
 ''' <summary>
 ''' Summary description for Tool_DeleteVentosaDesague.
 ''' </summary>
-<Guid("ff809430-8293-41bb-98ec-3c338440961f"), ClassInterface(ClassInterfaceType.None), ComClass(Tool_DeleteVentosaDesague.ClassId, Tool_DeleteVentosaDesague.InterfaceId, Tool_DeleteVentosaDesague.EventsId), ProgId("VELROLIX.Tool_DeleteVentosaDesague")> _
+<ComClass(Tool_DeleteVentosaDesague.ClassId, Tool_DeleteVentosaDesague.InterfaceId, Tool_DeleteVentosaDesague.EventsId), ProgId("VELROLIX.Tool_DeleteVentosaDesague")> _
 Public NotInheritable Class Tool_DeleteVentosaDesague
     Inherits BaseTool
 

@@ -27,8 +27,6 @@ Imports ESRI.ArcGIS.Display
 ''' <summary>
 ''' Herramienta que construye la malla de laterales a partir de un punto y una dirección.
 ''' </summary>
-<Guid("75bb2f7b-3ca6-4e16-b0be-989b905b1b8b")> _
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass(Tool_RI_MallaPuntoSlope.ClassId, Tool_RI_MallaPuntoSlope.InterfaceId, Tool_RI_MallaPuntoSlope.EventsId)> _
 <ProgId("VELROLIX.Tool_RI_MallaPuntoSlope")> _
 Public NotInheritable Class Tool_RI_MallaPuntoSlope

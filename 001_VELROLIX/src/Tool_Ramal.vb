@@ -7,7 +7,7 @@ Imports ESRI.ArcGIS.Controls
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
-<Guid("22a67b50-2d6a-4f25-a801-4c5d91a2ace4"), ClassInterface(ClassInterfaceType.None), ComClass(Tool_Ramal.ClassId, Tool_Ramal.InterfaceId, Tool_Ramal.EventsId), ProgId("VELROLIX.Tool_Ramal")> _
+<ComClass(Tool_Ramal.ClassId, Tool_Ramal.InterfaceId, Tool_Ramal.EventsId), ProgId("VELROLIX.Tool_Ramal")> _
 Public NotInheritable Class Tool_Ramal
     Inherits BaseTool
 

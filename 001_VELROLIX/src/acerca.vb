@@ -14,9 +14,7 @@ Imports ESRI.ArcGIS.Geodatabase
 ''' Esta clase determina acerca de la herramienta SIGOPRAM
 ''' </summary>
 ''' <remarks></remarks>
-<Guid("325a33e3-05d1-4667-b65e-646d73473fe2"), _
- ClassInterface(ClassInterfaceType.None), _
- ComClass(cmdCopyRight.ClassId, cmdCopyRight.InterfaceId, cmdCopyRight.EventsId), _
+<ComClass(cmdCopyRight.ClassId, cmdCopyRight.InterfaceId, cmdCopyRight.EventsId), _
  ProgId("VELROLIX.cmdCopyRight")> _
 Public NotInheritable Class cmdCopyRight
     Inherits BaseCommand
@@ -103,9 +101,7 @@ End Class
 ''' Se crea el menu para la opcion Acerca de SIGOPRAM.
 ''' </summary>
 ''' <remarks></remarks>
-<Guid("db76992e-c2a9-401a-9ab1-e6ffae1a39f3"), _
- ClassInterface(ClassInterfaceType.None), _
- ComClass(mnuAbout.ClassId, mnuAbout.InterfaceId, mnuAbout.EventsId), _
+<ComClass(mnuAbout.ClassId, mnuAbout.InterfaceId, mnuAbout.EventsId), _
  ProgId("VELROLIX.mnuAbout")> _
 Public NotInheritable Class mnuAbout
     Inherits BaseMenu

@@ -10,9 +10,7 @@ Imports ESRI.ArcGIS.Geometry
 ''' Seccionamientos within a distance the user enters, or groups elements sharing TAG_OBRA. It then
 ''' updates the equipment tags.
 ''' </summary>
-<Guid("5f1cd3d3-e754-41e2-9783-a16389156e86"), _
-ClassInterface(ClassInterfaceType.None), _
-ComClass(cmdEstacionesCrear.ClassId, cmdEstacionesCrear.InterfaceId, cmdEstacionesCrear.EventsId), _
+<ComClass(cmdEstacionesCrear.ClassId, cmdEstacionesCrear.InterfaceId, cmdEstacionesCrear.EventsId), _
 ProgId("VELROLIX.cmdEstacionesCrear")> _
 Public NotInheritable Class cmdEstacionesCrear
     Inherits BaseCommand

@@ -15,7 +15,7 @@ Imports System.Runtime.InteropServices
 ''' <summary>
 ''' This GUID must match ClassId for COM registration.
 ''' </summary>
-<Guid("179dad54-60d9-4692-8709-c17238f732ec"), ComClass(cmdPerfilesVentosasDesagues.ClassId, cmdPerfilesVentosasDesagues.InterfaceId, cmdPerfilesVentosasDesagues.EventsId), ProgId("VELROLIX.cmdPerfilesVentosasDesagues")> _
+<ComClass(cmdPerfilesVentosasDesagues.ClassId, cmdPerfilesVentosasDesagues.InterfaceId, cmdPerfilesVentosasDesagues.EventsId), ProgId("VELROLIX.cmdPerfilesVentosasDesagues")> _
 Public NotInheritable Class cmdPerfilesVentosasDesagues
     Inherits BaseCommand
 

@@ -13,9 +13,7 @@ Imports ESRI.ArcGIS.Geometry
 ''' The Guid attribute, ClassId and ProgId identify this command to COM and ArcMap. Changing any of
 ''' them means registering it again, and toolbars that hold the old id lose the button.
 ''' </summary>
-<Guid("c35816e5-012d-4817-a0ec-b32270e3b8ac"), _
-ClassInterface(ClassInterfaceType.None), _
-ComClass(cmdPublicaSDOContratista.ClassId, cmdPublicaSDOContratista.InterfaceId, cmdPublicaSDOContratista.EventsId), _
+<ComClass(cmdPublicaSDOContratista.ClassId, cmdPublicaSDOContratista.InterfaceId, cmdPublicaSDOContratista.EventsId), _
  ProgId("VELROLIX.cmdPublicaSDO")> _
 Public NotInheritable Class cmdPublicaSDOContratista
     Inherits BaseCommand

@@ -12,9 +12,7 @@ Imports ESRI.ArcGIS.ArcMapUI
 ''' Updates branch data for the selected project and places layout elements on the network arcs. It
 ''' then optionally centres equipment on stations.
 ''' </summary>
-<Guid("2ac6dfde-0166-4995-93a4-e2e29577a666"), _
-ClassInterface(ClassInterfaceType.None), _
-ComClass(cmdSnapToArcos.ClassId, cmdSnapToArcos.InterfaceId, cmdSnapToArcos.EventsId), _
+<ComClass(cmdSnapToArcos.ClassId, cmdSnapToArcos.InterfaceId, cmdSnapToArcos.EventsId), _
 ProgId("VELROLIX.cmdSnapToArcos")> _
 Public NotInheritable Class cmdSnapToArcos
     Inherits BaseCommand

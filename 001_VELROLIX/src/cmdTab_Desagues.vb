@@ -13,9 +13,7 @@ Imports ESRI.ArcGIS.Geodatabase
 ''' <summary>
 ''' Command that opens the drains table window. The open instance is held in theTab_DesaguesForm.
 ''' </summary>
-<Guid("e8220133-55a5-45c4-9343-6feca932af4d"), _
-ClassInterface(ClassInterfaceType.None), _
-ComClass(cmdTab_Desagues.ClassId, cmdTab_Desagues.InterfaceId, cmdTab_Desagues.EventsId), _
+<ComClass(cmdTab_Desagues.ClassId, cmdTab_Desagues.InterfaceId, cmdTab_Desagues.EventsId), _
 ProgId("VELROLIX.cmdTab_Desagues")> _
 Public NotInheritable Class cmdTab_Desagues
     Inherits BaseCommand

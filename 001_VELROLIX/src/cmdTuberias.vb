@@ -9,9 +9,7 @@ Imports ESRI.ArcGIS.esriSystem
 Imports System.Runtime.InteropServices
 Imports System.Drawing
 
-<ClassInterface(ClassInterfaceType.None), _
-    Guid("1a9ebe02-7dfe-45ae-9e14-1bf26d197a19"), _
-    ProgId("VELROLIX.cmdTuberias"), _
+<ProgId("VELROLIX.cmdTuberias"), _
     ComClass(cmdTuberias.ClassId, cmdTuberias.InterfaceId, cmdTuberias.EventsId)> _
 Public NotInheritable Class cmdTuberias
     Inherits BaseCommand

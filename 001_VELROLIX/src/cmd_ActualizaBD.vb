@@ -16,7 +16,7 @@ Imports ESRI.ArcGIS.Geometry
 ''' The Guid attribute and ClassId must stay equal. Changing either means registering the command
 ''' again.
 ''' </summary>
-<Guid("4f327ff1-9497-4c1f-9923-e189d29e49d6"), ClassInterface(ClassInterfaceType.None), ComClass(cmd_ActualizaBD.ClassId, cmd_ActualizaBD.InterfaceId, cmd_ActualizaBD.EventsId), ProgId("VELROLIX.cmd_ActualizaBD")> _
+<ComClass(cmd_ActualizaBD.ClassId, cmd_ActualizaBD.InterfaceId, cmd_ActualizaBD.EventsId), ProgId("VELROLIX.cmd_ActualizaBD")> _
 Public NotInheritable Class cmd_ActualizaBD
     Inherits BaseCommand
 

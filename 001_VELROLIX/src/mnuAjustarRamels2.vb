@@ -19,9 +19,7 @@ Imports ESRI.ArcGIS.DataSourcesGDB
 ''' Registered as a command bar, but the constructor adds no items, so the menu shows only its
 ''' caption.
 ''' </summary>
-<Guid("0ce7120f-34ba-46b6-9dca-bee063d1b98b"), _
-     ClassInterface(ClassInterfaceType.None), _
-     ComClass(mnuAjustarRamels2.ClassId, mnuAjustarRamels2.InterfaceId, mnuAjustarRamels2.EventsId), _
+<ComClass(mnuAjustarRamels2.ClassId, mnuAjustarRamels2.InterfaceId, mnuAjustarRamels2.EventsId), _
      ProgId("VELROLIX.mnuAjustarRamels2")> _
 Public NotInheritable Class mnuAjustarRamels2
         Inherits BaseMenu
