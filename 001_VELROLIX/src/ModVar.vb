@@ -4,6 +4,7 @@ Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Display
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geoprocessing
 Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
@@ -29,6 +30,7 @@ Module ModVar
     Public g_pMxDoc As IMxDocument
     Public g_StatusBar As ESRI.ArcGIS.esriSystem.IStatusBar
     Public g_AppWindow As System.Windows.Forms.IWin32Window
+    Public g_GP As IGeoProcessor
 
     ' ---- Proyecto ----
     Public g_Tipo_proj As TipoProj
@@ -44,6 +46,7 @@ Module ModVar
     Public g_GeoCon As Object
     Public g_ArcFClass As IFeatureClass
     Public g_NodFClass As IFeatureClass
+    Public g_ParFClass As IFeatureClass
 
     ' ---- Estado del ratón y de la edición en el mapa ----
     Public g_MousePoint As IPoint

@@ -117,6 +117,7 @@ Partial Public Class cGlobalsArcMap
         g_workspace = oWorkspace
         g_ArcFClass = oArcFClass
         g_NodFClass = oNodFClass
+        g_ParFClass = oParFClass
         g_strWSType = sWorkSpaceType
         Return True
     End Function

@@ -8,6 +8,7 @@ Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geoprocessing
 
 ''' <summary>
 ''' Start of the add-in: the host creates cSigoExtension before any toolbar, and its Startup
@@ -44,6 +45,8 @@ Module modSigoExtension
         g_oGlobals.oRegional = g_oRegional
         g_oLicense = New cLicense(g_oGlobals)
         g_oGlobalsArcGis = New cGlobalsArcMap(oApp, g_oGlobals)
+        g_GP = New GeoProcessor
+        g_GP.OverwriteOutput = True
 
         g_SimulPath = g_oGlobals.sSimulPath
         g_Simul = g_oGlobals.sSimulName
@@ -69,6 +72,7 @@ Module modSigoExtension
         If Not theRedesListCtrl Is Nothing Then theRedesListCtrl.Dispose()
         theRedesListCtrl = Nothing
         g_oGlobalsArcGis = Nothing
+        g_GP = Nothing
         g_App = Nothing
         g_MxApp = Nothing
         g_pMxDoc = Nothing
