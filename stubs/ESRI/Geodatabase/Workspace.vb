@@ -31,12 +31,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
 
         Public Sub ExecuteSQL(sqlStmt As String) Implements IWorkspace.ExecuteSQL
-            Dim sql As String = JetSql.TranslateStatement(sqlStmt)
-            Try
-                Store.Execute(sql)
-            Catch ex As Mono.Data.Sqlite.SqliteException
-                Throw New Runtime.InteropServices.COMException(ex.Message & " [" & sqlStmt & "]", &H80040358)
-            End Try
+            Store.Execute(JetSql.TranslateStatement(sqlStmt))
         End Sub
 
         Friend Function OpenClass(name As String, wantFeatureClass As Boolean) As GdbTable
@@ -44,7 +39,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             If t Is Nothing Then
                 Throw New Runtime.InteropServices.COMException("Cannot open the table: " & name & " (not found in " & m_path & ")", &H80040351)
             End If
-            Dim tbl As New GdbTable(Store, Me, t)
+            Dim tbl As GdbTable = GdbTable.Create(Store, Me, t)
             If wantFeatureClass AndAlso Not tbl.IsFeatureClass Then
                 Throw New Runtime.InteropServices.COMException("The table " & name & " is not a feature class (no SHAPE column).", &H80040351)
             End If
