@@ -10,7 +10,7 @@ Public Class StartTests
 
     ''' <summary>
     ''' A sample project folder Demo with a geo.mdb holding Meta (networks RED1 and RED2), Nodos
-    ''' (3 nodes in RED1, 150 in RED2) and Arcos. Returns the geo.mdb path.
+    ''' (3 nodes in RED1, 150 in RED2) and Arcos, and a 2 x 2 terrain grid MDT.asc. Returns the geo.mdb path.
     ''' </summary>
     Private Function NewSampleProject() As String
         Dim sProj = Path.Combine(Path.GetTempPath(), "sigo_" & Guid.NewGuid().ToString("N"), "Demo")
@@ -36,6 +36,9 @@ Public Class StartTests
                 Next
             End Using
         End Using
+        File.WriteAllText(Path.Combine(sProj, "MDT.asc"),
+            "ncols 2" & vbLf & "nrows 2" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf & "cellsize 10" & vbLf &
+            "NODATA_value -9999" & vbLf & "101 102" & vbLf & "103 104" & vbLf)
         Return sGeo
     End Function
 
@@ -79,6 +82,7 @@ Public Class StartTests
             Assert.Equal(153, g_oGlobalsArcGis.oNodFClass.FeatureCount(Nothing))
             Assert.NotNull(g_oGlobalsArcGis.oTransaction)
             Assert.Equal("LOCAL", g_oGlobalsArcGis.sWorkSpaceType)
+            Assert.Equal(103.0, CDbl(g_oGlobalsArcGis.oMDT.GetPixelValue(0, 0, 1)))
 
             ' Network selector: the project's networks, the first one selected.
             Assert.Equal(New String() {"RED1", "RED2"}, theRedesListCtrl.cbxSimuls.Items.Cast(Of String)().ToArray())
