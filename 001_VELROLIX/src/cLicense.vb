@@ -18,12 +18,12 @@ Public Class cLicense
     Public bLicenciaValida As Boolean = False
     Public bDemoMode As Boolean = True
     Public nMaxNodes As Long = MAX_NODES_DEMO
-    ''' <summary>Licence file looked for: sDatosPath\SIGOPRAM.lic.</summary>
+    ''' <summary>Licence file looked for: sDatosPath\Licencia.lic.</summary>
     Public sLicFile As String
 
     Public Sub New(ByVal oGlobalsProj As cGlobals)
         oGlobals = oGlobalsProj
-        sLicFile = Path.Combine(oGlobals.sDatosPath, "SIGOPRAM.lic")
+        sLicFile = Path.Combine(oGlobals.sDatosPath, "Licencia.lic")
         ' Datos del equipo, enviados con las peticiones al servicio web.
         oGlobals.sPCName = Environment.MachineName
         oGlobals.sDomain = Environment.UserDomainName
@@ -52,7 +52,7 @@ Public Class cLicense
     ''' password, and none passes here: the user is told so and nothing changes.
     ''' </summary>
     Public Sub SetNewPassWord(ByVal sUser As String, ByVal sNewPW As String)
-        MsgBox("No hay licencia en este equipo (modo demo): la contraseña de " & sUser & " no se puede cambiar.", MsgBoxStyle.Exclamation, "SIGOPRAM")
+        MsgBox("No hay licencia en este equipo (modo demo): la contraseña de " & sUser & " no se puede cambiar.", MsgBoxStyle.Exclamation)
     End Sub
 
 End Class

@@ -60,7 +60,7 @@ Module modSigoExtension
         theRedesListCtrl.RefreshRedes()
 
         If Not g_StatusBar Is Nothing Then
-            Dim sMsg As String = "SIGOPRAM V" & g_oGlobals.sVersion & "." & g_oGlobals.sSubVersion
+            Dim sMsg As String = "Versión " & g_oGlobals.sVersion & "." & g_oGlobals.sSubVersion
             If g_oLicense.bDemoMode Then sMsg = sMsg & " - MODO DEMO (redes de hasta " & g_oLicense.nMaxNodes & " nodos)"
             g_StatusBar.Message(0) = sMsg
         End If
