@@ -1,0 +1,9 @@
+Option Compare Text
+
+''' <summary>
+''' Outlet catalogue (TAB_Tomas).
+''' </summary>
+Public Class cTab_Tomas
+    Public Property DToma As String
+
+End Class
