@@ -1,0 +1,394 @@
+Option Compare Text
+
+Imports System.IO
+Imports System.Runtime.InteropServices
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.DataSourcesRaster
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+
+''' <summary>
+''' GIS functions of the add-in: fields, searches at a point, layers of the map and their filters and
+''' selections, terrain values, tables of the project geodatabase and the tool and edit state.
+''' </summary>
+Module MODGIS_F
+
+#Region "Campos y búsquedas"
+
+    ''' <summary>
+    ''' Adds a field to a table or feature class; nothing is done when it already has one of that
+    ''' name. The length counts for strings only. oDomain and vDefault are kept by this geodatabase
+    ''' neither as domain nor as default: they are only reported when given.
+    ''' </summary>
+    Public Sub AddField(ByVal oClass As IClass, ByVal sName As String, ByVal eType As esriFieldType, ByVal iLength As Integer, ByVal oDomain As Object, ByVal vDefault As Object)
+        If oClass Is Nothing Then Exit Sub
+        If oClass.FindField(sName) <> -1 Then Exit Sub
+        Dim oField As IFieldEdit = New Field
+        oField.Name_2 = sName
+        oField.AliasName_2 = sName
+        oField.Type_2 = eType
+        If eType = esriFieldType.esriFieldTypeString Then oField.Length_2 = IIf(iLength > 0, iLength, 50)
+        oField.IsNullable_2 = True
+        oClass.AddField(oField)
+        If Not oDomain Is Nothing Or Not vDefault Is Nothing Then Trace.WriteLine(sName & ": domain/default not kept", "AddField")
+    End Sub
+
+    ''' <summary>
+    ''' Features of oFClass that touch the geometry (a point is widened by the search tolerance,
+    ''' SearchTolerance) and meet sWhere, with the fields sSubFields (all when ""). iCount returns
+    ''' how many there are. With no geometry only sWhere counts.
+    ''' </summary>
+    Public Function SearchFeature(ByVal oFClass As IFeatureClass, ByVal oGeometry As IGeometry, Optional ByVal sWhere As String = "",
+                                  Optional ByVal sSubFields As String = "", Optional ByRef iCount As Integer = -1) As IFeatureCursor
+        Dim oFilter As IQueryFilter
+        If oGeometry Is Nothing OrElse oGeometry.IsEmpty Then
+            oFilter = New QueryFilter
+        Else
+            Dim oSFilter As ISpatialFilter = New SpatialFilter
+            If TypeOf oGeometry Is IPoint Then
+                oSFilter.Geometry = CType(oGeometry, ITopologicalOperator).Buffer(SearchTolerance())
+            Else
+                oSFilter.Geometry = oGeometry
+            End If
+            oSFilter.SpatialRel = esriSpatialRelEnum.esriSpatialRelIntersects
+            oFilter = oSFilter
+        End If
+        If Not sWhere Is Nothing AndAlso sWhere <> "" Then oFilter.WhereClause = sWhere
+        If Not sSubFields Is Nothing AndAlso sSubFields <> "" Then oFilter.SubFields = sSubFields
+        iCount = oFClass.FeatureCount(oFilter)
+        Return oFClass.Search(oFilter, False)
+    End Function
+
+    ''' <summary>
+    ''' Distance in map units within which a click finds a feature: the snapping tolerance of the
+    ''' map window (ModGIS_Snap2.GetSnapTolerance).
+    ''' </summary>
+    Public Function SearchTolerance() As Double
+        Return GetSnapTolerance()
+    End Function
+
+    ''' <summary>Largest value of a numeric field (or of the numbers in a text field such as IDNode) among the rows meeting sWhere; 0 when there is none.</summary>
+    Public Function GetMaxValue(ByVal oClass As Object, ByVal sField As String, ByVal sWhere As String) As Long
+        Dim oFilter As IQueryFilter = New QueryFilter
+        If sWhere <> "" Then oFilter.WhereClause = sWhere
+        oFilter.SubFields = sField
+        Dim oCursor As ICursor = CType(oClass, ITable).Search(oFilter, False)
+        Dim iField As Integer = oCursor.FindField(sField)
+        If iField < 0 Then Return 0
+        Dim lMax As Long = 0
+        Dim oRow As IRow = oCursor.NextRow
+        Do While Not oRow Is Nothing
+            Dim v As Object = oRow.Value(iField)
+            If Not v Is Nothing AndAlso Not IsDBNull(v) Then
+                Dim d As Double
+                If Double.TryParse(CStr(v), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) OrElse
+                   Double.TryParse(CStr(v), d) Then
+                    If d > lMax Then lMax = CLng(Math.Floor(d))
+                End If
+            End If
+            oRow = oCursor.NextRow
+        Loop
+        Return lMax
+    End Function
+
+#End Region
+
+#Region "Capas del mapa"
+
+    ''' <summary>
+    ''' The layer of the focus map with that name (ignoring case), looking inside group layers;
+    ''' else the feature layer whose feature class has that name. Nothing when there is none.
+    ''' </summary>
+    Public Function GetFlayer(ByVal sLayerName As String) As ILayer
+        If g_oGlobalsArcGis Is Nothing OrElse g_oGlobalsArcGis.oMxDoc Is Nothing Then Return Nothing
+        Return GetFlayer(g_oGlobalsArcGis.oMxDoc, sLayerName, "", "")
+    End Function
+
+    ''' <summary>
+    ''' The layer sLayerName of the document's focus map; with sGroupName, only inside the group layer
+    ''' of that name; with sGeoPath, only a feature layer whose class is in that geodatabase.
+    ''' </summary>
+    Public Function GetFlayer(ByVal oMxDoc As IMxDocument, ByVal sLayerName As String, ByVal sGroupName As String, ByVal sGeoPath As String) As ILayer
+        If oMxDoc Is Nothing OrElse oMxDoc.FocusMap Is Nothing Then Return Nothing
+        Dim lLayers As List(Of ILayer) = GetMapLayers(oMxDoc.FocusMap, sGroupName)
+        For Each oLayer As ILayer In lLayers
+            If UCase(oLayer.Name) = UCase(sLayerName) AndAlso LayerInGeo(oLayer, sGeoPath) Then Return oLayer
+        Next
+        For Each oLayer As ILayer In lLayers
+            If TypeOf oLayer Is IFeatureLayer AndAlso Not CType(oLayer, IFeatureLayer).FeatureClass Is Nothing Then
+                If UCase(CType(CType(oLayer, IFeatureLayer).FeatureClass, IDataset).Name) = UCase(sLayerName) AndAlso LayerInGeo(oLayer, sGeoPath) Then Return oLayer
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    Private Function LayerInGeo(ByVal oLayer As ILayer, ByVal sGeoPath As String) As Boolean
+        If sGeoPath Is Nothing OrElse sGeoPath = "" Then Return True
+        If Not TypeOf oLayer Is IFeatureLayer Then Return False
+        Dim oFClass As IFeatureClass = CType(oLayer, IFeatureLayer).FeatureClass
+        If oFClass Is Nothing Then Return False
+        Return String.Equals(System.IO.Path.GetFullPath(CType(oFClass, IDataset).Workspace.PathName), System.IO.Path.GetFullPath(sGeoPath), StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    ''' <summary>The layers of the map, group layers opened (the groups too); with sGroupName only the layers inside that group.</summary>
+    Public Function GetMapLayers(ByVal oMap As IMap, Optional ByVal sGroupName As String = "") As List(Of ILayer)
+        Dim lLayers As New List(Of ILayer)
+        For i As Integer = 0 To oMap.LayerCount - 1
+            CollectLayers(oMap.Layer(i), sGroupName, sGroupName = "" OrElse sGroupName Is Nothing, lLayers)
+        Next
+        Return lLayers
+    End Function
+
+    Private Sub CollectLayers(ByVal oLayer As ILayer, ByVal sGroupName As String, ByVal bInGroup As Boolean, ByVal lLayers As List(Of ILayer))
+        If oLayer Is Nothing Then Exit Sub
+        If bInGroup Then lLayers.Add(oLayer)
+        If TypeOf oLayer Is ICompositeLayer Then
+            Dim oComposite As ICompositeLayer = oLayer
+            Dim bInside As Boolean = bInGroup OrElse UCase(oLayer.Name) = UCase(sGroupName)
+            For j As Integer = 0 To oComposite.Count - 1
+                CollectLayers(oComposite.Layer(j), sGroupName, bInside, lLayers)
+            Next
+        End If
+    End Sub
+
+    ''' <summary>The selection of the feature layer sLayerName of the focus map, or Nothing when there is no such layer.</summary>
+    Public Function GetSelectedFeatures(ByVal sLayerName As String) As IFeatureSelection
+        Return TryCast(GetFlayer(sLayerName), IFeatureSelection)
+    End Function
+
+    ''' <summary>Selects the features of the layer meeting sWhere (new, added or removed as eMethod says) and, with bRefresh, redraws the map.</summary>
+    Public Sub SelectFeatureByAtribute(ByVal oMxDoc As IMxDocument, ByVal oLayer As ILayer, ByVal sWhere As String,
+                                       ByVal eMethod As esriSelectionResultEnum, ByVal bRefresh As Boolean)
+        Dim oSelection As IFeatureSelection = TryCast(oLayer, IFeatureSelection)
+        If oSelection Is Nothing Then Exit Sub
+        Dim oFilter As IQueryFilter = New QueryFilter
+        oFilter.WhereClause = sWhere
+        oSelection.SelectFeatures(oFilter, eMethod, False)
+        If bRefresh AndAlso Not oMxDoc Is Nothing Then oMxDoc.ActiveView.PartialRefresh(ESRI.ArcGIS.Carto.esriViewDrawPhase.esriViewGeoSelection, Nothing, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Joins sWhere to the definition expression of the layer sLayerName with sOperator ("AND",
+    ''' "OR"); an empty expression, or sOperator "", makes sWhere the whole definition. The map is
+    ''' redrawn.
+    ''' </summary>
+    Public Sub FiltraLayer(ByVal sLayerName As String, ByVal sOperator As String, ByVal sWhere As String)
+        Dim oDef As IFeatureLayerDefinition = TryCast(GetFlayer(sLayerName), IFeatureLayerDefinition)
+        If oDef Is Nothing Then Exit Sub
+        Dim sDef As String = Trim(oDef.DefinitionExpression)
+        If sDef = "" Or sDef = "1=1" Or Trim(sOperator) = "" Then
+            oDef.DefinitionExpression = sWhere
+        Else
+            oDef.DefinitionExpression = "(" & sDef & ") " & Trim(sOperator) & " (" & sWhere & ")"
+        End If
+        RefreshMap()
+    End Sub
+
+    ''' <summary>Removes the definition expression of the layer sLayerName, so it shows all its features again.</summary>
+    Public Sub FiltraLayerClear(ByVal sLayerName As String)
+        Dim oDef As IFeatureLayerDefinition = TryCast(GetFlayer(sLayerName), IFeatureLayerDefinition)
+        If oDef Is Nothing Then Exit Sub
+        oDef.DefinitionExpression = ""
+        RefreshMap()
+    End Sub
+
+    Private Sub RefreshMap()
+        If Not g_oGlobalsArcGis Is Nothing AndAlso Not g_oGlobalsArcGis.oMxDoc Is Nothing Then g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Removes from the focus map the layer sLayerName (every one of that name, inside group layers
+    ''' too) and returns the position the first one had among the map's layers, -1 when there was none.
+    ''' </summary>
+    Public Function RemoveLayer(ByVal sLayerName As String) As Integer
+        If g_oGlobalsArcGis Is Nothing OrElse g_oGlobalsArcGis.oMxDoc Is Nothing Then Return -1
+        Dim oMap As IMap = g_oGlobalsArcGis.oMxDoc.FocusMap
+        Dim iPos As Integer = -1
+        For i As Integer = oMap.LayerCount - 1 To 0 Step -1
+            Dim oLayer As ILayer = oMap.Layer(i)
+            If UCase(oLayer.Name) = UCase(sLayerName) Then
+                oMap.DeleteLayer(oLayer)
+                iPos = i
+            ElseIf TypeOf oLayer Is IGroupLayer Then
+                Dim oComposite As ICompositeLayer = oLayer
+                For j As Integer = oComposite.Count - 1 To 0 Step -1
+                    If UCase(oComposite.Layer(j).Name) = UCase(sLayerName) Then
+                        CType(oLayer, IGroupLayer).Delete(oComposite.Layer(j))
+                        iPos = i
+                    End If
+                Next
+            End If
+        Next
+        If iPos >= 0 Then g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
+        Return iPos
+    End Function
+
+    ''' <summary>
+    ''' Adds to the focus map the data of sFolder\sFile as a layer named sLayerName: a raster grid
+    ''' (.asc) as a raster layer, a class of a geodatabase (sFolder the .mdb/.gdb, sFile the class) as
+    ''' a feature layer. Layer files (.lyr) hold the host's symbology, which is not read here: the
+    ''' status bar says so and nothing is added. bVisible sets the layer's visibility; the other
+    ''' flags (expanded in the table of contents, cached, selectable) and the position have no
+    ''' counterpart in this map, which adds layers on top.
+    ''' </summary>
+    Public Function AddLayer(ByVal sFolder As String, ByVal sFile As String, ByVal iPos As Integer, ByVal sLayerName As String,
+                             Optional ByVal bVisible As Boolean = True, Optional ByVal bExpanded As Boolean = True,
+                             Optional ByVal bCached As Boolean = True, Optional ByVal bSelectable As Boolean = False) As ILayer
+        If g_oGlobalsArcGis Is Nothing OrElse g_oGlobalsArcGis.oMxDoc Is Nothing Then Return Nothing
+        Dim sPath As String = sFolder
+        If Not sFile Is Nothing AndAlso sFile <> "" AndAlso Not sFolder.EndsWith(sFile, StringComparison.OrdinalIgnoreCase) Then sPath = System.IO.Path.Combine(sFolder, sFile)
+        Dim oLayer As ILayer = Nothing
+        Try
+            If sFolder.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase) Or sFolder.EndsWith(".gdb", StringComparison.OrdinalIgnoreCase) Then
+                Dim oFLayer As IFeatureLayer = New FeatureLayer
+                oFLayer.FeatureClass = CType(cGlobalsArcMap.OpenGeoWorkspace(sFolder), IFeatureWorkspace).OpenFeatureClass(sFile)
+                oLayer = oFLayer
+            ElseIf sPath.EndsWith(".lyr", StringComparison.OrdinalIgnoreCase) Then
+                g_oGlobalsArcGis.oStatusBar.Message(0) = "No se puede leer el archivo de capa " & sPath
+                Return Nothing
+            Else
+                Dim oRDS As IRasterDataset = GetRasterDataset(System.IO.Path.GetDirectoryName(sPath), System.IO.Path.GetFileNameWithoutExtension(sPath), System.IO.Path.GetExtension(sPath))
+                If oRDS Is Nothing Then Return Nothing
+                Dim oRLayer As IRasterLayer = New RasterLayer
+                oRLayer.CreateFromRaster(oRDS.CreateDefaultRaster)
+                oLayer = oRLayer
+            End If
+        Catch ex As Exception
+            g_oGlobalsArcGis.oStatusBar.Message(0) = sPath & ": " & ex.Message
+            Return Nothing
+        End Try
+        oLayer.Name = sLayerName
+        oLayer.Visible = bVisible
+        oLayer.Cached = bCached
+        g_oGlobalsArcGis.oMxDoc.FocusMap.AddLayer(oLayer)
+        g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
+        Return oLayer
+    End Function
+
+#End Region
+
+#Region "Rasters"
+
+    ''' <summary>
+    ''' Terrain value at a point in the vector reference: the point is taken to the raster's reference
+    ''' (for the project's terrain model) and the cell under it read (band 0). -9999 outside the raster or on a cell without data.
+    ''' </summary>
+    Public Function GetPixelValue(ByVal oRaster As IRaster2, ByVal oPoint As IPoint, ByVal oSRVector As ISpatialReference) As Double
+        Const NO_DATA As Double = -9999
+        If oRaster Is Nothing OrElse oPoint Is Nothing Then Return NO_DATA
+        Dim oPt As IPoint = oPoint
+        ' The reference of the project's terrain model is known (oSRRaster); other rasters are read
+        ' in the vector reference.
+        Dim oSRRaster As ISpatialReference = Nothing
+        If Not g_oGlobalsArcGis Is Nothing AndAlso oRaster Is g_oGlobalsArcGis.oMDT Then oSRRaster = g_oGlobalsArcGis.oSRRaster
+        If Not oSRVector Is Nothing AndAlso Not oSRRaster Is Nothing Then oPt = ProjectPoint(oPoint, oSRVector, oSRRaster)
+        Dim iCol As Integer = oRaster.ToPixelColumn(oPt.X)
+        Dim iRow As Integer = oRaster.ToPixelRow(oPt.Y)
+        Dim oProps As IRasterProps = TryCast(oRaster, IRasterProps)
+        If Not oProps Is Nothing Then
+            If iCol < 0 Or iRow < 0 Or iCol >= oProps.Width Or iRow >= oProps.Height Then Return NO_DATA
+        End If
+        Dim v As Object
+        Try
+            v = oRaster.GetPixelValue(0, iCol, iRow)
+        Catch ex As Exception
+            Return NO_DATA
+        End Try
+        If v Is Nothing OrElse IsDBNull(v) OrElse Not IsNumeric(v) Then Return NO_DATA
+        If Not oProps Is Nothing AndAlso Not oProps.NoDataValue Is Nothing AndAlso IsNumeric(oProps.NoDataValue) AndAlso CDbl(v) = CDbl(oProps.NoDataValue) Then Return NO_DATA
+        Return CDbl(v)
+    End Function
+
+    ''' <summary>A copy of the point (X, Y, Z, M) taken from the reference oFrom to oTo.</summary>
+    Public Function ProjectPoint(ByVal oPoint As IPoint, ByVal oFrom As ISpatialReference, ByVal oTo As ISpatialReference) As IPoint
+        Dim oNew As IPoint = New Point
+        CType(oNew, IZAware).ZAware = True
+        CType(oNew, IMAware).MAware = True
+        oNew.PutCoords(oPoint.X, oPoint.Y)
+        oNew.Z = oPoint.Z
+        oNew.M = oPoint.M
+        If oFrom Is Nothing Or oTo Is Nothing Then Return oNew
+        oNew.SpatialReference = oFrom
+        oNew.Project(oTo)
+        Return oNew
+    End Function
+
+    ''' <summary>
+    ''' A raster of nCols x nRows cells of dCellSize whose lower-left corner is (dX, dY), kept in
+    ''' memory (no file), one band of 32-bit integers, to be filled with IRasterEdit.
+    ''' </summary>
+    Public Function CreateInMemoryRasterDS(ByVal sName As String, ByVal dX As Double, ByVal dY As Double, ByVal nCols As Long, ByVal nRows As Long,
+                                           ByVal dCellSize As Double, ByVal oSR As ISpatialReference) As IRasterDataset
+        Dim oWSF As IWorkspaceFactory = New RasterWorkspaceFactory
+        Dim oRWS As IRasterWorkspace2 = oWSF.OpenFromFile(System.IO.Path.GetTempPath, 0)
+        Dim oOrigin As IPoint = New Point
+        oOrigin.PutCoords(dX, dY)
+        Return oRWS.CreateRasterDataset(sName, "MEM", oOrigin, CInt(nCols), CInt(nRows), dCellSize, dCellSize, 1, rstPixelType.PT_LONG, oSR, False)
+    End Function
+
+    ''' <summary>The raster dataset sName & sExtension of the folder sFolder (".asc" when sExtension is ""), or Nothing when it cannot be opened.</summary>
+    Public Function GetRasterDataset(ByVal sFolder As String, ByVal sName As String, ByVal sExtension As String) As IRasterDataset
+        Try
+            If Not sExtension Is Nothing AndAlso sExtension <> "" AndAlso Not sExtension.StartsWith(".") Then sExtension = "." & sExtension
+            If sExtension Is Nothing OrElse sExtension = "" Then sExtension = IIf(File.Exists(System.IO.Path.Combine(sFolder, sName)), "", ".asc")
+            Dim oWSF As IWorkspaceFactory = New RasterWorkspaceFactory
+            Dim oRWS As IRasterWorkspace = oWSF.OpenFromFile(sFolder, 0)
+            Return oRWS.OpenRasterDataset(sName & sExtension)
+        Catch ex As Exception
+            Trace.WriteLine(sFolder & " " & sName & sExtension & ": " & ex.Message, "GetRasterDataset")
+            Return Nothing
+        End Try
+    End Function
+
+#End Region
+
+#Region "Tablas de la geodatabase"
+
+    ''' <summary>The table sTable of the geodatabase sGeoPath (a .mdb file or a .gdb folder).</summary>
+    Public Function GetTableFromGeoDataBase(ByVal sGeoPath As String, ByVal sTable As String) As ITable
+        Return g_oGlobalsArcGis.GetTableFromGeoDataBase(sGeoPath, sTable)
+    End Function
+
+    ''' <summary>
+    ''' A cursor on the rows of sTable of the geodatabase sGeoPath meeting sWhere (all when ""), for
+    ''' update with bUpdate. With sOrderField the rows come ordered by it (sOrder "DESC" for
+    ''' descending); sSubFields limits the fields read.
+    ''' </summary>
+    Public Function getTabCursorFromGeodatabase(ByVal sGeoPath As String, ByVal sTable As String, ByVal sWhere As String, ByVal bUpdate As Boolean,
+                                                ByVal sSubFields As String, ByVal sOrderField As String, ByVal sOrder As String) As ICursor
+        Dim oTable As ITable = g_oGlobalsArcGis.GetTableFromGeoDataBase(sGeoPath, sTable)
+        Dim oFilter As IQueryFilter = New QueryFilter
+        Dim sClause As String = IIf(sWhere Is Nothing, "", sWhere)
+        If sOrderField <> "" Then sClause = IIf(sClause = "", "1=1", sClause) & " ORDER BY " & sOrderField & IIf(UCase(sOrder) = "DESC", " DESC", "")
+        If sClause <> "" Then oFilter.WhereClause = sClause
+        If sSubFields <> "" Then oFilter.SubFields = sSubFields
+        If bUpdate Then Return oTable.Update(oFilter, False)
+        Return oTable.Search(oFilter, False)
+    End Function
+
+#End Region
+
+#Region "Herramientas y edición"
+
+    ''' <summary>Leaves the application without a current tool (the pointer), so the active tool is deactivated; with bRefresh the map is redrawn.</summary>
+    Public Sub DeactivateTool(ByVal oApp As IApplication, Optional ByVal bRefresh As Boolean = False)
+        If oApp Is Nothing Then Exit Sub
+        oApp.CurrentTool = Nothing
+        If bRefresh AndAlso TypeOf oApp.Document Is IMxDocument Then CType(oApp.Document, IMxDocument).ActiveView.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Ends the edits of the project geodatabase: a transaction left open by a tool is committed, so
+    ''' what it stored is kept.
+    ''' </summary>
+    Public Sub StopEditing()
+        If g_oGlobalsArcGis Is Nothing OrElse g_oGlobalsArcGis.oTransaction Is Nothing Then Exit Sub
+        If g_oGlobalsArcGis.oTransaction.InTransaction Then g_oGlobalsArcGis.oTransaction.CommitTransaction()
+    End Sub
+
+#End Region
+
+End Module
