@@ -21,7 +21,7 @@ Imports ESRI.ArcGIS.Geoprocessor
 
 Partial Public Class cGlobalsArcMap
 
-    Private Function CrearCapaPk(oProj As cProjecte, aRed As String, lTabRamals As List(Of cTab_Ramals), dTick1 As Integer, dTick2 As Integer, LT1 As Integer, LT2 As Integer, refreshArcosVerticesdegments As Boolean) As Boolean
+    Friend Function CrearCapaPk(oProj As cProjecte, aRed As String, lTabRamals As List(Of cTab_Ramals), dTick1 As Integer, dTick2 As Integer, LT1 As Integer, LT2 As Integer, refreshArcosVerticesdegments As Boolean) As Boolean
         Me.oTransaction.StartTransaction()
 
         Dim oFClass As IFeatureClass = GetFClassFromGeoDataBase(Me.oGlobals.sGeoPath, "pk", True)

@@ -95,7 +95,7 @@ Partial Public Class cPerfilesL
     ''' - MinZvalue) * FactorExagera. For example, Z 245.3, MinZvalue 240, factor 10 and zero origin
     ''' give Y = 53.
     ''' </summary>
-    Public Function GetPolylinePerfilFromPoints(lArcosVertices As List(Of cArcosVertices), aProp As AVProperty, dZ As Double, OrigenX As Double, OrigenY As Double, MinZvalue As Integer, FactorExagera As Double, bColocaAcuerdos As Boolean) As IPolyline
+    Public Function GetPolylinePerfilFromPoints(lArcosVertices As List(Of cArcosVertices), aProp As AVProperty, Optional dZ As Double = 0, Optional OrigenX As Double = 0, Optional OrigenY As Double = 0, Optional MinZvalue As Integer = 0, Optional FactorExagera As Double = 1, Optional bColocaAcuerdos As Boolean = False) As IPolyline
         Dim pColl As IPointCollection4 = New Polyline
         Dim pPoint As IPoint
         Dim codeAcuerdo As Integer = -1

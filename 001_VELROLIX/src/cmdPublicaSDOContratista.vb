@@ -146,7 +146,7 @@ Public NotInheritable Class cmdPublicaSDOContratista
         dResult = MessageBox.Show(sTxt, "SIGOPRAM", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
         ' Only OK starts publishing. Cancel or closing the dialog leaves everything untouched.
         If dResult = Windows.Forms.DialogResult.OK Then
-            oSDO.PublicarSDO()
+            oSDO.PublicarSDO("PPI")
         End If
 
 

@@ -305,7 +305,7 @@ Public Class frmTab_Ramals
             ' changed, or for all branches when bUpdataAllBD is True.
             For Each _IdRamal In rlIdRamalsNewPK
                 'pk Principal
-                g_oGlobalsArcGis.CrearCapaPk(m_oProjecte, _IdRamal, g_PKMinTickdL, g_PKMajTickdL, g_PKMinTickL, g_PKMajTickL)
+                g_oGlobalsArcGis.CrearCapaPk(m_oProjecte, m_oProjecte.sRED, m_oProjecte.lTab_Ramals.FindAll(Function(w) w.IDRamal = _IdRamal), g_PKMinTickdL, g_PKMajTickdL, g_PKMinTickL, g_PKMajTickL, True)
                 ProgressBar1.Value = ProgressBar1.Value + 1
             Next
             g_oGlobalsArcGis.oMxDoc.ActivatedView.Refresh()
