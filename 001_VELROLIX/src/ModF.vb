@@ -3,8 +3,8 @@ Option Compare Text
 Imports ESRI.ArcGIS.Geodatabase
 
 ''' <summary>
-''' General functions: the selected network of a combo, the network's Meta values, PK labels and
-''' inch sizes.
+''' General functions: the selected network of a combo, the network's Meta values, PK labels, inch
+''' sizes and the keys allowed in numeric boxes.
 ''' </summary>
 Module ModF
 
@@ -85,6 +85,17 @@ Module ModF
             If Math.Abs(dNominal(i, 0) - dInches) < 0.001 Then Return CInt(dNominal(i, 1))
         Next
         Return CInt(Math.Round(dInches * 25.4))
+    End Function
+
+    ''' <summary>
+    ''' True when a key typed in a numeric box must be discarded: digits and control keys pass;
+    ''' with bDecimal also the decimal point, the comma and the minus sign.
+    ''' </summary>
+    Public Function TrapKey(ByVal iKey As Integer, ByVal bDecimal As Boolean) As Boolean
+        If iKey < 32 Then Return False
+        If iKey >= 48 And iKey <= 57 Then Return False
+        If bDecimal And (iKey = 44 Or iKey = 46 Or iKey = 45) Then Return False
+        Return True
     End Function
 
     ''' <summary>Inches of a text such as "2 1/2""" (whole part, a fraction, or both); 0 when it is not one.</summary>

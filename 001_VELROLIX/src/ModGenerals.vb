@@ -5,8 +5,8 @@ Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Framework
 
 ''' <summary>
-''' General helpers: the owner window of the add-in's forms, keys allowed in numeric boxes, writing
-''' text files and the document events of the commands.
+''' General helpers: the owner window of the add-in's forms, writing text files and the document
+''' events of the commands.
 ''' </summary>
 Module ModGenerals
 
@@ -56,17 +56,6 @@ Module ModGenerals
         If oOwner Is oForm Then Return iBefore
         If Not oForm.Owner Is oOwner Then oForm.Owner = oOwner
         Return iBefore
-    End Function
-
-    ''' <summary>
-    ''' True when a key typed in a numeric box must be discarded: digits and control keys pass;
-    ''' with bDecimal also the decimal point, the comma and the minus sign.
-    ''' </summary>
-    Public Function TrapKey(ByVal iKey As Integer, ByVal bDecimal As Boolean) As Boolean
-        If iKey < 32 Then Return False
-        If iKey >= 48 And iKey <= 57 Then Return False
-        If bDecimal And (iKey = 44 Or iKey = 46 Or iKey = 45) Then Return False
-        Return True
     End Function
 
     ''' <summary>Appends sText and a line end to the file (created when missing) in the named encoding ("ASCII", "UTF-8", ...).</summary>

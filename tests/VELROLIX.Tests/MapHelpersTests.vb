@@ -29,11 +29,11 @@ Public Class MapHelpersTests
 
     <Fact>
     Public Sub TrapKey_lets_digits_through_and_decimals_only_when_asked()
-        Assert.False(ModGenerals.TrapKey(Asc("7"), False))
-        Assert.False(ModGenerals.TrapKey(8, False))
-        Assert.True(ModGenerals.TrapKey(Asc(","), False))
-        Assert.False(ModGenerals.TrapKey(Asc(","), True))
-        Assert.True(ModGenerals.TrapKey(Asc("a"), True))
+        Assert.False(ModF.TrapKey(Asc("7"), False))
+        Assert.False(ModF.TrapKey(8, False))
+        Assert.True(ModF.TrapKey(Asc(","), False))
+        Assert.False(ModF.TrapKey(Asc(","), True))
+        Assert.True(ModF.TrapKey(Asc("a"), True))
     End Sub
 
     <Fact>
