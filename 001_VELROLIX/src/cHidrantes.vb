@@ -38,7 +38,7 @@ Partial Public Class cHidrantes
     Public Property Alivio_P As String
     Public Property Alivio_P_DN As String
     Public Property oNode As cNodos
-    Public Property lDimensionaTomas As List(Of Object) = New List(Of Object)
+    Public Property lDimensionaTomas As List(Of cDimensionadoHidrante.cDimensionaToma) = New List(Of cDimensionadoHidrante.cDimensionaToma)
 
     Public Sub New()
 
