@@ -1,0 +1,173 @@
+Imports System.IO
+Imports Mono.Data.Sqlite
+Imports Xunit
+
+''' <summary>
+''' The network model on a small sample network: a source N1, a fork at N2 with branch 1 going on
+''' to N3 and N5 and branch 2 leaving to N4.
+'''
+'''   N1 (0,0) --A1--> N2 (100,0) --A2--> N3 (200,0) --A4--> N5 (300,0)
+'''                      |
+'''                      A3 (branch 2)
+'''                      v
+'''                    N4 (100,50)
+''' </summary>
+Public Class NetworkModelTests
+
+    Private Const Red As String = "R1"
+
+    ''' <summary>A new geo.mdb (a SQLite file) with the sample network; returns its path.</summary>
+    Private Function NewSampleGeo() As String
+        Dim sDir = Path.Combine(Path.GetTempPath(), "net_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sDir)
+        Dim sPath = Path.Combine(sDir, "geo.mdb")
+        Using c As New SqliteConnection("Data Source=" & sPath)
+            c.Open()
+            Dim Exec = Sub(sql As String)
+                           Using cmd = c.CreateCommand()
+                               cmd.CommandText = sql
+                               cmd.ExecuteNonQuery()
+                           End Using
+                       End Sub
+            Exec("CREATE TABLE Nodos (OBJECTID INTEGER PRIMARY KEY, SHAPE POINT, IDNode TEXT, TIPUS TEXT, RED TEXT, TIPUS_RED TEXT, X DOUBLE, Y DOUBLE, Z DOUBLE, PMin DOUBLE, TURNO INTEGER)")
+            Exec("CREATE TABLE Arcos (OBJECTID INTEGER PRIMARY KEY, SHAPE POLYLINE, IDArc TEXT, NINI TEXT, NFIN TEXT, TIPUS TEXT, RED TEXT, IDRamal INTEGER, TUB_DINT DOUBLE, TUB_Q DOUBLE, pki DOUBLE)")
+            Dim Nodo = Sub(id As String, t As String, x As Double, y As Double, z As Double)
+                           Exec(String.Format(Globalization.CultureInfo.InvariantCulture,
+                                "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, TIPUS_RED, X, Y, Z, PMin, TURNO) VALUES ('POINT ZM ({1} {2} {3} NaN)', '{0}', '{4}', 'R1', '{5}', {1}, {2}, {3}, 30, -1)",
+                                id, x, y, z, t, If(t = "RES", Red, "")))
+                       End Sub
+            Nodo("N1", "RES", 0, 0, 100)
+            Nodo("N2", "NUS", 100, 0, 95)
+            Nodo("N3", "NUS", 200, 0, 90)
+            Nodo("N4", "TOM", 100, 50, 92)
+            Nodo("N5", "TOM", 300, 0, 85)
+            Dim Arco = Sub(id As String, ini As String, fin As String, ram As Integer, dint As Double, q As Double, wkt As String)
+                           Exec(String.Format(Globalization.CultureInfo.InvariantCulture,
+                                "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED, IDRamal, TUB_DINT, TUB_Q, pki) VALUES ('{6}', '{0}', '{1}', '{2}', 'R', 'R1', {3}, {4}, {5}, 0)",
+                                id, ini, fin, ram, dint, q, wkt))
+                       End Sub
+            Arco("A1", "N1", "N2", 1, 300, 30, "LINESTRING Z (0 0 100, 60 0 97, 100 0 95)")
+            Arco("A2", "N2", "N3", 1, 250, 20, "LINESTRING Z (100 0 95, 200 0 90)")
+            Arco("A3", "N2", "N4", 2, 110, 10, "LINESTRING Z (100 0 95, 100 30 93, 100 50 92)")
+            Arco("A4", "N3", "N5", 1, 200, 20, "LINESTRING Z (200 0 90, 300 0 85)")
+        End Using
+        Return sPath
+    End Function
+
+    Private Function ConnString(sPath As String) As String
+        Return "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & sPath
+    End Function
+
+    ''' <summary>Loads nodes and arcs of the sample and links child and parent arcs of each node.</summary>
+    Private Function Carga(ByRef lNodos As List(Of cNodos), ByRef dicNodos As Dictionary(Of String, cNodos)) As List(Of cArcos)
+        Dim sPath = NewSampleGeo()
+        Dim oNod As New cNodos(ConnString(sPath))
+        dicNodos = New Dictionary(Of String, cNodos)
+        lNodos = oNod.GetListOfNodes(Red, True, dicNodos)
+        oNod.Dispose()
+        Dim bErr As Boolean
+        Dim dicArcos As New Dictionary(Of String, cArcos)
+        Dim lArcos = New cArcos(sPath).GetListOfArcs(dicNodos, Red, True, dicArcos, bErr, False, "")
+        Assert.False(bErr)
+        For Each n In lNodos
+            n.SetListArcsFillsOfNode(n, lArcos)
+            n.SetArcPareOfNode(n, lArcos)
+        Next
+        Return lArcos
+    End Function
+
+    <Fact>
+    Public Sub Sample_network_loads_arcs_with_their_nodes_and_ordered_vertices()
+        Dim lNodos As List(Of cNodos) = Nothing, dic As Dictionary(Of String, cNodos) = Nothing
+        Dim lArcos = Carga(lNodos, dic)
+        Assert.Equal(5, lNodos.Count)
+        Assert.Equal(4, lArcos.Count)
+        Dim a1 = lArcos.Find(Function(w) w.IDArc = "A1")
+        Assert.Same(dic("N1"), a1.lNodesArc(0))
+        Assert.Same(dic("N2"), a1.lNodesArc(1))
+        Assert.Equal(1, a1.iRamalId)
+        Assert.Equal(3, a1.lVertices.Count)
+        Assert.Equal(New Double() {0, 60, 100}, a1.lVertices.Select(Function(v) v.pkIn).ToArray())
+        Assert.Equal(97.0, a1.lVertices(1).Z)
+        Assert.Equal(100.0, a1.dLongitud, 6)
+        ' The fork: N2 has A2 and A3 as child arcs and A1 as parent arc.
+        Assert.Equal({"A2", "A3"}, dic("N2").lArcsFills.Select(Function(w) w.IDArc).OrderBy(Function(s) s).ToArray())
+        Assert.Same(a1, dic("N2").oArcPare)
+        Assert.Null(dic("N1").oArcPare)
+    End Sub
+
+    <Fact>
+    Public Sub PK_of_a_point_is_measured_along_the_arc_from_its_start()
+        Dim lNodos As List(Of cNodos) = Nothing, dic As Dictionary(Of String, cNodos) = Nothing
+        Dim lArcos = Carga(lNodos, dic)
+        Dim a3 = lArcos.Find(Function(w) w.IDArc = "A3")
+        ' A point beside the second segment, 10 m past the bend at (100,30): PK 30 + 10.
+        Assert.Equal(40.0, a3.GetPk(103, 40), 6)
+        ' Beyond the end it stays at the end.
+        Assert.Equal(50.0, a3.GetPk(100, 80), 6)
+    End Sub
+
+    <Fact>
+    Public Sub Downstream_nodes_are_those_inside_the_node_LR_range()
+        Dim n1 As New cNodos With {.IDNode = "N1", .L = 1, .R = 10}
+        Dim n2 As New cNodos With {.IDNode = "N2", .L = 2, .R = 7}
+        Dim n3 As New cNodos With {.IDNode = "N3", .L = 3, .R = 4}
+        Dim n4 As New cNodos With {.IDNode = "N4", .L = 5, .R = 6}
+        Dim n5 As New cNodos With {.IDNode = "N5", .L = 8, .R = 9}
+        Dim lAll As New List(Of cNodos) From {n5, n4, n3, n2, n1}
+        n2.GetNodesDownStream(n2, lAll)
+        Assert.Equal({"N3", "N4"}, n2.lNodosAvall.Select(Function(w) w.IDNode).ToArray())
+        n1.GetNodesDownStream(n1, lAll)
+        Assert.Equal({"N2", "N3", "N4", "N5"}, n1.lNodosAvall.Select(Function(w) w.IDNode).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Branches_follow_the_widest_pipe_at_a_fork_and_flag_their_first_node()
+        Dim lNodos As List(Of cNodos) = Nothing, dic As Dictionary(Of String, cNodos) = Nothing
+        Dim lArcos = Carga(lNodos, dic)
+        Dim oRamals As New cRamals(dic("N1"))
+        oRamals.ClasificaRamals(dic("N1"), 10, Enumerations.enumOptimitzationMode.HazenDN)
+        Dim Ram = Function(id As String) lArcos.Find(Function(w) w.IDArc = id).iRamalId
+        Assert.Equal(10, Ram("A1"))
+        Assert.Equal(10, Ram("A2"))
+        Assert.Equal(10, Ram("A4"))
+        Assert.Equal(11, Ram("A3"))
+        oRamals.FindFlagNodes(Red)
+        Assert.Equal(10, dic("N1").idRamalGen)
+        Assert.Equal(11, dic("N2").idRamalGen)
+        Assert.Equal(1, dic("N2").FlagNode)
+        Assert.Equal(0, dic("N3").FlagNode)
+    End Sub
+
+    <Fact>
+    Public Sub Opening_probability_is_the_month_volume_over_the_outlet_capacity()
+        Dim oDot As New cDotaciones With {.M7 = 1080}
+        Dim oPat As New cPatronesReg With {.HRiego = 10, .DRiego = 30, .QCoberturaTotal = 10, .oDotacio = oDot}
+        Dim oTom As New cNodos With {.TIPUS = "TOM", .oPatroReg = oPat, .dSuperficieMaj = 10000, .dSuperficieDominada = 10000, .iMes = 7}
+        oTom.CalcularCaudalNominal(oTom)
+        Assert.Equal(10.0, oTom.Qn, 6)
+        oTom.CalcularProbabilidadAbertura(oTom)
+        ' 1080 m3 over 10 l/s * 3.6 * 10 h * 30 days = 10800 m3.
+        Assert.Equal(0.1, oTom.dProbAbertura, 6)
+    End Sub
+
+    <Fact>
+    Public Sub Design_flow_is_Clements_mean_plus_U_standard_deviations()
+        Dim lTomas As New List(Of cNodos)
+        For i As Integer = 1 To 4
+            lTomas.Add(New cNodos With {.IDNode = "T" & i, .TIPUS = "TOM", .Qn = 10, .dProbAbertura = 0.25, .TURNO = If(i <= 2, 1, 2), .dSuperficieDominada = 5000})
+        Next
+        Dim oHC As New cHydraulicCalculations(New List(Of cGarantiaSuministro) From {New cGarantiaSuministro(95, 1.645)}, lTomas, Nothing)
+        oHC.CalcularCaudalAcumulado(7, -1)
+        ' Mean 4 * 0.25 * 10 = 10; variance 4 * 0.25 * 0.75 * 100 = 75.
+        Assert.Equal(10.0, oHC.dCaudalMedio, 6)
+        Assert.Equal(75.0, oHC.dVariancia, 6)
+        Assert.Equal(10 + 1.645 * Math.Sqrt(75), oHC.dCaudalAcumulado, 6)
+        Assert.Equal(4, oHC.Ntomas)
+        Assert.Equal(20000.0, oHC.dSupAcumulada, 6)
+        ' In turns, the outlets of the turn all open.
+        oHC.CalcularCaudalAcumulado(7, 2)
+        Assert.Equal(20.0, oHC.dCaudalAcumulado, 6)
+    End Sub
+
+End Class
