@@ -73,8 +73,8 @@ Partial Public Class cGlobalsArcMap
             If g_oLicense Is Nothing Then Return False
             If Not g_oLicense.bLicenciaValida And Not g_oLicense.bDemoMode Then Return False
         End If
-        If oGlobals.sGeoPath Is Nothing OrElse Not File.Exists(oGlobals.sGeoPath) Then
-            If Not oStatusBar Is Nothing Then oStatusBar.Message(0) = "No hay proyecto: " & oGlobals.sGeoPath
+        If oGlobals.sGeoPath Is Nothing Then
+            StatusMessage("No hay proyecto abierto.")
             Return False
         End If
 
@@ -85,7 +85,9 @@ Partial Public Class cGlobalsArcMap
                 sWorkSpaceType = IIf(oWorkspace.Type = esriWorkspaceType.esriRemoteDatabaseWorkspace, "SDE", "LOCAL")
             End If
         Catch ex As Exception
-            MsgBox("No se puede abrir " & oGlobals.sGeoPath & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "SIGOPRAM")
+            Trace.WriteLine(ex.Message, "GetProjectFClasses")
+            StatusMessage("No se puede abrir " & oGlobals.sGeoPath)
+            oWorkspace = Nothing
             Return False
         End Try
 
@@ -109,16 +111,21 @@ Partial Public Class cGlobalsArcMap
         oIRUFClass = OpenProjectFClass("IRU")
         If oArcFClass Is Nothing Or oNodFClass Is Nothing Then Return False
 
-        oSRVector = CType(oArcFClass, IGeoDataset).SpatialReference
         OpenMDT()
 
         ' Copias para el código antiguo.
         g_workspace = oWorkspace
         g_ArcFClass = oArcFClass
         g_NodFClass = oNodFClass
+        g_ParFClass = oParFClass
         g_strWSType = sWorkSpaceType
         Return True
     End Function
+
+    ''' <summary>Shows sMsg in the host's status bar, when there is one.</summary>
+    Private Sub StatusMessage(ByVal sMsg As String)
+        If Not oStatusBar Is Nothing Then oStatusBar.Message(0) = sMsg
+    End Sub
 
     ''' <summary>Opens a personal (.mdb) or file (.gdb) geodatabase.</summary>
     Public Shared Function OpenGeoWorkspace(ByVal sPath As String) As IWorkspace
@@ -147,10 +154,9 @@ Partial Public Class cGlobalsArcMap
         If Not oMDT Is Nothing AndAlso oMDT.RasterDataset.CompleteName = oGlobals.sMDTPath Then Exit Sub
         Try
             Dim oRWSF As IWorkspaceFactory = New RasterWorkspaceFactoryClass
-            Dim oRWS As IRasterWorkspace = oRWSF.OpenFromFile(Path.GetDirectoryName(oGlobals.sMDTPath), 0)
-            Dim oRDS As IRasterDataset = oRWS.OpenRasterDataset(Path.GetFileName(oGlobals.sMDTPath))
+            Dim oRWS As IRasterWorkspace = oRWSF.OpenFromFile(IO.Path.GetDirectoryName(oGlobals.sMDTPath), 0)
+            Dim oRDS As IRasterDataset = oRWS.OpenRasterDataset(IO.Path.GetFileName(oGlobals.sMDTPath))
             oMDT = oRDS.CreateDefaultRaster
-            oSRRaster = CType(oRDS, IGeoDataset).SpatialReference
         Catch ex As Exception
             Trace.WriteLine(oGlobals.sMDTPath & ": " & ex.Message, "OpenMDT")
             oMDT = Nothing

@@ -81,6 +81,8 @@ Namespace ESRI.ArcGIS.Geodatabase
         Friend ReadOnly Conn As SqliteConnection
         Friend InTransaction As Boolean
         Private ReadOnly m_fields As New Dictionary(Of String, Fields)(StringComparer.OrdinalIgnoreCase)
+        Private m_schemaVersion As Long = -1
+        Private m_identity As String
 
         Private Sub New(file As String)
             FilePath = file
@@ -95,13 +97,31 @@ Namespace ESRI.ArcGIS.Geodatabase
             If full Is Nothing Then Return New GdbStore(":memory:")
             SyncLock s_open
                 Dim st As GdbStore = Nothing
-                If Not s_open.TryGetValue(full, st) Then
+                ' A file deleted or replaced since it was opened (a test or a copy writing a new geo.mdb at the same
+                ' path) gets a new connection; the old one would still read the old file.
+                If s_open.TryGetValue(full, st) AndAlso Not st.InTransaction AndAlso
+                   (Not File.Exists(full) OrElse FileIdentity(full) <> st.m_identity) Then
+                    s_open.Remove(full)
+                    st = Nothing
+                End If
+                If st Is Nothing Then
                     If Not File.Exists(full) Then Throw New Runtime.InteropServices.COMException("Geodatabase not found: " & dbFile, &H80040228)
                     st = New GdbStore(full)
+                    st.m_identity = FileIdentity(full)
                     s_open(full) = st
                 End If
                 Return st
             End SyncLock
+        End Function
+
+        ' The device and inode of a file ("" when they cannot be read).
+        Private Shared Function FileIdentity(p As String) As String
+            Try
+                Dim info As New Mono.Unix.UnixFileInfo(p)
+                Return info.Device & ":" & info.Inode
+            Catch ex As Exception
+                Return ""
+            End Try
         End Function
 
         ''' <summary>A fresh in-memory database (raster attribute tables, spreadsheet sheets).</summary>
@@ -119,32 +139,63 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
 
         Friend Function Execute(sql As String, ParamArray args() As Object) As Integer
-            Using cmd As SqliteCommand = NewCommand(sql, args)
-                Return cmd.ExecuteNonQuery()
-            End Using
+            Try
+                Using cmd As SqliteCommand = NewCommand(sql, args)
+                    Return cmd.ExecuteNonQuery()
+                End Using
+            Catch ex As SqliteException
+                Throw SqlError(ex, sql)
+            End Try
         End Function
 
         Friend Function Scalar(sql As String, ParamArray args() As Object) As Object
-            Using cmd As SqliteCommand = NewCommand(sql, args)
-                Return cmd.ExecuteScalar()
-            End Using
+            Try
+                Using cmd As SqliteCommand = NewCommand(sql, args)
+                    Return cmd.ExecuteScalar()
+                End Using
+            Catch ex As SqliteException
+                Throw SqlError(ex, sql)
+            End Try
+        End Function
+
+        ' A SQLite error as the host reports a failed statement: a COM error naming the statement.
+        Private Shared Function SqlError(ex As SqliteException, sql As String) As Exception
+            Return New Runtime.InteropServices.COMException("An invalid SQL statement was used. " & ex.Message.Replace(vbLf, " ") & " [" & sql & "]", ex)
         End Function
 
         ''' <summary>Runs a query and returns every row, each value as SQLite stored it (Int64, Double, String, Byte(), DBNull).</summary>
         Friend Function Query(sql As String, ParamArray args() As Object) As List(Of Object())
             Dim rows As New List(Of Object())
-            Using cmd As SqliteCommand = NewCommand(sql, args)
-                Using r As SqliteDataReader = cmd.ExecuteReader()
-                    While r.Read()
-                        Dim vals(r.FieldCount - 1) As Object
-                        For i As Integer = 0 To r.FieldCount - 1
-                            vals(i) = RawValue(r, i)
-                        Next
-                        rows.Add(vals)
-                    End While
+            Try
+                Using cmd As SqliteCommand = NewCommand(sql, args)
+                    Using r As SqliteDataReader = cmd.ExecuteReader()
+                        While r.Read()
+                            Dim vals(r.FieldCount - 1) As Object
+                            For i As Integer = 0 To r.FieldCount - 1
+                                vals(i) = RawValue(r, i)
+                            Next
+                            rows.Add(vals)
+                        End While
+                    End Using
                 End Using
-            End Using
+            Catch ex As SqliteException
+                Throw SqlError(ex, sql)
+            End Try
             Return rows
+        End Function
+
+        ''' <summary>A column read as stored: wrapped so that the driver does not convert it by its declared type
+        ''' (a SHAPE column declared POINT would otherwise come back as a number).</summary>
+        Friend Shared Function RawColumn(name As String) As String
+            Return "coalesce(" & JetSql.QuoteIdent(name) & ", NULL)"
+        End Function
+
+        Friend Shared Function RawColumns(flds As IFields) As String
+            Dim cols As New List(Of String)
+            For i As Integer = 0 To flds.FieldCount - 1
+                cols.Add(RawColumn(flds.Field(i).Name))
+            Next
+            Return If(cols.Count = 0, "*", String.Join(", ", cols))
         End Function
 
         Private Shared Function RawValue(r As SqliteDataReader, i As Integer) As Object
@@ -183,6 +234,12 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
 
         Friend Function GetFields(table As String) As Fields
+            ' A schema change made anywhere (ExecuteSQL, another connection) drops the cached field lists.
+            Dim ver As Long = Convert.ToInt64(Scalar("PRAGMA schema_version"))
+            If ver <> m_schemaVersion Then
+                m_fields.Clear()
+                m_schemaVersion = ver
+            End If
             Dim f As Fields = Nothing
             If m_fields.TryGetValue(table, f) Then Return f
             f = New Fields
@@ -266,7 +323,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                     If TypeOf v Is Boolean Then Return If(CBool(v), "True", "False")
                     If TypeOf v Is Date Then Return JetSql.FormatDate(CDate(v))
                     Dim s As String = CStr(v)
-                    If fld.Length > 0 AndAlso s.Length > fld.Length Then
+                    If TypeOf fld Is Field AndAlso CType(fld, Field).EnforcesLength AndAlso s.Length > fld.Length Then
                         Throw New Runtime.InteropServices.COMException("The value is longer than the field " & fld.Name & " allows.", &H80041044)
                     End If
                     Return s

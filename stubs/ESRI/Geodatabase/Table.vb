@@ -1,23 +1,39 @@
 ' Stand-in for the host's tables and feature classes (ITable, IFeatureClass, IObjectClass, IClass, IDataset): each is
-' one SQLite table (layout in Fields.vb). Searches read their rows at once into the cursor, so a cursor never holds
+' one SQLite table (layout in Fields.vb). Members carry the interface member names and are public, so that late-bound
+' calls on Object variables find them as they find the host's. Searches read their rows at once into the cursor, so a cursor never holds
 ' the database while the add-in writes through another one; inserts, updates and deletes go to SQLite at once.
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geometry
 
 Namespace ESRI.ArcGIS.Geodatabase
 
+    ''' <summary>A table (ITable, IObjectClass, IDataset); a table with a SHAPE column is a GdbFeatureClass.</summary>
     Friend Class GdbTable
-        Implements ITable, IFeatureClass, IDataset
+        Implements ITable, IObjectClass, IDataset
 
         Friend ReadOnly Store As GdbStore
-        Friend ReadOnly Workspace As IWorkspace
+        Private ReadOnly m_workspace As IWorkspace
         Friend ReadOnly TableName As String
 
         Friend Sub New(store As GdbStore, workspace As IWorkspace, tableName As String)
             Me.Store = store
-            Me.Workspace = workspace
+            m_workspace = workspace
             Me.TableName = tableName
         End Sub
+
+        ''' <summary>The table object for a stored table: a feature class when it has a SHAPE column.</summary>
+        Friend Shared Function Create(store As GdbStore, workspace As IWorkspace, tableName As String) As GdbTable
+            Dim t As New GdbTable(store, workspace, tableName)
+            If t.IsFeatureClass Then Return New GdbFeatureClass(store, workspace, tableName)
+            Return t
+        End Function
+
+        Friend Function MakeRow(flds As Fields, raw() As Object) As GdbRow
+            For i As Integer = 0 To flds.FieldCount - 1
+                If flds.Field(i).Type = esriFieldType.esriFieldTypeGeometry Then Return New GdbFeature(Me, flds, raw)
+            Next
+            Return New GdbRow(Me, flds, raw)
+        End Function
 
         Friend ReadOnly Property FieldList As Fields
             Get
@@ -45,7 +61,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
-        Private ReadOnly Property QName As String
+        Protected ReadOnly Property QName As String
             Get
                 Return JetSql.QuoteIdent(TableName)
             End Get
@@ -124,13 +140,13 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
-        Private ReadOnly Property IDataset_Workspace As IWorkspace Implements IDataset.Workspace
+        Public ReadOnly Property Workspace As IWorkspace Implements IDataset.Workspace
             Get
-                Return Workspace
+                Return m_workspace
             End Get
         End Property
 
-        Public ReadOnly Property DatasetType As esriDatasetType Implements IDataset.Type
+        Public ReadOnly Property Type As esriDatasetType Implements IDataset.Type
             Get
                 Return If(IsFeatureClass, esriDatasetType.esriDTFeatureClass, esriDatasetType.esriDTTable)
             End Get
@@ -141,7 +157,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         ''' <summary>The rows that a filter selects (all rows for Nothing), in OBJECTID order.</summary>
         Friend Function Select_(filter As IQueryFilter, Optional oids As ICollection(Of Integer) = Nothing) As List(Of GdbRow)
             Dim flds As Fields = FieldList
-            Dim sql As String = "SELECT * FROM " & QName
+            Dim sql As String = "SELECT " & GdbStore.RawColumns(flds) & " FROM " & QName
             Dim conds As New List(Of String)
             If filter IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(filter.WhereClause) Then
                 conds.Add("(" & JetSql.TranslateExpression(filter.WhereClause) & ")")
@@ -160,18 +176,18 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim si As Integer = ShapeIndex
             For Each raw As Object() In Store.Query(sql)
                 If test IsNot Nothing AndAlso Not test(raw(si)) Then Continue For
-                rows.Add(New GdbRow(Me, flds, raw))
+                rows.Add(MakeRow(flds, raw))
             Next
             Return rows
         End Function
 
         Friend Function RowByOid(oid As Integer) As GdbRow
             Dim flds As Fields = FieldList
-            Dim found As List(Of Object()) = Store.Query("SELECT * FROM " & QName & " WHERE OBJECTID = @p0", oid)
+            Dim found As List(Of Object()) = Store.Query("SELECT " & GdbStore.RawColumns(flds) & " FROM " & QName & " WHERE OBJECTID = @p0", oid)
             If found.Count = 0 Then
                 Throw New Runtime.InteropServices.COMException("A requested row object could not be located.", &H80040952)
             End If
-            Return New GdbRow(Me, flds, found(0))
+            Return MakeRow(flds, found(0))
         End Function
 
         Friend Function Count(filter As IQueryFilter) As Integer
@@ -239,7 +255,9 @@ Namespace ESRI.ArcGIS.Geodatabase
             For i As Integer = 0 To raw.Length - 1
                 raw(i) = DBNull.Value
             Next
-            Return New GdbRow(Me, flds, raw) With {.IsBuffer = True}
+            Dim b As GdbRow = MakeRow(flds, raw)
+            b.IsBuffer = True
+            Return b
         End Function
 
         Friend Function NewStoredRow() As GdbRow
@@ -261,21 +279,32 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return RowByOid(OID)
         End Function
 
-        Private Function ITable_Search(QueryFilter As IQueryFilter, Recycling As Boolean) As ICursor Implements ITable.Search
+        Public Function Search(QueryFilter As IQueryFilter, Recycling As Boolean) As ICursor Implements ITable.Search
             Return New GdbCursor(Me, Select_(QueryFilter), GdbCursor.CursorMode.Search)
         End Function
 
-        Private Function ITable_Update(QueryFilter As IQueryFilter, Recycling As Boolean) As ICursor Implements ITable.Update
+        Public Function Update(QueryFilter As IQueryFilter, Recycling As Boolean) As ICursor Implements ITable.Update
             Return New GdbCursor(Me, Select_(QueryFilter), GdbCursor.CursorMode.Update)
         End Function
 
-        Private Function ITable_Insert(useBuffering As Boolean) As ICursor Implements ITable.Insert
+        Public Function Insert(useBuffering As Boolean) As ICursor Implements ITable.Insert
             Return New GdbCursor(Me, Nothing, GdbCursor.CursorMode.Insert)
         End Function
 
         Public Function RowCount(QueryFilter As IQueryFilter) As Integer Implements ITable.RowCount
             Return Count(QueryFilter)
         End Function
+
+    End Class
+
+    ''' <summary>A feature class (IFeatureClass): a table with a SHAPE column.</summary>
+    Friend Class GdbFeatureClass
+        Inherits GdbTable
+        Implements IFeatureClass
+
+        Friend Sub New(store As GdbStore, workspace As IWorkspace, tableName As String)
+            MyBase.New(store, workspace, tableName)
+        End Sub
 
         ' ---- IFeatureClass ----
 
@@ -291,15 +320,15 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return RowByOid(ID)
         End Function
 
-        Public Function Search(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Search
+        Public Shadows Function Search(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Search
             Return New GdbCursor(Me, Select_(filter), GdbCursor.CursorMode.Search)
         End Function
 
-        Public Function Update(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Update
+        Public Shadows Function Update(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Update
             Return New GdbCursor(Me, Select_(filter), GdbCursor.CursorMode.Update)
         End Function
 
-        Public Function Insert(useBuffering As Boolean) As IFeatureCursor Implements IFeatureClass.Insert
+        Public Shadows Function Insert(useBuffering As Boolean) As IFeatureCursor Implements IFeatureClass.Insert
             Return New GdbCursor(Me, Nothing, GdbCursor.CursorMode.Insert)
         End Function
 
@@ -324,15 +353,12 @@ Namespace ESRI.ArcGIS.Geodatabase
                     Case "POLYLINE", "LINESTRING", "MULTILINESTRING" : Return esriGeometryType.esriGeometryPolyline
                     Case "POLYGON", "MULTIPOLYGON" : Return esriGeometryType.esriGeometryPolygon
                 End Select
-                Dim first As Object = Store.Scalar("SELECT " & JetSql.QuoteIdent(FieldList.Field(si).Name) & " FROM " & QName &
+                Dim first As Object = Store.Scalar("SELECT " & GdbStore.RawColumn(FieldList.Field(si).Name) & " FROM " & QName &
                                                    " WHERE " & JetSql.QuoteIdent(FieldList.Field(si).Name) & " IS NOT NULL LIMIT 1")
                 If first Is Nothing OrElse TypeOf first Is DBNull Then Return esriGeometryType.esriGeometryNull
                 Return ShapeText.WktType(CStr(first))
             End Get
         End Property
-
-        ' ---- IObjectClass members reached through IFeatureClass ----
-
     End Class
 
     ''' <summary>The name object of a table (IDataset.FullName): opening it gives the table back.</summary>
