@@ -1,5 +1,21 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmPanelControl
     Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
 
     'NOTA: el Diseñador de Windows Forms necesita el siguiente procedimiento
     'Se puede modificar usando el Diseñador de Windows Forms.  
@@ -2003,4 +2019,131 @@ Partial Class frmPanelControl
 
     End Sub
 
+    Friend WithEvents cmdExport As System.Windows.Forms.Button
+    Friend WithEvents cmdIMPORTAR As System.Windows.Forms.Button
+    Friend WithEvents chkFiltra3 As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdExportEPANET As System.Windows.Forms.Button
+    Friend WithEvents cmdEPANET As System.Windows.Forms.Button
+    Friend WithEvents SplitContainer2 As System.Windows.Forms.SplitContainer
+    Friend WithEvents ChkFiltraPar As System.Windows.Forms.CheckBox
+    Friend WithEvents chkVerDesconectadas As System.Windows.Forms.CheckBox
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents Button23 As System.Windows.Forms.Button
+    Friend WithEvents Button22 As System.Windows.Forms.Button
+    Friend WithEvents Button16 As System.Windows.Forms.Button
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents Button21 As System.Windows.Forms.Button
+    Friend WithEvents txtUSLength As System.Windows.Forms.TextBox
+    Friend WithEvents txtNode As System.Windows.Forms.TextBox
+    Friend WithEvents Button20 As System.Windows.Forms.Button
+    Friend WithEvents Button18 As System.Windows.Forms.Button
+    Friend WithEvents Button19 As System.Windows.Forms.Button
+    Friend WithEvents Button17 As System.Windows.Forms.Button
+    Friend WithEvents Button15 As System.Windows.Forms.Button
+    Friend WithEvents Button14 As System.Windows.Forms.Button
+    Friend WithEvents Button12 As System.Windows.Forms.Button
+    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox5 As System.Windows.Forms.CheckBox
+    Friend WithEvents Button8 As System.Windows.Forms.Button
+    Friend WithEvents Button7 As System.Windows.Forms.Button
+    Friend WithEvents Button6 As System.Windows.Forms.Button
+    Friend WithEvents Button5 As System.Windows.Forms.Button
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents cmdCalcular As System.Windows.Forms.Button
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents DGridDotaciones As System.Windows.Forms.DataGridView
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents chkVerTodas As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdGraphic As System.Windows.Forms.Button
+    Friend WithEvents cmdEditar As System.Windows.Forms.Button
+    Friend WithEvents cmdCancel As System.Windows.Forms.Button
+    Friend WithEvents lstIDRegs As System.Windows.Forms.ListBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents cmdGuardar As System.Windows.Forms.Button
+    Friend WithEvents DGridPatrones As System.Windows.Forms.DataGridView
+    Friend WithEvents OBJECTID As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ID_REG As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ID_Dot As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents Mes As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents CFC As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents HRiego As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DRiego As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DotMenor As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ClassArea As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DotMayor As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents PEmisor As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents HEmisor As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents PerdFiltroCP As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents PerdVHV As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents PerdFiltro As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ErrTopo As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents PercPerdPar As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents IncArea As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents QCoberturaTotal As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents HReserva As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ExplotSupMin As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ExplotSupMax As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents lblAlertaHidrantes As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents txtTotal As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents txtCostHidrants As System.Windows.Forms.TextBox
+    Friend WithEvents Button9 As System.Windows.Forms.Button
+    Friend WithEvents DGridResumPatron As System.Windows.Forms.DataGridView
+    Friend WithEvents Column8 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column9 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column10 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column11 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column12 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column7 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column13 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column14 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column15 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents cmdSaveSimul As System.Windows.Forms.Button
+    Friend WithEvents DGridSimulaciones As System.Windows.Forms.DataGridView
+    Friend WithEvents Column1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column6 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Hbassa As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Q As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column5 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column16 As System.Windows.Forms.DataGridViewButtonColumn
+    Friend WithEvents Column17 As System.Windows.Forms.DataGridViewButtonColumn
+    Friend WithEvents Button11 As System.Windows.Forms.Button
+    Friend WithEvents Button10 As System.Windows.Forms.Button
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txtCostTotal As System.Windows.Forms.TextBox
+    Friend WithEvents txtCost2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtCost3 As System.Windows.Forms.TextBox
+    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents txtHi As System.Windows.Forms.TextBox
+    Friend WithEvents txtHf As System.Windows.Forms.TextBox
+    Friend WithEvents txtDPunta As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents txtPercent As System.Windows.Forms.TextBox
+    Friend WithEvents chkCropAsignOpt As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdAssignCrops As System.Windows.Forms.Button
+    Friend WithEvents MSChartCrops As System.Windows.Forms.DataVisualization.Charting.Chart
+    Friend WithEvents lstCrops As System.Windows.Forms.CheckedListBox
+    Friend WithEvents Button13 As System.Windows.Forms.Button
+    Friend WithEvents cmdExportHydrogen As System.Windows.Forms.Button
+    Friend WithEvents DDridPatronSimul As System.Windows.Forms.DataGridView
 End Class

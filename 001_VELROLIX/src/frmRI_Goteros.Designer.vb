@@ -1,5 +1,21 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmRI_Goteros
     Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
 
     'NOTA: el Diseñador de Windows Forms necesita el siguiente procedimiento
     'Se puede modificar usando el Diseñador de Windows Forms.  
@@ -1130,4 +1146,92 @@ Partial Class frmRI_Goteros
 
     End Sub
 
+    Friend WithEvents cbxArcos As System.Windows.Forms.ComboBox
+    Friend WithEvents lnkRecuperarseleccion As System.Windows.Forms.LinkLabel
+    Friend WithEvents MSChartQH As System.Windows.Forms.DataVisualization.Charting.Chart
+    Friend WithEvents txtTurno As System.Windows.Forms.TextBox
+    Friend WithEvents txtPMinNodoFinal As System.Windows.Forms.TextBox
+    Friend WithEvents lblTurno As System.Windows.Forms.Label
+    Friend WithEvents lblPmin As System.Windows.Forms.Label
+    Friend WithEvents txtdH As System.Windows.Forms.TextBox
+    Friend WithEvents chkPabs As System.Windows.Forms.CheckBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents cmdCalcular As System.Windows.Forms.Button
+    Friend WithEvents txtPMaxima As System.Windows.Forms.TextBox
+    Friend WithEvents txtPMinAuto As System.Windows.Forms.TextBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents lblPMinAutoFin As System.Windows.Forms.Label
+    Friend WithEvents txtPin As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents chkCenterMap As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtQTotalGoterosLS As System.Windows.Forms.TextBox
+    Friend WithEvents txtQTotalGoterosLH As System.Windows.Forms.TextBox
+    Friend WithEvents txtZini As System.Windows.Forms.TextBox
+    Friend WithEvents txtNTotalEmis As System.Windows.Forms.TextBox
+    Friend WithEvents txtPest As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents txtPDinFin As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents txtL As System.Windows.Forms.TextBox
+    Friend WithEvents txtPestIni As System.Windows.Forms.TextBox
+    Friend WithEvents txtPDinIni As System.Windows.Forms.TextBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents txtZFin As System.Windows.Forms.TextBox
+    Friend WithEvents txtNFin As System.Windows.Forms.TextBox
+    Friend WithEvents txtNINI As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtNLineas As System.Windows.Forms.TextBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents txtPMaxGotero As System.Windows.Forms.TextBox
+    Friend WithEvents txtPMinGotero As System.Windows.Forms.TextBox
+    Friend WithEvents txtEspacio As System.Windows.Forms.TextBox
+    Friend WithEvents txtQLs As System.Windows.Forms.TextBox
+    Friend WithEvents txtQLH As System.Windows.Forms.TextBox
+    Friend WithEvents txtK As System.Windows.Forms.TextBox
+    Friend WithEvents txtDmm As System.Windows.Forms.TextBox
+    Friend WithEvents txtRmm As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtC As System.Windows.Forms.TextBox
+    Friend WithEvents txtExp As System.Windows.Forms.TextBox
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents chkUpdatePmin As System.Windows.Forms.CheckBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents LinkPaste As System.Windows.Forms.LinkLabel
+    Friend WithEvents cmdRecuperarArco As System.Windows.Forms.Button
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents LinkCopy As System.Windows.Forms.LinkLabel
+    Friend WithEvents cbxModelo As System.Windows.Forms.ComboBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents cmdOK As System.Windows.Forms.Button
+    Friend WithEvents txtVarRelP As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txtMinP As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents txtPOut As System.Windows.Forms.TextBox
+    Friend WithEvents txtQEq As System.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents txtPMaxAuto As System.Windows.Forms.TextBox
+    Friend WithEvents lblPMaxAutoFin As System.Windows.Forms.Label
+    Friend WithEvents txtPresionReqMinInicioramal As System.Windows.Forms.TextBox
+    Friend WithEvents PRequeridaEntrada As System.Windows.Forms.Label
+    Friend WithEvents txtPMaxNodoFinal As System.Windows.Forms.TextBox
+    Friend WithEvents txtSector As System.Windows.Forms.TextBox
+    Friend WithEvents txtQTotalOut As System.Windows.Forms.TextBox
+    Friend WithEvents txtQTotalIN As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
 End Class

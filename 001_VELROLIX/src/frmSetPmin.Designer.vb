@@ -1,5 +1,21 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmSetPmin
     Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
 
     'NOTA: el Diseñador de Windows Forms necesita el siguiente procedimiento
     'Se puede modificar usando el Diseñador de Windows Forms.  
@@ -1454,4 +1470,120 @@ Partial Class frmSetPmin
         Me.PerformLayout()
 
     End Sub
+    Friend WithEvents txtPminAuto As System.Windows.Forms.TextBox
+    Friend WithEvents txtPest As System.Windows.Forms.TextBox
+    Friend WithEvents txtPDin As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents lblPmin As System.Windows.Forms.Label
+    Friend WithEvents txtPmin As System.Windows.Forms.TextBox
+    Friend WithEvents cmdOK As System.Windows.Forms.Button
+    Friend WithEvents cmdCrearRasterPresiones As System.Windows.Forms.Button
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents cmdBuscaPtZ As System.Windows.Forms.Button
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents txtH As System.Windows.Forms.TextBox
+    Friend WithEvents txtdZ As System.Windows.Forms.TextBox
+    Friend WithEvents txtJL As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkFusionar As System.Windows.Forms.CheckBox
+    Friend WithEvents optPmin As System.Windows.Forms.RadioButton
+    Friend WithEvents optDin As System.Windows.Forms.RadioButton
+    Friend WithEvents txtAgrup As System.Windows.Forms.TextBox
+    Friend WithEvents txtNExplot As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents txtIDReg As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents txtQls As System.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents txtQm3h As System.Windows.Forms.TextBox
+    Friend WithEvents txtDN As System.Windows.Forms.TextBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents txtQMin As System.Windows.Forms.TextBox
+    Friend WithEvents txtQMax As System.Windows.Forms.TextBox
+    Friend WithEvents txtANetaM As System.Windows.Forms.TextBox
+    Friend WithEvents txtANeta As System.Windows.Forms.TextBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkForceP As System.Windows.Forms.CheckBox
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents chkForceQ As System.Windows.Forms.CheckBox
+    Friend WithEvents txtP As System.Windows.Forms.TextBox
+    Friend WithEvents txtZ As System.Windows.Forms.TextBox
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents txtTurno As System.Windows.Forms.TextBox
+    Friend WithEvents lblTurno As System.Windows.Forms.Label
+    Friend WithEvents cbxToma As System.Windows.Forms.ComboBox
+    Friend WithEvents txtLabel As System.Windows.Forms.TextBox
+    Friend WithEvents chkCenterMap As System.Windows.Forms.CheckBox
+    Friend WithEvents lblRed As System.Windows.Forms.Label
+    Friend WithEvents txtEN_Status As System.Windows.Forms.TextBox
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents txtdPMin As System.Windows.Forms.TextBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkUpdatePminToPminAuto As System.Windows.Forms.CheckBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkUsarQClem As System.Windows.Forms.CheckBox
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents txtImport As System.Windows.Forms.TextBox
+    Friend WithEvents txtImportHa As System.Windows.Forms.TextBox
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents TabControl2 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents cmdMove As System.Windows.Forms.Button
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents txtY As System.Windows.Forms.TextBox
+    Friend WithEvents txtX As System.Windows.Forms.TextBox
+    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents txtQnLimitM3H As System.Windows.Forms.TextBox
+    Friend WithEvents txtQnLimitLS As System.Windows.Forms.TextBox
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents txtPEstHid As System.Windows.Forms.TextBox
+    Friend WithEvents txtPServeiToma As System.Windows.Forms.TextBox
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents txtdpMax As System.Windows.Forms.TextBox
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents txtPReqTomaPar As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents txtdHTerc As System.Windows.Forms.TextBox
+    Friend WithEvents txtdZTerc As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents txtPDInHid As System.Windows.Forms.TextBox
+    Friend WithEvents txtPTarat As System.Windows.Forms.TextBox
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents RadioButton3 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
+    Friend WithEvents txtExcess As System.Windows.Forms.TextBox
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents txtIter As System.Windows.Forms.TextBox
+    Friend WithEvents txtSerie As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents chkUpdatePressure As System.Windows.Forms.CheckBox
+    Friend WithEvents lblPRES As System.Windows.Forms.Label
+    Friend WithEvents txtPRES As System.Windows.Forms.TextBox
+    Friend WithEvents txtDEM As System.Windows.Forms.TextBox
+    Friend WithEvents lblDemand As System.Windows.Forms.Label
+    Friend WithEvents txtDEF As System.Windows.Forms.TextBox
+    Friend WithEvents lblDEF As System.Windows.Forms.Label
+    Friend WithEvents cmdUpdatePressure As System.Windows.Forms.Button
+    Friend WithEvents lblLabel As System.Windows.Forms.Label
+    Friend WithEvents lnkRecuperarseleccion As System.Windows.Forms.LinkLabel
+    Friend WithEvents txtSector As System.Windows.Forms.TextBox
 End Class

@@ -1,5 +1,21 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmTuberiasInfo
     Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
@@ -1575,4 +1591,126 @@ Partial Class frmTuberiasInfo
 
     End Sub
 
+    Friend WithEvents cmdOK As System.Windows.Forms.Button
+    Friend WithEvents cbxMaterial As System.Windows.Forms.ComboBox
+    Friend WithEvents txtPDinFin As System.Windows.Forms.TextBox
+    Friend WithEvents txtPest As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txtQ As System.Windows.Forms.TextBox
+    Friend WithEvents txtV As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents txtSUP As System.Windows.Forms.TextBox
+    Friend WithEvents txtQSup As System.Windows.Forms.TextBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents txtJ As System.Windows.Forms.TextBox
+    Friend WithEvents txtJL As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents txtLEQ As System.Windows.Forms.TextBox
+    Friend WithEvents txtL As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents txtDHTotal As System.Windows.Forms.TextBox
+    Friend WithEvents labeldhtital As System.Windows.Forms.Label
+    Friend WithEvents txtTIPUS As System.Windows.Forms.TextBox
+    Friend WithEvents txtNINI As System.Windows.Forms.TextBox
+    Friend WithEvents txtNFin As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents txtPDinIni As System.Windows.Forms.TextBox
+    Friend WithEvents txtPestIni As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents txtZini As System.Windows.Forms.TextBox
+    Friend WithEvents txtZFin As System.Windows.Forms.TextBox
+    Friend WithEvents txtDHs As System.Windows.Forms.TextBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxPZ As System.Windows.Forms.GroupBox
+    Friend WithEvents lblMax As System.Windows.Forms.Label
+    Friend WithEvents txtPEstMax As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkFijaTuberia As System.Windows.Forms.CheckBox
+    Friend WithEvents lblLab As System.Windows.Forms.Label
+    Friend WithEvents txtLabel As System.Windows.Forms.TextBox
+    Friend WithEvents cbxArcos As System.Windows.Forms.ComboBox
+    Friend WithEvents chkForceQ As System.Windows.Forms.CheckBox
+    Friend WithEvents txtVMax As System.Windows.Forms.TextBox
+    Friend WithEvents lblTurno As System.Windows.Forms.Label
+    Friend WithEvents txtQUser As System.Windows.Forms.TextBox
+    Friend WithEvents txtVmin As System.Windows.Forms.TextBox
+    Friend WithEvents lblVmin As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxQ As System.Windows.Forms.GroupBox
+    Friend WithEvents txtQm3h_PR As System.Windows.Forms.TextBox
+    Friend WithEvents txtQls_PR As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents txtQSup_PR As System.Windows.Forms.TextBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents txtQm3h As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBoxDH As System.Windows.Forms.GroupBox
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents lblDNCandidatos As System.Windows.Forms.Label
+    Friend WithEvents DataGridView3 As System.Windows.Forms.DataGridView
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
+    Friend WithEvents Month As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents NTomas As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents QMed As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Qac As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents QClem As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Sup As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Qesp As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents DataGridView2 As System.Windows.Forms.DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn5 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn7 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn8 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents TabControl2 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents cbxEN_Status As System.Windows.Forms.ComboBox
+    Friend WithEvents cmdUpdatePressure As System.Windows.Forms.Button
+    Friend WithEvents txtIter As System.Windows.Forms.TextBox
+    Friend WithEvents txtSerie As System.Windows.Forms.TextBox
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxP_EN As System.Windows.Forms.GroupBox
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents txtPdinFin_EN As System.Windows.Forms.TextBox
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Friend WithEvents txtPDinIni_EN As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBoxQ_EN As System.Windows.Forms.GroupBox
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents txtQm3h_EN As System.Windows.Forms.TextBox
+    Friend WithEvents txtQ_EN As System.Windows.Forms.TextBox
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents txtV_EN As System.Windows.Forms.TextBox
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents txtQsup_EN As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBoxDH_EN As System.Windows.Forms.GroupBox
+    Friend WithEvents txtJL_EN As System.Windows.Forms.TextBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents txtJ_EN As System.Windows.Forms.TextBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents txtDHs_EN As System.Windows.Forms.TextBox
+    Friend WithEvents txtDHTotal_EN As System.Windows.Forms.TextBox
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents lnkRecuperarseleccion As System.Windows.Forms.LinkLabel
+    Friend WithEvents chkCenterMap As System.Windows.Forms.CheckBox
+    Friend WithEvents txtSP_User As System.Windows.Forms.TextBox
+    Friend WithEvents Label36 As System.Windows.Forms.Label
 End Class
