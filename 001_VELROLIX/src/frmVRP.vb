@@ -1,0 +1,44 @@
+Option Compare Text
+
+Imports ESRI.ArcGIS.Geodatabase
+
+''' <summary>
+''' Information of a pressure-reducing valve node (VRP) clicked with the node/arc information tool: its fields in a grid;
+''' "Guardar" writes the edited values back to the feature.
+''' </summary>
+Public Class frmVRP
+
+    Private m_pFeature As IFeature
+
+    ''' <summary>Shows the fields of the clicked node (the form is reused for the next click).</summary>
+    Public Sub FillVRPForm(ByVal pFeat As IFeature)
+        m_pFeature = pFeat
+        lblID.Text = GetFieldText(pFeat, "TIPUS") & " " & GetFieldText(pFeat, "IDNode") & "   (" & GetFieldText(pFeat, "RED") & ")"
+        FillFieldsGrid(dgvAtributos, pFeat)
+    End Sub
+
+    Private Sub frmVRP_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        g_oRegional.UpdateControlText("", Me)
+    End Sub
+
+    Private Sub cmdGuardar_Click(sender As Object, e As EventArgs) Handles cmdGuardar.Click
+        If m_pFeature Is Nothing Then Exit Sub
+        Try
+            dgvAtributos.EndEdit()
+            SaveFieldsGrid(dgvAtributos, m_pFeature)
+            g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "SIGOPRAM")
+        End Try
+    End Sub
+
+    Private Sub cmdCerrar_Click(sender As Object, e As EventArgs) Handles cmdCerrar.Click
+        Me.Close()
+    End Sub
+
+    Private Sub frmVRP_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        ' The tool creates a new form on the next click.
+        theVRPForm = Nothing
+    End Sub
+
+End Class
