@@ -16,5 +16,8 @@ Partial Module ModVar
     Public theBalsasForm As frmBalsas
     Public theNodoRedFicticiaForm As frmNodoRedFicticia
     Public theChartPerfilForm As frmChartPerfil
+    ' The network meta form (with its password box txtPW) of another version: no such form here, so it
+    ' stays Nothing and frmPassword skips it.
+    Public theMetaSIGOPRAMform As Object
 
 End Module

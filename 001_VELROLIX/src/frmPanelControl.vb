@@ -21,6 +21,9 @@ Partial Public Class frmPanelControl
     Inherits System.Windows.Forms.Form
 
 
+    ' Second version of cmdCalcular_Click, left out of the build: it reads check boxes (CheckBox21..36, chkExportKMZ,
+    ' optFlagNode, optRamlas*) that the form's Designer does not create; the copy in frmPanelControl.4.vb is built.
+#If False Then
     ''' <summary>
     ''' Runs every checked job for the networks picked in ListBox1, always in this fixed order. The
     ''' first exception stops all later jobs and shows its message and stack trace.
@@ -651,5 +654,6 @@ Partial Public Class frmPanelControl
 
 
     End Sub
+#End If
 
 End Class

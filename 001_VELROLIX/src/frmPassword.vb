@@ -29,7 +29,7 @@ Public Class frmPassword
                 g_oLicense.SetNewPassWord(g_oLicense.oGlobals.sLicUser, sNewPW)
             Else
                 MsgBox("Defina nueva contraseña!", MsgBoxStyle.Exclamation, "SIGOPRAM")
-                theMetaSIGOPRAMform.txtPW.Text = sNewPW
+                If theMetaSIGOPRAMform IsNot Nothing Then theMetaSIGOPRAMform.txtPW.Text = sNewPW
             End If
         Else
             MsgBox("Contraseña incorrecta!", MsgBoxStyle.Exclamation, "SIGOPRAM")
