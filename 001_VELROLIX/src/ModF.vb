@@ -98,6 +98,20 @@ Module ModF
         Return True
     End Function
 
+    ''' <summary>Shift bit of the Shift argument of the tools' mouse events.</summary>
+    Public Const vbShiftMask As Integer = 1
+
+    ''' <summary>A field value as text: "" for a null (DBNull or Nothing).</summary>
+    Public Function sNZ(ByVal v As Object) As String
+        If v Is Nothing OrElse IsDBNull(v) Then Return ""
+        Return CStr(v)
+    End Function
+
+    ''' <summary>True when the file or folder exists.</summary>
+    Public Function FileFolderExists(ByVal sPath As String) As Boolean
+        Return System.IO.File.Exists(sPath) OrElse System.IO.Directory.Exists(sPath)
+    End Function
+
     ''' <summary>Inches of a text such as "2 1/2""" (whole part, a fraction, or both); 0 when it is not one.</summary>
     Private Function ParsePolegadas(ByVal sPolegadas As String) As Double
         If sPolegadas Is Nothing Then Return 0

@@ -21,19 +21,27 @@ Module ModGenerals
     End Enum
 
     ''' <summary>
-    ''' A window handle (the host window, g_App.hWnd) as the owner of a form: Form.Show(owner).
-    ''' It is the IWin32Window of cGlobalsArcMap (Win32Window).
+    ''' A window handle (the host window, g_App.hWnd) as the owner of a form: Form.Show(owner). The
+    ''' same wrapper as cGlobalsArcMap.Win32Window, for the callers that name it so.
     ''' </summary>
     Public Class Win32HWNDWrapper
-        Inherits cGlobalsArcMap.Win32Window
+        Implements System.Windows.Forms.IWin32Window
+
+        Private ReadOnly m_hWnd As IntPtr
 
         Public Sub New(ByVal handle As IntPtr)
-            MyBase.New(handle)
+            m_hWnd = handle
         End Sub
 
         Public Sub New(ByVal hWnd As Integer)
-            MyBase.New(New IntPtr(hWnd))
+            m_hWnd = New IntPtr(hWnd)
         End Sub
+
+        Public ReadOnly Property Handle As IntPtr Implements System.Windows.Forms.IWin32Window.Handle
+            Get
+                Return m_hWnd
+            End Get
+        End Property
     End Class
 
     ''' <summary>

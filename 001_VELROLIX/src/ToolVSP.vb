@@ -195,7 +195,7 @@ Public NotInheritable Class ToolVSP
                     Dim lIdCreat As Long
 
                     ' Element 1 of the array returned by CreaNodo_ is kept as the created id.
-                    lIdCreat = CreaNodo_(g_MousePoint, "VSP", oArcFeatNew, "", "", "", g_oGlobalsArcGis.bUse3D, oProjecte, True)(1)
+                    lIdCreat = CreaNodo_(g_MousePoint, "VSP", oArcFeatNew, "", "", "", g_oGlobalsArcGis.bUse3D, oProjecte, True)("NewIDNode")
 
                     ' The snap environment is set up again after the node is created, with the
                     ' same settings OnClick uses.

@@ -5,7 +5,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
-''' Sectioning valves of one branch (the per-branch step of SaveSeccionamentos).
+''' Sectioning valves of one branch (the per-branch step of SaveSeccionamentos) and a moved valve.
 ''' </summary>
 Partial Public Class cGlobalsArcMap
 
@@ -48,6 +48,29 @@ Partial Public Class cGlobalsArcMap
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & ex.StackTrace)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Stores a sectioning valve that was moved: its feature (by OBJECTID) takes the item's point, node,
+    ''' branch and PK.
+    ''' </summary>
+    Public Sub moveSeccionamento(ByVal oSec As cSeccionament)
+        If oSec Is Nothing OrElse oSec.OBJECTID Is Nothing OrElse IsDBNull(oSec.OBJECTID) Then Exit Sub
+        Dim pFC As IFeatureClass = GetFClassFromGeoDataBase(g_oGlobals.sGeoPath, "Seccionamientos", True)
+        If pFC Is Nothing Then Exit Sub
+        Dim pFeature As IFeature = pFC.GetFeature(CInt(oSec.OBJECTID))
+        If pFeature Is Nothing Then Exit Sub
+        Dim pPoint As IPoint = New PointClass
+        pPoint.X = oSec.X
+        pPoint.Y = oSec.Y
+        pFeature.Shape = pPoint
+        SetValue(pFeature, "X", oSec.X)
+        SetValue(pFeature, "Y", oSec.Y)
+        SetValue(pFeature, "IDNode", oSec.IDNode)
+        SetValue(pFeature, "IDRamal", oSec.IDRamal)
+        SetValue(pFeature, "Ramal", oSec.Ramal)
+        SetValue(pFeature, "pk", oSec.pk)
+        pFeature.Store()
     End Sub
 
     Private Sub SetSeccionamentoValues(ByVal pRow As IRowBuffer, ByVal oSec As cSeccionament, ByVal aRed As String, ByVal oTabRamal As cTab_Ramals, ByVal bAtributos As Boolean)

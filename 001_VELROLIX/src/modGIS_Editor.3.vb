@@ -1,0 +1,194 @@
+Option Compare Text
+
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+
+''' <summary>
+''' Network edits at a point: whether a point joins several arcs, creating a node and splitting the
+''' arc under it in two.
+''' </summary>
+Partial Module modGIS_Editor
+
+    ''' <summary>
+    ''' True when more than one arc of the project touches the point (it is a junction already); with
+    ''' bIncluyeNodos also when a node is there.
+    ''' </summary>
+    Public Function ChequeaSiPuntoSobreVariosArcos(ByVal oPoint As IPoint, ByVal bIncluyeNodos As Boolean) As Boolean
+        Dim nArcos As Integer = -1
+        MODGIS_F.SearchFeature(g_oGlobalsArcGis.oArcFClass, oPoint, "", "", nArcos)
+        If nArcos > 1 Then Return True
+        If bIncluyeNodos Then
+            Dim nNodos As Integer = -1
+            MODGIS_F.SearchFeature(g_oGlobalsArcGis.oNodFClass, oPoint, "", "", nNodos)
+            If nNodos > 0 Then Return True
+        End If
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Creates a node of type sTipus at the point (Nodos: next IDNode, network and branch of the arc
+    ''' under it, X, Y and Z, Z from the terrain model when there is one). When a node is already
+    ''' there none is created: NewIDNode is -1 and sExistingIDNode returns that node. With
+    ''' bCortarArco the arc under the point is split there (CutArcoInPoint); oArcFeatNew returns its
+    ''' new half. The result holds NewIDNode, IDRamal (-1 without an arc) and NewIDArc (-1 when no arc
+    ''' was split). sSubRed and sAgrupacio fill those fields when given.
+    ''' </summary>
+    Public Function CreaNodo_(ByVal oPoint As IPoint, ByVal sTipus As String, ByRef oArcFeatNew As IFeature, ByVal sSubRed As String,
+                              ByVal sAgrupacio As String, ByRef sExistingIDNode As String, ByVal bUse3D As Boolean, ByVal oProj As cProjecte,
+                              ByVal bCortarArco As Boolean) As Dictionary(Of String, Object)
+        Dim dicRes As New Dictionary(Of String, Object)
+        dicRes("NewIDNode") = -1L
+        dicRes("IDRamal") = -1L
+        dicRes("NewIDArc") = -1L
+        Dim oGAM As cGlobalsArcMap = g_oGlobalsArcGis
+
+        Dim oNodCursor As IFeatureCursor = MODGIS_F.SearchFeature(oGAM.oNodFClass, oPoint, "", "", -1)
+        Dim oExisting As IFeature = oNodCursor.NextFeature
+        If Not oExisting Is Nothing Then
+            sExistingIDNode = CStr(oExisting.Value(oExisting.Fields.FindField("IDNode")))
+            Return dicRes
+        End If
+
+        Dim oArc As IFeature = MODGIS_F.SearchFeature(oGAM.oArcFClass, oPoint, "", "", -1).NextFeature
+        Dim sRed As String = ""
+        If Not oProj Is Nothing Then sRed = oProj.sRED
+        If Not oArc Is Nothing Then
+            sRed = CStr(FieldValue(oArc, "RED", sRed))
+            dicRes("IDRamal") = CLng(FieldValue(oArc, "IDRamal", -1))
+        End If
+
+        Dim dZ As Double = oPoint.Z
+        If Not oGAM.oMDT Is Nothing Then
+            Dim dMDT As Double = MODGIS_F.GetPixelValue(oGAM.oMDT, oPoint, oGAM.oSRVector)
+            If dMDT <> -9999 Then dZ = dMDT
+        End If
+        If Double.IsNaN(dZ) Then dZ = 0
+        Dim oNodPoint As IPoint = New Point
+        CType(oNodPoint, IZAware).ZAware = True
+        oNodPoint.PutCoords(oPoint.X, oPoint.Y)
+        oNodPoint.Z = dZ
+
+        Dim lIDNode As Long = MODGIS_F.GetMaxValue(oGAM.oNodFClass, "IDNode", "") + 1
+        Dim oNewNode As IFeature = oGAM.oNodFClass.CreateFeature
+        oNewNode.Shape = oNodPoint
+        SetValue(oNewNode, "IDNode", CStr(lIDNode))
+        SetValue(oNewNode, "TIPUS", sTipus)
+        SetValue(oNewNode, "RED", sRed)
+        SetValue(oNewNode, "X", oNodPoint.X)
+        SetValue(oNewNode, "Y", oNodPoint.Y)
+        SetValue(oNewNode, "Z", dZ)
+        SetValue(oNewNode, "IDRamal", dicRes("IDRamal"))
+        If sSubRed <> "" Then SetValue(oNewNode, "SUB_RED", sSubRed)
+        If sAgrupacio <> "" Then SetValue(oNewNode, "AGRUPACIO", sAgrupacio)
+        oNewNode.Store()
+        dicRes("NewIDNode") = lIDNode
+
+        If bCortarArco AndAlso Not oArc Is Nothing Then
+            oArcFeatNew = CutArcoInPoint(oArc, oNodPoint)
+            If Not oArcFeatNew Is Nothing Then dicRes("NewIDArc") = CLng(FieldValue(oArcFeatNew, "IDArc", -1))
+        End If
+        If Not oProj Is Nothing AndAlso gm_dicProjectes.ContainsKey(oProj.sRED) Then gm_dicProjectes.Remove(oProj.sRED)
+        Return dicRes
+    End Function
+
+    ''' <summary>
+    ''' Splits the arc at the point nearest to oPoint: the arc keeps its part up to the point and ends
+    ''' at the node there (NFIN); a new arc (next IDArc, the same attributes) runs from the point to
+    ''' the old end. Lengths are stored again (2D and, when the class has it, 3D). Returns the new
+    ''' arc, or Nothing when the point is at an end of the arc.
+    ''' </summary>
+    Public Function CutArcoInPoint(ByVal oArcFeature As IFeature, ByVal oPoint As IPoint) As IFeature
+        Dim oGAM As cGlobalsArcMap = g_oGlobalsArcGis
+        Dim oLine As IPolyline = oArcFeature.ShapeCopy
+        Dim oOnLine As IPoint = New Point
+        Dim dAlong As Double, dFrom As Double, bRight As Boolean
+        oLine.QueryPointAndDistance(esriSegmentExtension.esriNoExtension, oPoint, False, oOnLine, dAlong, dFrom, bRight)
+        If dAlong <= 0.001 OrElse dAlong >= oLine.Length - 0.001 Then Return Nothing
+
+        Dim oPart1 As IPointCollection = New Polyline, oPart2 As IPointCollection = New Polyline
+        CType(oPart1, IZAware).ZAware = True
+        CType(oPart2, IZAware).ZAware = True
+        Dim oPC As IPointCollection = oLine
+        Dim dAcum As Double = 0
+        Dim bSecond As Boolean = False
+        For i As Integer = 0 To oPC.PointCount - 1
+            Dim p As IPoint = oPC.Point(i)
+            If i > 0 And Not bSecond Then
+                Dim q As IPoint = oPC.Point(i - 1)
+                Dim dSeg As Double = Math.Sqrt((p.X - q.X) ^ 2 + (p.Y - q.Y) ^ 2)
+                If dAcum + dSeg >= dAlong Then
+                    Dim t As Double = IIf(dSeg > 0, (dAlong - dAcum) / dSeg, 0)
+                    Dim oCut As IPoint = New Point
+                    CType(oCut, IZAware).ZAware = True
+                    oCut.PutCoords(q.X + t * (p.X - q.X), q.Y + t * (p.Y - q.Y))
+                    Dim qz As Double = IIf(Double.IsNaN(q.Z), 0, q.Z), pz As Double = IIf(Double.IsNaN(p.Z), 0, p.Z)
+                    oCut.Z = qz + t * (pz - qz)
+                    oPart1.AddPoint(oCut)
+                    oPart2.AddPoint(oCut)
+                    bSecond = True
+                End If
+                dAcum += dSeg
+            End If
+            If bSecond Then
+                If Not (oPart2.PointCount > 0 AndAlso SamePoint(oPart2.Point(oPart2.PointCount - 1), p)) Then oPart2.AddPoint(p)
+            Else
+                oPart1.AddPoint(p)
+            End If
+        Next
+
+        Dim sNodo As String = ""
+        Dim oNod As IFeature = MODGIS_F.SearchFeature(oGAM.oNodFClass, oOnLine, "", "", -1).NextFeature
+        If Not oNod Is Nothing Then sNodo = CStr(oNod.Value(oNod.Fields.FindField("IDNode")))
+        Dim sNFin As Object = FieldValue(oArcFeature, "NFIN", "")
+
+        Dim oNew As IFeature = oGAM.oArcFClass.CreateFeature
+        For i As Integer = 0 To oArcFeature.Fields.FieldCount - 1
+            Dim oField As IField = oArcFeature.Fields.Field(i)
+            If oField.Type = esriFieldType.esriFieldTypeOID Or oField.Type = esriFieldType.esriFieldTypeGeometry Then Continue For
+            Dim j As Integer = oNew.Fields.FindField(oField.Name)
+            If j >= 0 Then oNew.Value(j) = oArcFeature.Value(i)
+        Next
+        oNew.Shape = oPart2
+        SetValue(oNew, "IDArc", CStr(MODGIS_F.GetMaxValue(oGAM.oArcFClass, "IDArc", "") + 1))
+        SetValue(oNew, "NINI", sNodo)
+        SetValue(oNew, "NFIN", sNFin)
+        SetLengths(oNew, oPart2)
+        oNew.Store()
+
+        oArcFeature.Shape = oPart1
+        SetValue(oArcFeature, "NFIN", sNodo)
+        SetLengths(oArcFeature, oPart1)
+        oArcFeature.Store()
+        Return oNew
+    End Function
+
+    Private Sub SetLengths(ByVal oFeature As IFeature, ByVal oPart As IPointCollection)
+        Dim d2 As Double = 0, d3 As Double = 0
+        For i As Integer = 1 To oPart.PointCount - 1
+            Dim a As IPoint = oPart.Point(i - 1), b As IPoint = oPart.Point(i)
+            Dim dd As Double = Math.Sqrt((b.X - a.X) ^ 2 + (b.Y - a.Y) ^ 2)
+            Dim dz As Double = IIf(Double.IsNaN(b.Z - a.Z), 0, b.Z - a.Z)
+            d2 += dd
+            d3 += Math.Sqrt(dd ^ 2 + dz ^ 2)
+        Next
+        SetValue(oFeature, "Length_3D", d3)
+    End Sub
+
+    Private Function SamePoint(ByVal a As IPoint, ByVal b As IPoint) As Boolean
+        Return Math.Abs(a.X - b.X) < 0.000001 And Math.Abs(a.Y - b.Y) < 0.000001
+    End Function
+
+    Private Function FieldValue(ByVal oRow As IRowBuffer, ByVal sField As String, ByVal vDefault As Object) As Object
+        Dim i As Integer = oRow.Fields.FindField(sField)
+        If i < 0 Then Return vDefault
+        Dim v As Object = oRow.Value(i)
+        If v Is Nothing OrElse IsDBNull(v) Then Return vDefault
+        Return v
+    End Function
+
+    Private Sub SetValue(ByVal oRow As IRowBuffer, ByVal sField As String, ByVal v As Object)
+        Dim i As Integer = oRow.Fields.FindField(sField)
+        If i >= 0 Then oRow.Value(i) = IIf(v Is Nothing, DBNull.Value, v)
+    End Sub
+
+End Module
