@@ -359,60 +359,20 @@ Module MODGIS_F
 
     ''' <summary>
     ''' A cursor on the rows of sTable of the geodatabase sGeoPath meeting sWhere (all when ""), for
-    ''' update with bUpdate. With sOrderField the rows come ordered by it (sOrder "DESC" for
-    ''' descending); sSubFields limits the fields read.
+    ''' update with bUpdate, with the fields sSubFields (all when ""). sPrefix and sPostfix are the
+    ''' clauses a host query filter may carry before and after the fields (DISTINCT, ORDER BY): this
+    ''' geodatabase's filters have none, so a given one is reported and not applied.
     ''' </summary>
     Public Function getTabCursorFromGeodatabase(ByVal sGeoPath As String, ByVal sTable As String, ByVal sWhere As String, ByVal bUpdate As Boolean,
-                                                ByVal sSubFields As String, ByVal sOrderField As String, ByVal sOrder As String) As ICursor
+                                                ByVal sSubFields As String, ByVal sPrefix As String, ByVal sPostfix As String) As ICursor
         Dim oTable As ITable = g_oGlobalsArcGis.GetTableFromGeoDataBase(sGeoPath, sTable)
         Dim oFilter As IQueryFilter = New QueryFilter
-        Dim sClause As String = IIf(sWhere Is Nothing, "", sWhere)
-        If sOrderField <> "" Then sClause = IIf(sClause = "", "1=1", sClause) & " ORDER BY " & sOrderField & IIf(UCase(sOrder) = "DESC", " DESC", "")
-        If sClause <> "" Then oFilter.WhereClause = sClause
-        If sSubFields <> "" Then oFilter.SubFields = sSubFields
+        If Not sWhere Is Nothing AndAlso sWhere <> "" Then oFilter.WhereClause = sWhere
+        If Not sSubFields Is Nothing AndAlso sSubFields <> "" Then oFilter.SubFields = sSubFields
+        If sPrefix & sPostfix <> "" Then Trace.WriteLine(sTable & ": " & sPrefix & " " & sPostfix & " not applied", "getTabCursorFromGeodatabase")
         If bUpdate Then Return oTable.Update(oFilter, False)
         Return oTable.Search(oFilter, False)
     End Function
-
-    ''' <summary>
-    ''' Numbers again the nodes (IDNode) and arcs (IDArc) of the geodatabase sGeoPath consecutively, in
-    ''' object id order, from lIniNodos + 1 and lIniArcos + 1; the arcs' end nodes (NINI, NFIN) follow.
-    ''' lIniOtros is the start for other classes, none of which is numbered here. With bAvisa the user
-    ''' is told how many were numbered.
-    ''' </summary>
-    Public Sub Recodifica_OIDs(ByVal sGeoPath As String, ByVal bAvisa As Boolean, ByVal lIniNodos As Long, ByVal lIniArcos As Long, ByVal lIniOtros As Long)
-        Dim oFW As IFeatureWorkspace = g_oGlobalsArcGis.GetWorkspace(sGeoPath)
-        Dim oNodos As IFeatureClass = oFW.OpenFeatureClass("Nodos")
-        Dim oArcos As IFeatureClass = oFW.OpenFeatureClass("Arcos")
-        Dim dicNodos As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-        Dim oCursor As IFeatureCursor = oNodos.Update(Nothing, False)
-        Dim iID As Integer = oCursor.FindField("IDNode")
-        Dim lNext As Long = lIniNodos
-        Dim oFeature As IFeature = oCursor.NextFeature
-        Do While Not oFeature Is Nothing
-            lNext += 1
-            Dim sOld As String = IIf(IsDBNull(oFeature.Value(iID)), "", CStr(oFeature.Value(iID)))
-            If sOld <> "" AndAlso Not dicNodos.ContainsKey(sOld) Then dicNodos.Add(sOld, CStr(lNext))
-            oFeature.Value(iID) = CStr(lNext)
-            oCursor.UpdateFeature(oFeature)
-            oFeature = oCursor.NextFeature
-        Loop
-        Dim nNodos As Long = lNext - lIniNodos
-        oCursor = oArcos.Update(Nothing, False)
-        Dim iArc As Integer = oCursor.FindField("IDArc"), iIni As Integer = oCursor.FindField("NINI"), iFin As Integer = oCursor.FindField("NFIN")
-        lNext = lIniArcos
-        oFeature = oCursor.NextFeature
-        Do While Not oFeature Is Nothing
-            lNext += 1
-            oFeature.Value(iArc) = CStr(lNext)
-            For Each i As Integer In New Integer() {iIni, iFin}
-                If i >= 0 AndAlso Not IsDBNull(oFeature.Value(i)) AndAlso dicNodos.ContainsKey(CStr(oFeature.Value(i))) Then oFeature.Value(i) = dicNodos(CStr(oFeature.Value(i)))
-            Next
-            oCursor.UpdateFeature(oFeature)
-            oFeature = oCursor.NextFeature
-        Loop
-        If bAvisa Then MsgBox("Nodos: " & nNodos & vbCrLf & "Arcos: " & (lNext - lIniArcos), MsgBoxStyle.Information, "SIGOPRAM")
-    End Sub
 
 #End Region
 

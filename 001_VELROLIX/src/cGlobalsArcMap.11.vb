@@ -39,17 +39,13 @@ Partial Public Class cGlobalsArcMap
         End Try
     End Function
 
-    ''' <summary>
-    ''' A cursor on the rows of sTable of the geodatabase sGeoPath meeting sWhere (all when ""),
-    ''' ordered by sOrderBy when given ("FIELD" or "FIELD DESC").
-    ''' </summary>
-    Public Function getTabCursorFromGeodatabase2(ByVal sGeoPath As String, ByVal sTable As String, ByVal sWhere As String, ByVal sOrderBy As String) As ICursor
+    ''' <summary>A cursor on the rows of sTable of the geodatabase sGeoPath meeting sWhere (all when ""), with the fields sSubFields (all when "").</summary>
+    Public Function getTabCursorFromGeodatabase2(ByVal sGeoPath As String, ByVal sTable As String, ByVal sWhere As String, ByVal sSubFields As String) As ICursor
         Dim oTable As ITable = GetTableFromGeoDataBase(sGeoPath, sTable)
         If oTable Is Nothing Then Return Nothing
         Dim oFilter As IQueryFilter = New QueryFilter
-        Dim sClause As String = IIf(sWhere Is Nothing, "", sWhere)
-        If Not sOrderBy Is Nothing AndAlso sOrderBy <> "" Then sClause = IIf(sClause = "", "1=1", sClause) & " ORDER BY " & sOrderBy
-        If sClause <> "" Then oFilter.WhereClause = sClause
+        If Not sWhere Is Nothing AndAlso sWhere <> "" Then oFilter.WhereClause = sWhere
+        If Not sSubFields Is Nothing AndAlso sSubFields <> "" Then oFilter.SubFields = sSubFields
         Return oTable.Search(oFilter, False)
     End Function
 
