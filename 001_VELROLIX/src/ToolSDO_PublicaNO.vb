@@ -4,9 +4,7 @@ Imports System.Drawing
 Imports VB = Microsoft.VisualBasic
 Imports System
 
-<Guid("db37deba-af21-44c7-94ac-e0bda9184295"), _
-ClassInterface(ClassInterfaceType.None), _
-ProgId("VELROLIX.ToolSDO_PublicaNO"), _
+<ProgId("VELROLIX.ToolSDO_PublicaNO"), _
 ComClass(ToolSDO_PublicaNO.ClassId, ToolSDO_PublicaNO.InterfaceId, _
 ToolSDO_PublicaNO.EventsId)> _
    Partial Public NotInheritable Class ToolSDO_PublicaNO

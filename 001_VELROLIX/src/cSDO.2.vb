@@ -57,6 +57,7 @@ Partial Public Class cSDO
 
                 ' When no ramal matches, Find returns Nothing and the "?" placeholders below are
                 ' used.
+                m_iIDRamalBuscado = oSDOEjesZM.IDRamal
                 oRamal = oProjecte.lTab_Ramals.Find(AddressOf BuscarxIDRamalText)
 
                 If Not oRamal Is Nothing Then

@@ -31,7 +31,7 @@ Partial Public Class cSDO
 
                 'Obtener la densidad de muestreo de la tuberia
 
-                Dim oDensPPI = lDensidadPPIs.Find(Function(denss) denss.Tipo_Tuberia = oTramTub.Tipus_tuberial)
+                Dim oDensPPI = lDensidadPPIs.Find(Function(denss) denss.Material = oTramTub.Tipus_tuberial)
                 ' A pipe type with no sampling density skips only this stretch; the others are
                 ' still sampled.
                 If oDensPPI Is Nothing Then

@@ -51,7 +51,7 @@ Partial Public Class cSDO
             For Each elemento As String In lista
                 Dim tagObra As String
                 Dim Cursor As IFeatureCursor = Nothing
-                Dim flayer = MODGIS_F.GetFlayer(elemento)
+                Dim flayer As IFeatureLayer = MODGIS_F.GetFlayer(elemento)
                 Dim flsel As IFeatureSelection = flayer
                 Dim selection As ISelectionSet = flsel.SelectionSet
 

@@ -593,7 +593,7 @@ Partial Public Class cSDO
                 newElement.idEstacion = estacion.ID
                 ' Slots are matched on both station id and network. And evaluates both sides for
                 ' every slot.
-                newElement.lVSC = lSeccionamentos.FindAll(Function(w) w.Id_estacio = estacion.ID And w.red = newElement.red)
+                newElement.lVSC = lSeccionamentos.FindAll(Function(w) w.IdEstacion = estacion.ID And w.red = newElement.red)
                 newElement.contratista = estacion.contratista
                 newElement.projecte = estacion.projecte
                 newElement.obra = estacion.obra

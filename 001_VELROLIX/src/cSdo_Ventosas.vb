@@ -55,4 +55,11 @@ Public Class cSdo_Ventosas
     Public Property des_rac_dn As Integer
     Public Property pcat As String = "NO"
     Public Property rconf As String = "NO"
+
+    ''' <summary>
+    ''' Find predicate over the drains: the drain of the same station and network as this air valve.
+    ''' </summary>
+    Public Function igualADesague(ByVal oDesague As cSdo_Desagues) As Boolean
+        Return oDesague.idEstacion = idEstacion AndAlso oDesague.red = red
+    End Function
 End Class

@@ -25,6 +25,10 @@ Public Class cTab_Ramals
     Public NomRamal As String
 
     Public bIsRamal3ria As Boolean = False
+    ''' <summary>
+    ''' iNodeId of the branch's first (root) node.
+    ''' </summary>
+    Public Property rootNodeId As Integer
 
     Private bSQL As SQLBuilder
 

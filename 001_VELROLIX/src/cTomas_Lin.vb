@@ -41,6 +41,13 @@ Public Class cTomas_Lin
     Public Property terciaria As String = "NO"
     Public Property Perico_VV As String = "NO"
     Public Property IDSiglaToma As String = ""
+    ''' <summary>
+    ''' TAG of the hydrant the outlet hangs on (column ID_HID), and the arc and node it is drawn to.
+    ''' </summary>
+    Public Property codiHidrantFK As String
+    Public Property iArcId As Integer
+    Public Property sGUID_Arco As String
+    Public Property sGUID_Nodo As String
 
     ''' <summary>
     ''' An empty sRed loads every outlet. When dicTomaLin is passed, outlets are also indexed by
@@ -175,6 +182,10 @@ Public Class cTomas_Lin
 
                     If oFeat.Value(oFeat.Fields.FindField("idSiglaToma")).GetType().ToString() <> "System.DBNull" Then
                         .IDSiglaToma = oFeat.Value(oFeat.Fields.FindField("idSiglaToma")) & ""
+                    End If
+
+                    If oFeat.Value(oFeat.Fields.FindField("ID_HID")).GetType().ToString() <> "System.DBNull" Then
+                        .codiHidrantFK = oFeat.Value(oFeat.Fields.FindField("ID_HID")) & ""
                     End If
                 End With
                 objTomasLin.Add(oCTomaLin)

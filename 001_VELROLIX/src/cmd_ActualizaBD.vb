@@ -273,6 +273,14 @@ Public NotInheritable Class cmd_ActualizaBD
         MsgBox("Proceso Concluido!", MsgBoxStyle.Information, "SIGOPRAM")
     End Sub
 
+    ''' <summary>
+    ''' A field value as text; a null (DBNull or Nothing) gives "".
+    ''' </summary>
+    Private Function sNZ(ByVal oValor As Object) As String
+        If oValor Is Nothing OrElse IsDBNull(oValor) Then Return ""
+        Return CStr(oValor)
+    End Function
+
     Public Overloads Sub OnNewDocument()
     End Sub
 End Class

@@ -4,9 +4,7 @@ Imports System.Drawing
 Imports VB = Microsoft.VisualBasic
 Imports System
 
-<Guid("ae74035b-d98c-4d7c-8f4b-f5beba53d7df"), _
-ClassInterface(ClassInterfaceType.None), _
-ProgId("VELROLIX.toolSDO_PublicaSI"), _
+<ProgId("VELROLIX.toolSDO_PublicaSI"), _
 ComClass(toolSDO_PublicaSI.ClassId, toolSDO_PublicaSI.InterfaceId, _
 toolSDO_PublicaSI.EventsId)> _
    Partial Public NotInheritable Class toolSDO_PublicaSI
