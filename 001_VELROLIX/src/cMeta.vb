@@ -51,7 +51,7 @@ Public Class cMeta
         End If
         For Each oRow As DataRow In oRows
             Dim o As New cMeta
-            o.nomRed = DRVal(oRow, "RED", "")
+            o.nomRed = DRVal(oRow, "nomRed", DRVal(oRow, "RED", ""))
             o.eTipo_Red = CInt(DRVal(oRow, "Tipo_red", 0))
             o.bUsaVarp = CInt(DRVal(oRow, "UsaVarP", 0)) <> 0
             o.ClementToma = DRVal(oRow, "ClementToma", 0)

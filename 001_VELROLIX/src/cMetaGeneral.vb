@@ -1,6 +1,6 @@
 Option Compare Text
 
-''' <summary>Project-wide settings (Meta_General): head-loss formula ("H-W" or "D-W") and 3D lengths.</summary>
+''' <summary>Project-wide settings (MetaGeneral): head-loss formula ("H-W" or "D-W") and 3D lengths.</summary>
 Public Class cMetaGeneral
     Public Property sHeadLossFormula As String = "H-W"
     Public Property bUse3DLength As Boolean
@@ -10,7 +10,7 @@ Public Class cMetaGeneral
         Dim sConn As String = ConnStringFromGeoPath(sGeoPath)
         Try
             Dim vsql As New SQLManager(sConn)
-            Dim oRows As DataRowCollection = GetTablaRows(NewSQLBuilder(sConn), vsql, "Meta_General")
+            Dim oRows As DataRowCollection = GetTablaRows(NewSQLBuilder(sConn), vsql, "MetaGeneral")
             If oRows IsNot Nothing AndAlso oRows.Count > 0 Then
                 sHeadLossFormula = DRVal(oRows(0), "HeadLossFormula", sHeadLossFormula)
                 bUse3DLength = CInt(DRVal(oRows(0), "Use3DLength", 0)) <> 0

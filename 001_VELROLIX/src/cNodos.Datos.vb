@@ -35,7 +35,7 @@ Partial Public Class cNodos
             .PMin = DRVal(oRow, "PMin", 0)
             .HMax = DRVal(oRow, "HMax", 0)
             .dH = DRVal(oRow, "dH", 0)
-            .pK = DRVal(oRow, "PK", 0)
+            .pK = DRVal(oRow, "pk", 0)
             .idRamal = DRVal(oRow, "IDRamal", -1)
             .idRamalGen = DRVal(oRow, "idRamalGen", -1)
             .FlagNode = DRVal(oRow, "FlagNode", 0)

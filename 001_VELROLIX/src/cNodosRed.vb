@@ -3,7 +3,7 @@ Option Compare Text
 Imports System.Linq
 
 ''' <summary>
-''' Demand of a RED node (TAB_NodosRed): the area (m2) and outlets of the network it feeds under
+''' Demand of a RED node (Nodos_Red): the area (m2) and outlets of the network it feeds under
 ''' one irrigation pattern (one row per pattern/month), and the nodes it relates to.
 ''' </summary>
 Public Class cNodosRed
@@ -17,7 +17,7 @@ Public Class cNodosRed
     Public Property NTomas As Integer
     ''' <summary>Nominal flow of each outlet (l/s).</summary>
     Public Property Qn As Double
-    ''' <summary>Clement flow (l/s), after CalculaQClem.</summary>
+    ''' <summary>Flow of the node (l/s): the stored one (Nodos_Red.Q), or Clement's after CalculaQClem.</summary>
     Public Property Q As Double
     ''' <summary>IDs of the nodes the record relates to (its own node included).</summary>
     Public Property lResNodesRelacionat As List(Of String) = New List(Of String)
@@ -38,7 +38,7 @@ Public Class cNodosRed
     ''' <summary>Every row, each linked to its pattern (lPatrones, by ID_REG).</summary>
     Public Function GetListOfNodesRed(ByVal lPatrones As List(Of cPatronesReg)) As List(Of cNodosRed)
         Dim lRet As New List(Of cNodosRed)
-        Dim oRows As DataRowCollection = GetTablaRows(bSQL, vsql, "TAB_NodosRed")
+        Dim oRows As DataRowCollection = GetTablaRows(bSQL, vsql, "Nodos_Red")
         If oRows Is Nothing Then Return lRet
         For Each oRow As DataRow In oRows
             Dim o As New cNodosRed
@@ -47,6 +47,7 @@ Public Class cNodosRed
             o.Superficie = DRVal(oRow, "Superficie", 0)
             o.NTomas = DRVal(oRow, "NTomas", 0)
             o.Qn = DRVal(oRow, "Qn", 0)
+            o.Q = DRVal(oRow, "Q", 0)
             o.lResNodesRelacionat.Add(o.IDNode)
             For Each s As String In CStr(DRVal(oRow, "ResNodes", "")).Split(","c)
                 If s.Trim <> "" And Not o.lResNodesRelacionat.Contains(s.Trim) Then o.lResNodesRelacionat.Add(s.Trim)
@@ -63,10 +64,10 @@ Public Class cNodosRed
     ''' <summary>
     ''' Clement flow of the NTomas outlets of Qn l/s: each opens with probability p = monthly volume
     ''' (allocation of the pattern's month times the area) over NTomas * Qn running the pattern's
-    ''' irrigation hours; Q = N p Qn + 1.645 sqrt(N p (1 - p)) Qn, at most N Qn.
+    ''' irrigation hours; Q = N p Qn + 1.645 sqrt(N p (1 - p)) Qn, at most N Qn. Without pattern,
+    ''' allocation or outlets Q keeps the stored flow.
     ''' </summary>
     Public Sub CalculaQClem()
-        Q = 0
         If oPatroReg Is Nothing OrElse oPatroReg.oDotacio Is Nothing OrElse NTomas <= 0 OrElse Qn <= 0 Then Exit Sub
         Dim dHoras As Double = oPatroReg.HRiego * oPatroReg.DRiego
         If dHoras <= 0 Then Exit Sub

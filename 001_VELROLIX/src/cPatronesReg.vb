@@ -1,7 +1,7 @@
 Option Compare Text
 
 ''' <summary>
-''' Irrigation pattern (TAB_PatronesReg): allocation, irrigation hours and days, system flow and the
+''' Irrigation pattern (Patrones_Reg): allocation, irrigation hours and days, system flow and the
 ''' heights and losses that make the pressure an outlet needs. Plots point at it by ID_HID.
 ''' </summary>
 Public Class cPatronesReg
@@ -63,7 +63,7 @@ Public Class cPatronesReg
     ''' <summary>Every pattern, each linked to its allocation (lDotacions, by ID_DOT).</summary>
     Public Function GetListOfPatronsReg(ByVal lDotacions As List(Of cDotaciones)) As List(Of cPatronesReg)
         Dim lRet As New List(Of cPatronesReg)
-        Dim oRows As DataRowCollection = GetTablaRows(bSQL, vsql, "TAB_PatronesReg")
+        Dim oRows As DataRowCollection = GetTablaRows(bSQL, vsql, "Patrones_Reg")
         If oRows Is Nothing Then Return lRet
         For Each oRow As DataRow In oRows
             Dim o As New cPatronesReg

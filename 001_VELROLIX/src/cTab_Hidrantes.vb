@@ -32,11 +32,11 @@ Public Class cTab_Hidrantes
         If oRows Is Nothing Then Return lRet
         For Each oRow As DataRow In oRows
             Dim o As New cTab_Hidrantes
-            o.sDNCuello = DRVal(oRow, "DNCuello", "")
+            o.sDNCuello = DRVal(oRow, "DN_CUELLO", "")
             o.Tipo = DRVal(oRow, "Tipo", "")
-            o.NTomas = DRVal(oRow, "NTomas", 1)
-            o.QMin = DRVal(oRow, "QMin", 0)
-            o.QMax = DRVal(oRow, "QMax", 0)
+            o.NTomas = DRVal(oRow, "NTomas", 99)
+            o.QMin = DRVal(oRow, "Q_Min", 0)
+            o.QMax = DRVal(oRow, "Q_Max", 0)
             o.Precio = DRVal(oRow, "Precio", 0)
             lRet.Add(o)
         Next

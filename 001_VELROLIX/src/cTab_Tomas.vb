@@ -31,8 +31,8 @@ Public Class cTab_Tomas
         For Each oRow As DataRow In oRows
             Dim o As New cTab_Tomas
             o.DToma = DRVal(oRow, "DToma", "")
-            o.QMin = DRVal(oRow, "QMin", 0)
-            o.QMax = DRVal(oRow, "QMax", 0)
+            o.QMin = DRVal(oRow, "Q_Min", 0)
+            o.QMax = DRVal(oRow, "Q_Max", 0)
             o.Precio = DRVal(oRow, "Precio", 0)
             lRet.Add(o)
         Next

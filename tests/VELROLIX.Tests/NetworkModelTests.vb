@@ -170,4 +170,126 @@ Public Class NetworkModelTests
         Assert.Equal(20.0, oHC.dCaudalAcumulado, 6)
     End Sub
 
+
+#If PROJECTE_COMPILA Then
+    ' ---- cProjecte on the sample (needs cProjecte in the build: define PROJECTE_COMPILA) ----
+
+    ''' <summary>The project geodatabase template (geo.sql), found above the test folder.</summary>
+    Private Function SchemaSql() As String
+        Dim d As String = AppDomain.CurrentDomain.BaseDirectory
+        While d IsNot Nothing
+            Dim f As String = Path.Combine(d, "001_VELROLIX", "Datos", "DefSimul", "geo.sql")
+            If File.Exists(f) Then Return File.ReadAllText(f)
+            d = Path.GetDirectoryName(d)
+        End While
+        Throw New FileNotFoundException("geo.sql")
+    End Function
+
+    ''' <summary>
+    ''' A project folder whose geo.mdb is built from the template and holds the sample network
+    ''' (its source names the network in TIPUS_RED); the globals point at it.
+    ''' </summary>
+    Private Function NewSampleProject() As cGlobals
+        Dim sSimulPath = Path.Combine(Path.GetTempPath(), "netp_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(sSimulPath, "P1"))
+        Dim sPath = Path.Combine(sSimulPath, "P1", "geo.mdb")
+        Using c As New SqliteConnection("Data Source=" & sPath)
+            c.Open()
+            Dim Exec = Sub(sql As String)
+                           Using cmd = c.CreateCommand()
+                               cmd.CommandText = sql
+                               cmd.ExecuteNonQuery()
+                           End Using
+                       End Sub
+            Exec(SchemaSql())
+            Try
+                Exec("ALTER TABLE Nodos ADD COLUMN TIPUS_RED TEXT")
+            Catch ex As SqliteException
+            End Try
+            Dim Nodo = Sub(id As String, t As String, x As Double, y As Double, z As Double)
+                           Exec(String.Format(Globalization.CultureInfo.InvariantCulture,
+                                "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, TIPUS_RED, X, Y, Z, PMin, turno, IDRamal) VALUES ('POINT ZM ({1} {2} {3} NaN)', '{0}', '{4}', 'R1', '{5}', {1}, {2}, {3}, 30, -1, -1)",
+                                id, x, y, z, t, If(t = "RES", Red, "")))
+                       End Sub
+            Nodo("N1", "RES", 0, 0, 100)
+            Nodo("N2", "NUS", 100, 0, 95)
+            Nodo("N3", "NUS", 200, 0, 90)
+            Nodo("N4", "TOM", 100, 50, 92)
+            Nodo("N5", "TOM", 300, 0, 85)
+            Dim Arco = Sub(id As String, ini As String, fin As String, ram As Integer, wkt As String)
+                           Exec(String.Format("INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal) VALUES ('{4}', '{0}', '{1}', '{2}', 'R', 'R1', {3})", id, ini, fin, ram, wkt))
+                       End Sub
+            Arco("A1", "N1", "N2", 1, "LINESTRING Z (0 0 100, 60 0 97, 100 0 95)")
+            Arco("A2", "N2", "N3", 1, "LINESTRING Z (100 0 95, 200 0 90)")
+            Arco("A3", "N2", "N4", 2, "LINESTRING Z (100 0 95, 100 30 93, 100 50 92)")
+            Arco("A4", "N3", "N5", 1, "LINESTRING Z (200 0 90, 300 0 85)")
+            Exec("INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal', 0)")
+            Exec("INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 2, 'Secundario', 1000)")
+        End Using
+        Dim oGlobals As New cGlobals("", sSimulPath, "P1", "")
+        ModVar.g_oGlobals = oGlobals
+        Return oGlobals
+    End Function
+
+    Private Function NuevoProjecte() As cProjecte
+        Dim oGlobals = NewSampleProject()
+        Return New cProjecte(oGlobals.sConnString, Red, oGlobals)
+    End Function
+
+    <Fact>
+    Public Sub Project_loads_the_topology_of_the_fork()
+        Dim oP = NuevoProjecte()
+        Assert.True(oP.bHasTopologia)
+        Assert.Equal(5, oP.lNodes.Count)
+        Assert.Equal(4, oP.lArcos.Count)
+        Dim N = Function(id As String) oP.GetNodo(id)
+        Assert.Same(oP.GetArco("A1"), N("N2").oArcPare)
+        Assert.Null(N("N1").oArcPare)
+        Assert.Equal({"N2", "N3", "N4", "N5"}, N("N1").lNodosAvall.Select(Function(w) w.IDNode).OrderBy(Function(s) s).ToArray())
+        Assert.Equal({"N3", "N4", "N5"}, N("N2").lNodosAvall.Select(Function(w) w.IDNode).OrderBy(Function(s) s).ToArray())
+        ' Upstream lists run from the nearest node up to the source.
+        Assert.Equal({"N3", "N2", "N1"}, N("N5").lNodosAmunt.Select(Function(w) w.IDNode).ToArray())
+        Assert.Equal({"A4", "A2", "A1"}, N("N5").lArcsAmunt.Select(Function(w) w.IDArc).ToArray())
+        Assert.Equal({"N4"}, oP.GetArco("A3").lNodosAvall.Select(Function(w) w.IDNode).ToArray())
+        ' Nested sets: the nodes below N2 lie inside its L/R range, N5 is not below N4.
+        Assert.True(N("N4").L > N("N2").L And N("N4").R < N("N2").R)
+        Assert.False(N("N5").L > N("N4").L And N("N5").R < N("N4").R)
+    End Sub
+
+    <Fact>
+    Public Sub Project_gives_PKs_along_each_branch_from_its_start()
+        Dim oP = NuevoProjecte()
+        Dim A = Function(id As String) oP.GetArco(id)
+        ' Branch 1: A1 0-100, A2 100-200, A4 200-300.
+        Assert.Equal(0.0, A("A1").pki, 6)
+        Assert.Equal(100.0, A("A1").pkf, 6)
+        Assert.Equal(100.0, A("A2").pki, 6)
+        Assert.Equal(300.0, A("A4").pkf, 6)
+        Assert.Equal(New Double() {0, 60, 100}, A("A1").lVertices.Select(Function(v) v.pkIn).ToArray())
+        ' Branch 2 starts at the fork at its pkini (1000).
+        Assert.Equal(1000.0, A("A3").pki, 6)
+        Assert.Equal(New Double() {1000, 1030, 1050}, A("A3").lVertices.Select(Function(v) v.pkIn).ToArray())
+        ' Nodes take the branch and PK of the arc that ends at them; the source that of its branch start.
+        Assert.Equal(300.0, oP.GetNodo("N5").pK, 6)
+        Assert.Equal(1, oP.GetNodo("N5").idRamal)
+        Assert.Equal(1050.0, oP.GetNodo("N4").pK, 6)
+        Assert.Equal(2, oP.GetNodo("N4").idRamal)
+        Assert.Equal(0.0, oP.GetNodo("N1").pK, 6)
+        ' A point of a branch found by its PK, between two vertices.
+        Dim oV = oP.GetPointFromRamalPK(2, 1040)
+        Assert.Equal("A3", oV.IDArc)
+        Assert.Equal(100.0, oV.X, 6)
+        Assert.Equal(40.0, oV.Y, 6)
+        Assert.Null(oP.GetPointFromRamalPK(2, 2000))
+    End Sub
+
+    <Fact>
+    Public Sub Static_pressure_is_the_source_head_less_the_node_height()
+        Dim oP = NuevoProjecte()
+        oP.CalcularPresionEstaticaNodos()
+        Assert.Equal(0.0, oP.GetNodo("N1").NOD_PEstatica, 6)
+        Assert.Equal(15.0, oP.GetNodo("N5").NOD_PEstatica, 6)
+    End Sub
+#End If
+
 End Class
