@@ -87,6 +87,12 @@ Partial Public Class cArcos
             iRamalId = value
         End Set
     End Property
+    ''' <summary>Numeric id of the arc (IDArc as a number; 0 when it is not one).</summary>
+    Public ReadOnly Property iArcId As Integer
+        Get
+            Return CInt(Val(IDArc))
+        End Get
+    End Property
     ''' <summary>PK where the arc starts on its branch (pki).</summary>
     Public Property PkIniRamal As Double
         Get

@@ -242,15 +242,15 @@ Partial Public Class frmVentosasDesagues
 
                         End If
 
-                        MacizosVListFilter = MacizosVList.FindAll(Function(w) w.RamalID = sArcRamalID)
-                        ElementoGenericoListFiltro = ElementoGenericoList.FindAll(Function(w) w.RamalID = sArcRamalID)
-                        ListSeccionamientoRamal = seccionamentList.FindAll(Function(w) w.RamalID = sArcRamalID)
+                        MacizosVListFilter = MacizosVList.FindAll(Function(w) w.IDRamal = sArcRamalID)
+                        ElementoGenericoListFiltro = ElementoGenericoList.FindAll(Function(w) w.IDRamal = sArcRamalID)
+                        ListSeccionamientoRamal = seccionamentList.FindAll(Function(w) w.IDRamal = sArcRamalID)
                     Else
-                        VentosasNewList = VentosasList.FindAll(Function(w) w.RamalID = sArcRamalID)
-                        lDesagues = DesaguesList.FindAll(Function(w) w.RamalID = sArcRamalID)
-                        MacizosVListFilter = MacizosVList.FindAll(Function(w) w.RamalID = sArcRamalID)
-                        ElementoGenericoListFiltro = ElementoGenericoList.FindAll(Function(w) w.RamalID = sArcRamalID)
-                        ListSeccionamientoRamal = seccionamentList.FindAll(Function(w) w.RamalID = sArcRamalID)
+                        VentosasNewList = VentosasList.FindAll(Function(w) w.IDRamal = sArcRamalID)
+                        lDesagues = DesaguesList.FindAll(Function(w) w.IDRamal = sArcRamalID)
+                        MacizosVListFilter = MacizosVList.FindAll(Function(w) w.IDRamal = sArcRamalID)
+                        ElementoGenericoListFiltro = ElementoGenericoList.FindAll(Function(w) w.IDRamal = sArcRamalID)
+                        ListSeccionamientoRamal = seccionamentList.FindAll(Function(w) w.IDRamal = sArcRamalID)
 
                         If chkImportarExcel.Checked Then
 
@@ -391,7 +391,7 @@ Partial Public Class frmVentosasDesagues
                         ' a comma decimal separator, so "0.8" and "0,8" both read as 0.8.
                         Dim dQredDI As Double = CDbl(Replace(txtDIntReduccionQ.Text, ".", ","))
                         Dim dcaudal As Double = CDbl(Replace(txtFCaudal.Text, ".", ","))
-                        For Each oVentosa As cVentosas In VentosasList.FindAll(Function(w) w.RamalID = sArcRamalID)
+                        For Each oVentosa As cVentosas In VentosasList.FindAll(Function(w) w.IDRamal = sArcRamalID)
                             oVentosa.CalculaPendientes(oPerfilL, VentosasNewList, lDesagues, dLRadioVentosa)
                             oVentosa.CalculaQAduccion(m_oprojecte.lArcos, m_oprojecte.lTab_Tuberias, m_oprojecte.lTab_Ventosas, dQredDI, dcaudal)
                         Next
@@ -422,7 +422,7 @@ Partial Public Class frmVentosasDesagues
                     oPerfilL.lMacizosV = MacizosVListFilter
                     ' The network-wide generic list set before the loop is replaced here by this
                     ' branch's elements.
-                    oPerfilL.lelementosGenericos = ElementoGenericoListFiltro.FindAll(Function(w) w.RamalID = sArcRamalID)
+                    oPerfilL.lelementosGenericos = ElementoGenericoListFiltro.FindAll(Function(w) w.IDRamal = sArcRamalID)
 
                     'seccionamentos
                     oPerfilL.PreparaSeccionaments(seccionamentList, sArcRamalID)
