@@ -43,6 +43,13 @@ Module MODGIS_F
     ''' </summary>
     Public Function SearchFeature(ByVal oFClass As IFeatureClass, ByVal oGeometry As IGeometry, Optional ByVal sWhere As String = "",
                                   Optional ByVal sSubFields As String = "", Optional ByRef iCount As Integer = -1) As IFeatureCursor
+        Dim oFilter As IQueryFilter = SearchFilter(oGeometry, sWhere, sSubFields)
+        iCount = oFClass.FeatureCount(oFilter)
+        Return oFClass.Search(oFilter, False)
+    End Function
+
+    ''' <summary>The filter of SearchFeature: the geometry (a point widened by the search tolerance), the where clause and the fields.</summary>
+    Private Function SearchFilter(ByVal oGeometry As IGeometry, ByVal sWhere As String, ByVal sSubFields As String) As IQueryFilter
         Dim oFilter As IQueryFilter
         If oGeometry Is Nothing OrElse oGeometry.IsEmpty Then
             oFilter = New QueryFilter
@@ -58,8 +65,20 @@ Module MODGIS_F
         End If
         If Not sWhere Is Nothing AndAlso sWhere <> "" Then oFilter.WhereClause = sWhere
         If Not sSubFields Is Nothing AndAlso sSubFields <> "" Then oFilter.SubFields = sSubFields
-        iCount = oFClass.FeatureCount(oFilter)
-        Return oFClass.Search(oFilter, False)
+        Return oFilter
+    End Function
+
+    ''' <summary>As SearchFeature, the cursor for updating the features found.</summary>
+    Public Function SearchUpdateFeature(ByVal oFClass As IFeatureClass, ByVal oGeometry As IGeometry, Optional ByVal sWhere As String = "",
+                                        Optional ByVal sSubFields As String = "") As IFeatureCursor
+        Dim oFilter As IQueryFilter = SearchFilter(oGeometry, sWhere, sSubFields)
+        Return oFClass.Update(oFilter, False)
+    End Function
+
+    ''' <summary>The spatial reference of an EPSG code (4326 is WGS 84 longitude/latitude).</summary>
+    Public Function GetSpatialReferenceFromEPSG(ByVal iEPSG As Integer) As ISpatialReference
+        Dim oFactory As ISpatialReferenceFactory2 = New SpatialReferenceEnvironment
+        Return oFactory.CreateSpatialReference(iEPSG)
     End Function
 
     ''' <summary>
@@ -135,7 +154,7 @@ Module MODGIS_F
         If Not TypeOf oLayer Is IFeatureLayer Then Return False
         Dim oFClass As IFeatureClass = CType(oLayer, IFeatureLayer).FeatureClass
         If oFClass Is Nothing Then Return False
-        Return String.Equals(System.IO.Path.GetFullPath(CType(oFClass, IDataset).Workspace.PathName), System.IO.Path.GetFullPath(sGeoPath), StringComparison.OrdinalIgnoreCase)
+        Return String.Equals(System.IO.Path.GetFullPath(RutaLocal(CType(oFClass, IDataset).Workspace.PathName)), System.IO.Path.GetFullPath(RutaLocal(sGeoPath)), StringComparison.OrdinalIgnoreCase)
     End Function
 
     ''' <summary>The layers of the map, group layers opened (the groups too); with sGroupName only the layers inside that group.</summary>
@@ -243,6 +262,7 @@ Module MODGIS_F
                              Optional ByVal bVisible As Boolean = True, Optional ByVal bExpanded As Boolean = True,
                              Optional ByVal bCached As Boolean = True, Optional ByVal bSelectable As Boolean = False) As ILayer
         If g_oGlobalsArcGis Is Nothing OrElse g_oGlobalsArcGis.oMxDoc Is Nothing Then Return Nothing
+        sFolder = RutaLocal(sFolder)
         Dim sPath As String = sFolder
         If Not sFile Is Nothing AndAlso sFile <> "" AndAlso Not sFolder.EndsWith(sFile, StringComparison.OrdinalIgnoreCase) Then sPath = System.IO.Path.Combine(sFolder, sFile)
         Dim oLayer As ILayer = Nothing
@@ -271,6 +291,21 @@ Module MODGIS_F
         g_oGlobalsArcGis.oMxDoc.FocusMap.AddLayer(oLayer)
         g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
         Return oLayer
+    End Function
+
+    ''' <summary>
+    ''' Lets the user choose one dataset with the catalog dialog titled sTitle: iTipo 1 lists tables,
+    ''' any other value every dataset (rasters, classes). Nothing when the user cancels.
+    ''' </summary>
+    Public Function GetGxLayerGxDialog(ByVal sTitle As String, ByVal iTipo As Integer) As ESRI.ArcGIS.Catalog.IGxObject
+        Dim oDialog As ESRI.ArcGIS.CatalogUI.IGxDialog = New ESRI.ArcGIS.CatalogUI.GxDialog
+        oDialog.AllowMultiSelect = False
+        oDialog.Title = sTitle
+        If iTipo = 1 Then oDialog.ObjectFilter = New ESRI.ArcGIS.CatalogUI.GxFilterTables
+        Dim oSel As ESRI.ArcGIS.Catalog.IEnumGxObject = Nothing
+        If Not oDialog.DoModalOpen(0, oSel) OrElse oSel Is Nothing Then Return Nothing
+        oSel.Reset()
+        Return oSel.Next
     End Function
 
 #End Region
@@ -336,6 +371,7 @@ Module MODGIS_F
 
     ''' <summary>The raster dataset sName & sExtension of the folder sFolder (".asc" when sExtension is ""), or Nothing when it cannot be opened.</summary>
     Public Function GetRasterDataset(ByVal sFolder As String, ByVal sName As String, ByVal sExtension As String) As IRasterDataset
+        sFolder = RutaLocal(sFolder)
         Try
             If Not sExtension Is Nothing AndAlso sExtension <> "" AndAlso Not sExtension.StartsWith(".") Then sExtension = "." & sExtension
             If sExtension Is Nothing OrElse sExtension = "" Then sExtension = IIf(File.Exists(System.IO.Path.Combine(sFolder, sName)), "", ".asc")
@@ -373,6 +409,46 @@ Module MODGIS_F
         If bUpdate Then Return oTable.Update(oFilter, False)
         Return oTable.Search(oFilter, False)
     End Function
+
+    ''' <summary>
+    ''' Numbers again the nodes (IDNode) and arcs (IDArc) of the geodatabase sGeoPath consecutively, in
+    ''' object id order, from lIniNodos + 1 and lIniArcos + 1; the arcs' end nodes (NINI, NFIN) follow.
+    ''' lIniOtros is the start for other classes, none of which is numbered here. With bAvisa the user
+    ''' is told how many were numbered.
+    ''' </summary>
+    Public Sub Recodifica_OIDs(ByVal sGeoPath As String, ByVal bAvisa As Boolean, ByVal lIniNodos As Long, ByVal lIniArcos As Long, ByVal lIniOtros As Long)
+        Dim oFW As IFeatureWorkspace = g_oGlobalsArcGis.GetWorkspace(sGeoPath)
+        Dim oNodos As IFeatureClass = oFW.OpenFeatureClass("Nodos")
+        Dim oArcos As IFeatureClass = oFW.OpenFeatureClass("Arcos")
+        Dim dicNodos As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+        Dim oCursor As IFeatureCursor = oNodos.Update(Nothing, False)
+        Dim iID As Integer = oCursor.FindField("IDNode")
+        Dim lNext As Long = lIniNodos
+        Dim oFeature As IFeature = oCursor.NextFeature
+        Do While Not oFeature Is Nothing
+            lNext += 1
+            Dim sOld As String = IIf(IsDBNull(oFeature.Value(iID)), "", CStr(oFeature.Value(iID)))
+            If sOld <> "" AndAlso Not dicNodos.ContainsKey(sOld) Then dicNodos.Add(sOld, CStr(lNext))
+            oFeature.Value(iID) = CStr(lNext)
+            oCursor.UpdateFeature(oFeature)
+            oFeature = oCursor.NextFeature
+        Loop
+        Dim nNodos As Long = lNext - lIniNodos
+        oCursor = oArcos.Update(Nothing, False)
+        Dim iArc As Integer = oCursor.FindField("IDArc"), iIni As Integer = oCursor.FindField("NINI"), iFin As Integer = oCursor.FindField("NFIN")
+        lNext = lIniArcos
+        oFeature = oCursor.NextFeature
+        Do While Not oFeature Is Nothing
+            lNext += 1
+            oFeature.Value(iArc) = CStr(lNext)
+            For Each i As Integer In New Integer() {iIni, iFin}
+                If i >= 0 AndAlso Not IsDBNull(oFeature.Value(i)) AndAlso dicNodos.ContainsKey(CStr(oFeature.Value(i))) Then oFeature.Value(i) = dicNodos(CStr(oFeature.Value(i)))
+            Next
+            oCursor.UpdateFeature(oFeature)
+            oFeature = oCursor.NextFeature
+        Loop
+        If bAvisa Then MsgBox("Nodos: " & nNodos & vbCrLf & "Arcos: " & (lNext - lIniArcos), MsgBoxStyle.Information, "SIGOPRAM")
+    End Sub
 
 #End Region
 

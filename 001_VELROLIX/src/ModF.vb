@@ -107,9 +107,15 @@ Module ModF
         Return CStr(v)
     End Function
 
+    ''' <summary>A path of the add-in (written with "\") with this system's folder separator.</summary>
+    Public Function RutaLocal(ByVal sPath As String) As String
+        If sPath Is Nothing Then Return Nothing
+        Return sPath.Replace("\"c, System.IO.Path.DirectorySeparatorChar)
+    End Function
+
     ''' <summary>True when the file or folder exists.</summary>
     Public Function FileFolderExists(ByVal sPath As String) As Boolean
-        Return System.IO.File.Exists(sPath) OrElse System.IO.Directory.Exists(sPath)
+        Return System.IO.File.Exists(RutaLocal(sPath)) OrElse System.IO.Directory.Exists(RutaLocal(sPath))
     End Function
 
     ''' <summary>Inches of a text such as "2 1/2""" (whole part, a fraction, or both); 0 when it is not one.</summary>

@@ -75,7 +75,7 @@ Module ModGenerals
             Case "UTF8", "UTF-8" : oEncoding = New System.Text.UTF8Encoding(False)
             Case Else : oEncoding = System.Text.Encoding.GetEncoding(sEncoding)
         End Select
-        File.AppendAllText(sFile, sText & vbCrLf, oEncoding)
+        File.AppendAllText(RutaLocal(sFile), sText & vbCrLf, oEncoding)
     End Sub
 
     Private m_oDocumentEvents As IDocumentEvents_Event

@@ -68,7 +68,7 @@ Partial Public Class cGlobalsArcMap
     Private Shared Function SamePath(ByVal s1 As String, ByVal s2 As String) As Boolean
         If s1 Is Nothing Or s2 Is Nothing Then Return False
         Try
-            Return String.Equals(System.IO.Path.GetFullPath(s1).TrimEnd("\"c, "/"c), System.IO.Path.GetFullPath(s2).TrimEnd("\"c, "/"c), StringComparison.OrdinalIgnoreCase)
+            Return String.Equals(System.IO.Path.GetFullPath(RutaLocal(s1)).TrimEnd("\"c, "/"c), System.IO.Path.GetFullPath(RutaLocal(s2)).TrimEnd("\"c, "/"c), StringComparison.OrdinalIgnoreCase)
         Catch ex As Exception
             Return String.Equals(s1, s2, StringComparison.OrdinalIgnoreCase)
         End Try
@@ -80,6 +80,7 @@ Partial Public Class cGlobalsArcMap
     ''' </summary>
     Public Function GetRasterDataset(ByVal sPath As String, Optional ByVal sName As String = "") As IRasterDataset
         If sPath Is Nothing OrElse sPath = "" Then Return Nothing
+        sPath = RutaLocal(sPath)
         If sName Is Nothing OrElse sName = "" Then
             Return MODGIS_F.GetRasterDataset(System.IO.Path.GetDirectoryName(sPath), System.IO.Path.GetFileNameWithoutExtension(sPath), System.IO.Path.GetExtension(sPath))
         End If

@@ -54,7 +54,8 @@ Partial Public Class cGlobalsArcMap
 
     ''' <summary>Copies the files of the simulation template (sDatosPath\DefSimul) into the folder (created when missing); files already there stay.</summary>
     Public Sub CopyDefSimul(ByVal sFolder As String)
-        Dim sTemplate As String = System.IO.Path.Combine(oGlobals.sDatosPath, "DefSimul")
+        sFolder = RutaLocal(sFolder)
+        Dim sTemplate As String = System.IO.Path.Combine(RutaLocal(oGlobals.sDatosPath), "DefSimul")
         Directory.CreateDirectory(sFolder)
         If Not Directory.Exists(sTemplate) Then Exit Sub
         For Each sFile As String In Directory.GetFiles(sTemplate, "*", SearchOption.AllDirectories)
@@ -137,6 +138,7 @@ Partial Public Class cGlobalsArcMap
     Public Sub ExportIncultivables(ByVal sParcelasPath As String, ByVal sGeoPath As String, ByVal sName As String)
         Dim oInc As IFeatureClass = GetFClassFromGeoDataBase(oGlobals.sGeoPath, "Incultivables", False)
         If oInc Is Nothing Then Exit Sub
+        sParcelasPath = RutaLocal(sParcelasPath)
         Dim i As Integer = sParcelasPath.IndexOf(".mdb", StringComparison.OrdinalIgnoreCase)
         If i < 0 Then i = sParcelasPath.IndexOf(".gdb", StringComparison.OrdinalIgnoreCase)
         If i < 0 Then Exit Sub

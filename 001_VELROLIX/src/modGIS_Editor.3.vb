@@ -4,8 +4,8 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
-''' Network edits at a point: whether a point joins several arcs, creating a node and splitting the
-''' arc under it in two.
+''' Network edits: whether a point joins several arcs, creating a node and splitting the arc under
+''' it in two, storing the classified topology.
 ''' </summary>
 Partial Module modGIS_Editor
 
@@ -161,6 +161,63 @@ Partial Module modGIS_Editor
         oArcFeature.Store()
         Return oNew
     End Function
+
+    ''' <summary>
+    ''' Stores the network's topology as classified in memory (oProj) in the project geodatabase: for
+    ''' each arc its branch (IDRamal), nested-set numbers (L, R) and start and end PKs; for each node its
+    ''' branch, generating branch (idRamalGen), flag, L, R and PK. Only the network sRed ("" the
+    ''' project's). With bAvisa the user is told how many were stored.
+    ''' </summary>
+    Public Sub NetClass_SaveTopologicalData2(ByVal oProj As cProjecte, ByVal sRed As String, ByVal bAvisa As Boolean)
+        Dim oGAM As cGlobalsArcMap = g_oGlobalsArcGis
+        If oProj Is Nothing OrElse Not oGAM.GetProjectFClasses(False) Then Exit Sub
+        If sRed Is Nothing OrElse sRed = "" Then sRed = oProj.sRED
+        Dim oQF As IQueryFilter = New QueryFilter
+        oQF.WhereClause = "RED='" & Replace(sRed, "'", "''") & "'"
+
+        Dim dicArcos As New Dictionary(Of String, cArcos)(StringComparer.OrdinalIgnoreCase)
+        For Each oArc As cArcos In oProj.lArcos
+            If Not dicArcos.ContainsKey(oArc.IDArc) Then dicArcos.Add(oArc.IDArc, oArc)
+        Next
+        Dim nArcos As Integer = 0, nNodos As Integer = 0
+        Dim oCursor As IFeatureCursor = oGAM.oArcFClass.Update(oQF, False)
+        Dim oFeature As IFeature = oCursor.NextFeature
+        Do While Not oFeature Is Nothing
+            Dim oArc As cArcos = Nothing
+            If dicArcos.TryGetValue(CStr(FieldValue(oFeature, "IDArc", "")), oArc) Then
+                SetValue(oFeature, "IDRamal", oArc.iRamalId)
+                SetValue(oFeature, "L", oArc.L)
+                SetValue(oFeature, "R", oArc.R)
+                SetValue(oFeature, "pki", Math.Round(oArc.pki, 3))
+                SetValue(oFeature, "pkf", Math.Round(oArc.pkf, 3))
+                oCursor.UpdateFeature(oFeature)
+                nArcos += 1
+            End If
+            oFeature = oCursor.NextFeature
+        Loop
+
+        Dim dicNodos As New Dictionary(Of String, cNodos)(StringComparer.OrdinalIgnoreCase)
+        For Each oNod As cNodos In oProj.lNodes
+            If Not dicNodos.ContainsKey(oNod.IDNode) Then dicNodos.Add(oNod.IDNode, oNod)
+        Next
+        oCursor = oGAM.oNodFClass.Update(oQF, False)
+        oFeature = oCursor.NextFeature
+        Do While Not oFeature Is Nothing
+            Dim oNod As cNodos = Nothing
+            If dicNodos.TryGetValue(CStr(FieldValue(oFeature, "IDNode", "")), oNod) Then
+                SetValue(oFeature, "IDRamal", oNod.idRamal)
+                SetValue(oFeature, "idRamalGen", oNod.idRamalGen)
+                SetValue(oFeature, "FlagNode", oNod.FlagNode)
+                SetValue(oFeature, "L", oNod.L)
+                SetValue(oFeature, "R", oNod.R)
+                SetValue(oFeature, "PK", Math.Round(oNod.pK, 3))
+                oCursor.UpdateFeature(oFeature)
+                nNodos += 1
+            End If
+            oFeature = oCursor.NextFeature
+        Loop
+        If bAvisa Then MsgBox("Topología guardada: " & nArcos & " arcos, " & nNodos & " nodos", MsgBoxStyle.Information, "SIGOPRAM")
+    End Sub
 
     Private Sub SetLengths(ByVal oFeature As IFeature, ByVal oPart As IPointCollection)
         Dim d2 As Double = 0, d3 As Double = 0
