@@ -21,8 +21,6 @@ Imports ESRI.ArcGIS.DataSourcesGDB
 ''' <summary>
 ''' Command that works in ArcMap/Map/PageLayout
 ''' </summary>
-<Guid("19193871-da55-4050-a6e2-e71ebd9fab4b")> _
-<ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <ComClass(cmdVRP_Search.ClassId, cmdVRP_Search.InterfaceId, cmdVRP_Search.EventsId)> _
 <ProgId("VELROLIX.cmdVRP_Search")> _
 Public NotInheritable Class cmdVRP_Search
