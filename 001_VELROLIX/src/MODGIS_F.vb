@@ -94,6 +94,11 @@ Module MODGIS_F
         Return lMax
     End Function
 
+    ''' <summary>Largest numeric value of the field among the rows meeting sWhere (0 when none), as GetMaxValue.</summary>
+    Public Function GetMaxValue2(ByVal oClass As Object, ByVal sField As String, ByVal sWhere As String) As Long
+        Return GetMaxValue(oClass, sField, sWhere)
+    End Function
+
 #End Region
 
 #Region "Capas del mapa"
@@ -354,17 +359,17 @@ Module MODGIS_F
 
     ''' <summary>
     ''' A cursor on the rows of sTable of the geodatabase sGeoPath meeting sWhere (all when ""), for
-    ''' update with bUpdate. With sOrderField the rows come ordered by it (sOrder "DESC" for
-    ''' descending); sSubFields limits the fields read.
+    ''' update with bUpdate, with the fields sSubFields (all when ""). sPrefix and sPostfix are the
+    ''' clauses a host query filter may carry before and after the fields (DISTINCT, ORDER BY): this
+    ''' geodatabase's filters have none, so a given one is reported and not applied.
     ''' </summary>
     Public Function getTabCursorFromGeodatabase(ByVal sGeoPath As String, ByVal sTable As String, ByVal sWhere As String, ByVal bUpdate As Boolean,
-                                                ByVal sSubFields As String, ByVal sOrderField As String, ByVal sOrder As String) As ICursor
+                                                ByVal sSubFields As String, ByVal sPrefix As String, ByVal sPostfix As String) As ICursor
         Dim oTable As ITable = g_oGlobalsArcGis.GetTableFromGeoDataBase(sGeoPath, sTable)
         Dim oFilter As IQueryFilter = New QueryFilter
-        Dim sClause As String = IIf(sWhere Is Nothing, "", sWhere)
-        If sOrderField <> "" Then sClause = IIf(sClause = "", "1=1", sClause) & " ORDER BY " & sOrderField & IIf(UCase(sOrder) = "DESC", " DESC", "")
-        If sClause <> "" Then oFilter.WhereClause = sClause
-        If sSubFields <> "" Then oFilter.SubFields = sSubFields
+        If Not sWhere Is Nothing AndAlso sWhere <> "" Then oFilter.WhereClause = sWhere
+        If Not sSubFields Is Nothing AndAlso sSubFields <> "" Then oFilter.SubFields = sSubFields
+        If sPrefix & sPostfix <> "" Then Trace.WriteLine(sTable & ": " & sPrefix & " " & sPostfix & " not applied", "getTabCursorFromGeodatabase")
         If bUpdate Then Return oTable.Update(oFilter, False)
         Return oTable.Search(oFilter, False)
     End Function
