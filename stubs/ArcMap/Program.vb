@@ -77,7 +77,7 @@ Module Program
     End Function
 
     ''' <summary>Adds a feature layer for each feature class and a table for each other table of the geodatabase.</summary>
-    Private Sub OpenGeodatabase(ByVal map As Map, ByVal geodatabase As String)
+    Friend Sub OpenGeodatabase(ByVal map As Map, ByVal geodatabase As String)
         Dim factory As IWorkspaceFactory
         If Directory.Exists(geodatabase) Then
             factory = New FileGDBWorkspaceFactoryClass()
