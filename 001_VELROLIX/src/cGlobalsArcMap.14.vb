@@ -27,7 +27,7 @@ Partial Public Class cGlobalsArcMap
                                         Optional ByVal sIDRamal As String = "", Optional ByVal bSoloArco As Boolean = False)
         If oProj Is Nothing OrElse oProj.lArcos Is Nothing Then Exit Sub
         If Not GetProjectFClasses(False) Then Exit Sub
-        Dim lArcos As List(Of cArcos) = SelectArcos(oProj, sIDArc, sIDRamal)
+        Dim lArcos As List(Of cArcos) = ArcosDe(oProj, sIDArc, sIDRamal)
         If lArcos.Count = 0 Then Exit Sub
         Dim dicArcos As New Dictionary(Of String, cArcos)(StringComparer.OrdinalIgnoreCase)
         For Each oArc As cArcos In lArcos
@@ -60,7 +60,7 @@ Partial Public Class cGlobalsArcMap
     End Sub
 
     ''' <summary>The arcs of the project: the arc sIDArc, else those of branch sIDRamal, else all ("" or "X" mean any).</summary>
-    Private Shared Function SelectArcos(ByVal oProj As cProjecte, ByVal sIDArc As String, ByVal sIDRamal As String) As List(Of cArcos)
+    Private Shared Function ArcosDe(ByVal oProj As cProjecte, ByVal sIDArc As String, ByVal sIDRamal As String) As List(Of cArcos)
         Dim bArc As Boolean = Not sIDArc Is Nothing AndAlso sIDArc <> "" AndAlso sIDArc <> "X"
         Dim bRamal As Boolean = Not sIDRamal Is Nothing AndAlso sIDRamal <> "" AndAlso sIDRamal <> "X"
         If bArc Then Return oProj.lArcos.FindAll(Function(w) w.IDArc = sIDArc)
@@ -75,7 +75,7 @@ Partial Public Class cGlobalsArcMap
     Public Sub GetArcosVertices_MDT(ByVal oProj As cProjecte, ByVal oMDT As IRaster2, ByVal dL As Double, ByVal sIDArc As String, ByVal sIDRamal As String)
         GetArcosVerticesSegments(oProj, Nothing, sIDArc, sIDRamal, False)
         If dL <= 0 Then dL = 1
-        For Each oArc As cArcos In SelectArcos(oProj, sIDArc, sIDRamal)
+        For Each oArc As cArcos In ArcosDe(oProj, sIDArc, sIDRamal)
             Dim lNew As New List(Of cArcosVertices)
             For i As Integer = 0 To oArc.lVertices.Count - 1
                 Dim a As cArcosVertices = oArc.lVertices(i)
@@ -218,6 +218,64 @@ Partial Public Class cGlobalsArcMap
         Dim lRamals As List(Of cTab_Ramals) = oProj.lTab_Ramals.FindAll(Function(w) iIDRamal = -1 OrElse w.IDRamal = iIDRamal)
         Return CrearCapaPk(oProj, sRed, lRamals, g_PKMinTickdL, g_PKMajTickdL, g_PKMinTickL, g_PKMajTickL, False)
     End Function
+
+    ''' <summary>
+    ''' Writes the branch names of the table (oProj.lTab_Ramals) to the arcs and nodes of network sRed
+    ''' (field Ramal), for branch iIDRamal (-1: all); with bContratista also the contractor.
+    ''' </summary>
+    Public Sub UpdateRamalNames(ByVal oProj As cProjecte, ByVal sRed As String, ByVal bContratista As Boolean, ByVal iIDRamal As Integer)
+        If Not GetProjectFClasses(False) OrElse oProj.lTab_Ramals Is Nothing Then Exit Sub
+        For Each oTR As cTab_Ramals In oProj.lTab_Ramals.FindAll(Function(w) iIDRamal = -1 OrElse w.IDRamal = iIDRamal)
+            Dim oQF As IQueryFilter = New QueryFilter
+            oQF.WhereClause = "RED='" & Replace(sRed, "'", "''") & "' AND IDRamal=" & oTR.IDRamal
+            For Each oFClass As IFeatureClass In New IFeatureClass() {oArcFClass, oNodFClass}
+                Dim oCursor As IFeatureCursor = oFClass.Update(oQF, False)
+                Dim oFeature As IFeature = oCursor.NextFeature
+                Do While Not oFeature Is Nothing
+                    SetField(oFeature, "Ramal", oTR.NomRamal)
+                    If bContratista Then SetField(oFeature, "contratista", oTR.contratista)
+                    oCursor.UpdateFeature(oFeature)
+                    oFeature = oCursor.NextFeature
+                Loop
+            Next
+        Next
+    End Sub
+
+    ''' <summary>Writes the branch and PK of each node of the list to its feature in Nodos (network sRed).</summary>
+    Public Sub Nodos_UpdateRamalPk(ByVal sRed As String, ByVal lNodes As List(Of cNodos))
+        If Not GetProjectFClasses(False) OrElse lNodes Is Nothing Then Exit Sub
+        Dim dicNodos As New Dictionary(Of String, cNodos)(StringComparer.OrdinalIgnoreCase)
+        For Each oNod As cNodos In lNodes
+            If Not dicNodos.ContainsKey(oNod.IDNode) Then dicNodos.Add(oNod.IDNode, oNod)
+        Next
+        Dim oQF As IQueryFilter = New QueryFilter
+        oQF.WhereClause = "RED='" & Replace(sRed, "'", "''") & "'"
+        Dim oCursor As IFeatureCursor = oNodFClass.Update(oQF, False)
+        Dim oFeature As IFeature = oCursor.NextFeature
+        Do While Not oFeature Is Nothing
+            Dim oNod As cNodos = Nothing
+            If dicNodos.TryGetValue(CStr(oFeature.Value(oFeature.Fields.FindField("IDNode"))), oNod) Then
+                SetField(oFeature, "IDRamal", oNod.idRamal)
+                SetField(oFeature, "PK", Math.Round(oNod.pK, 3))
+                oCursor.UpdateFeature(oFeature)
+            End If
+            oFeature = oCursor.NextFeature
+        Loop
+    End Sub
+
+    ''' <summary>Selects in the map's Arcos layer the listed arcs (cArcos), added to the selection with bAnadir, else instead of it.</summary>
+    Public Sub SelectArcos(ByVal lArcos As IEnumerable, ByVal bAnadir As Boolean)
+        Dim oLayer As ESRI.ArcGIS.Carto.ILayer = MODGIS_F.GetFlayer("Arcos")
+        If oLayer Is Nothing OrElse lArcos Is Nothing Then Exit Sub
+        Dim lIDs As New List(Of String)
+        For Each o As Object In lArcos
+            Dim oArc As cArcos = TryCast(o, cArcos)
+            If Not oArc Is Nothing Then lIDs.Add("'" & Replace(oArc.IDArc, "'", "''") & "'")
+        Next
+        If lIDs.Count = 0 Then Exit Sub
+        MODGIS_F.SelectFeatureByAtribute(oMxDoc, oLayer, "IDArc IN (" & String.Join(",", lIDs) & ")",
+            IIf(bAnadir, ESRI.ArcGIS.Carto.esriSelectionResultEnum.esriSelectionResultAdd, ESRI.ArcGIS.Carto.esriSelectionResultEnum.esriSelectionResultNew), True)
+    End Sub
 
     Private Shared Sub SetField(ByVal oRow As IRowBuffer, ByVal sField As String, ByVal v As Object)
         Dim i As Integer = oRow.Fields.FindField(sField)

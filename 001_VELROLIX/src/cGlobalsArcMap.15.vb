@@ -169,6 +169,38 @@ Partial Public Class cGlobalsArcMap
         oInsert.Flush()
     End Sub
 
+    ''' <summary>
+    ''' Fills the class Arcos_T again with the arcs of network sRed ("" every network): their shape,
+    ''' plan length (Shape_Length) and the fields both classes have. Its rows of that network (all
+    ''' with "", or when it has no RED field) are deleted first.
+    ''' </summary>
+    Public Sub ActualizaTabla_Arcos_T(ByVal sRed As String)
+        If Not GetProjectFClasses(False) Then Exit Sub
+        Dim oTarget As IFeatureClass = GetFClassFromGeoDataBase(oGlobals.sGeoPath, "Arcos_T", True)
+        If oTarget Is Nothing Then Exit Sub
+        Dim oQF As IQueryFilter = New QueryFilter
+        If sRed <> "" Then oQF.WhereClause = "RED='" & Replace(sRed, "'", "''") & "'"
+        Dim oDelFilter As IQueryFilter = IIf(sRed <> "" And oTarget.FindField("RED") >= 0, oQF, Nothing)
+        Dim oDel As IFeatureCursor = oTarget.Update(oDelFilter, False)
+        Do While Not oDel.NextFeature Is Nothing
+            oDel.DeleteFeature()
+        Loop
+        Dim iLen As Integer = oTarget.FindField("Shape_Length")
+        Dim oCursor As IFeatureCursor = oArcFClass.Search(oQF, False)
+        Dim oInsert As IFeatureCursor = oTarget.Insert(True)
+        Dim oFeature As IFeature = oCursor.NextFeature
+        Do While Not oFeature Is Nothing
+            Dim oBuffer As IFeatureBuffer = oTarget.CreateFeatureBuffer
+            oBuffer.Shape = oFeature.ShapeCopy
+            CopyValues(oFeature, oBuffer)
+            If iLen >= 0 AndAlso TypeOf oFeature.Shape Is ICurve Then oBuffer.Value(iLen) = CType(oFeature.Shape, ICurve).Length
+            oInsert.InsertFeature(oBuffer)
+            oFeature = oCursor.NextFeature
+        Loop
+        oInsert.Flush()
+        If Marshal.IsComObject(oInsert) Then Marshal.FinalReleaseComObject(oInsert)
+    End Sub
+
     ''' <summary>Copies the values of the fields both rows have (not the object id nor the shape).</summary>
     Private Shared Sub CopyValues(ByVal oFrom As IRowBuffer, ByVal oTo As IRowBuffer)
         For i As Integer = 0 To oFrom.Fields.FieldCount - 1
