@@ -411,19 +411,20 @@ Module MODGIS_F
     End Function
 
     ''' <summary>
-    ''' Numbers again the nodes (IDNode) and arcs (IDArc) of the geodatabase sGeoPath consecutively, in
-    ''' object id order, from lIniNodos + 1 and lIniArcos + 1; the arcs' end nodes (NINI, NFIN) follow.
-    ''' lIniOtros is the start for other classes, none of which is numbered here. With bAvisa the user
-    ''' is told how many were numbered.
+    ''' "Renumerar red": with bRenumera, gives the nodes of the geodatabase sGeoPath IDNode lMinNodos,
+    ''' lMinNodos+1... and the arcs IDArc lMinArcos... (in object id order), the arcs' end nodes (NINI,
+    ''' NFIN) following; without it nothing changes. lMinOtros is the first id of other classes, none of
+    ''' which is numbered here.
     ''' </summary>
-    Public Sub Recodifica_OIDs(ByVal sGeoPath As String, ByVal bAvisa As Boolean, ByVal lIniNodos As Long, ByVal lIniArcos As Long, ByVal lIniOtros As Long)
+    Public Sub Recodifica_OIDs(ByVal sGeoPath As String, ByVal bRenumera As Boolean, ByVal lMinArcos As Long, ByVal lMinNodos As Long, ByVal lMinOtros As Long)
+        If Not bRenumera Then Exit Sub
         Dim oFW As IFeatureWorkspace = g_oGlobalsArcGis.GetWorkspace(sGeoPath)
         Dim oNodos As IFeatureClass = oFW.OpenFeatureClass("Nodos")
         Dim oArcos As IFeatureClass = oFW.OpenFeatureClass("Arcos")
         Dim dicNodos As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Dim oCursor As IFeatureCursor = oNodos.Update(Nothing, False)
         Dim iID As Integer = oCursor.FindField("IDNode")
-        Dim lNext As Long = lIniNodos
+        Dim lNext As Long = lMinNodos - 1
         Dim oFeature As IFeature = oCursor.NextFeature
         Do While Not oFeature Is Nothing
             lNext += 1
@@ -433,10 +434,9 @@ Module MODGIS_F
             oCursor.UpdateFeature(oFeature)
             oFeature = oCursor.NextFeature
         Loop
-        Dim nNodos As Long = lNext - lIniNodos
         oCursor = oArcos.Update(Nothing, False)
         Dim iArc As Integer = oCursor.FindField("IDArc"), iIni As Integer = oCursor.FindField("NINI"), iFin As Integer = oCursor.FindField("NFIN")
-        lNext = lIniArcos
+        lNext = lMinArcos - 1
         oFeature = oCursor.NextFeature
         Do While Not oFeature Is Nothing
             lNext += 1
@@ -447,7 +447,6 @@ Module MODGIS_F
             oCursor.UpdateFeature(oFeature)
             oFeature = oCursor.NextFeature
         Loop
-        If bAvisa Then MsgBox("Nodos: " & nNodos & vbCrLf & "Arcos: " & (lNext - lIniArcos), MsgBoxStyle.Information, "SIGOPRAM")
     End Sub
 
 #End Region

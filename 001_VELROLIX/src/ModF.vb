@@ -101,12 +101,6 @@ Module ModF
     ''' <summary>Shift bit of the Shift argument of the tools' mouse events.</summary>
     Public Const vbShiftMask As Integer = 1
 
-    ''' <summary>A field value as text: "" for a null (DBNull or Nothing).</summary>
-    Public Function sNZ(ByVal v As Object) As String
-        If v Is Nothing OrElse IsDBNull(v) Then Return ""
-        Return CStr(v)
-    End Function
-
     ''' <summary>A path of the add-in (written with "\") with this system's folder separator.</summary>
     Public Function RutaLocal(ByVal sPath As String) As String
         If sPath Is Nothing Then Return Nothing
