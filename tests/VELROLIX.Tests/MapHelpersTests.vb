@@ -1,8 +1,5 @@
 Imports Xunit
 
-' Mono's Windows Forms are not thread-safe: test classes that create controls must not run in parallel.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 Public Class MapHelpersTests
 
     <Fact>
