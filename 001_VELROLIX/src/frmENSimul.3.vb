@@ -13,6 +13,9 @@ Partial Public Class frmENSimul
     ''' numbered iIterIni..iIterFin (columns) of the percent chosen in cbxPercents (all for "TOTAL").
     ''' </summary>
     Private Sub FillDataGrid1(ByVal iIterIni As Integer, ByVal iIterFin As Integer)
+        ' Columns are added with column auto-size off (Mono's grid fails resizing while a column is added).
+        Dim eModo As DataGridViewAutoSizeColumnsMode = DGrid1.AutoSizeColumnsMode
+        DGrid1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         DGrid1.Rows.Clear()
         DGrid1.Columns.Clear()
         If g_ENResultsDic Is Nothing Then Exit Sub
@@ -35,6 +38,7 @@ Partial Public Class frmENSimul
                 Next
             Next
         Next
+        DGrid1.AutoSizeColumnsMode = eModo
     End Sub
 
     ''' <summary>
@@ -45,9 +49,12 @@ Partial Public Class frmENSimul
     Private Sub FillDataGridFallos(ByVal sPercent As String, ByVal sIDNode As String)
         dGridFallos.Rows.Clear()
         If dGridFallos.Columns.Count = 0 Then
+            Dim eModo As DataGridViewAutoSizeColumnsMode = dGridFallos.AutoSizeColumnsMode
+            dGridFallos.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
             dGridFallos.Columns.Add("IDNode", "Nodo")
             dGridFallos.Columns.Add("NFallos", "Nº fallos")
             dGridFallos.Columns.Add("DefMax", "Déficit máx (m)")
+            dGridFallos.AutoSizeColumnsMode = eModo
         End If
         If g_ENResultsDic Is Nothing Then Exit Sub
         Dim dFallos As New Dictionary(Of String, Integer)
