@@ -5,7 +5,7 @@ Imports Xunit
 
 #If PROJECTE_COMPILA Then
 ''' <summary>
-''' The hydraulic jobs through their commands, on a sample project started as the host starts it
+''' The hydraulic jobs (J40, J41, J42, J44, J45) through their commands, on a sample project started as the host starts it
 ''' (demo mode, a few nodes). Needs cProjecte in the build (define PROJECTE_COMPILA).
 '''
 ''' Network R1: N1 (RES, Z 100, PMin 30: head 130) --A1 1000 m, D 200, C 140--> N2 (Z 95)
@@ -210,6 +210,73 @@ Public Class HydraulicJobsTests
                 Pulsa(oForm, "cmdSave")
                 Assert.Equal(1L, CLng(Valor(sGeo, "SELECT COUNT(*) FROM TAB_Programas_RI WHERE Red='R1'")))
                 Assert.Equal("Mañana", CStr(Valor(sGeo, "SELECT Nom FROM TAB_Programas_RI WHERE Red='R1' AND Turno=1 AND S_T='T'")))
+                oForm.Close()
+            Finally
+                oExt.Shutdown()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Network R1 of the sample with only the two pipes PE200 and PE150, 30 l/s in both arcs
+    ''' (Arcos.Q_User) and a plot with its pattern under outlet N3 (the set-point search needs it).
+    ''' </summary>
+    Private Function NuevoProyectoPMin() As String
+        Dim sGeo = NuevoProyecto()
+        Using c As New SqliteConnection("Data Source=" & sGeo)
+            c.Open()
+            Dim Exec = Sub(sql As String)
+                           Using cmd = c.CreateCommand()
+                               cmd.CommandText = sql
+                               cmd.ExecuteNonQuery()
+                           End Using
+                       End Sub
+            For Each sCol In {"Arcos ADD COLUMN Q_User DOUBLE", "Parcelas ADD COLUMN ID_ARQUETA TEXT", "Parcelas ADD COLUMN AREA_NETA DOUBLE"}
+                Try
+                    Exec("ALTER TABLE " & sCol)
+                Catch ex As SqliteException
+                End Try
+            Next
+            Exec("DELETE FROM TAB_TUBERIAS WHERE Referencia='PE16'")
+            Exec("DELETE FROM Nodos WHERE RED='R2'")
+            Exec("DELETE FROM Arcos WHERE RED='R2'")
+            Exec("DELETE FROM Meta WHERE nomRed='R2'")
+            Exec("UPDATE Arcos SET Q_User=30 WHERE RED='R1'")
+            Exec("INSERT INTO Patrones_Reg (ID_REG, ID_HID, RED) VALUES ('1', '1', 'R1')")
+            Exec("INSERT INTO Parcelas (SHAPE, ID_PAR, ID_HID, ID_ARQUETA, AREA_NETA, RED) VALUES " &
+                 "('POLYGON ((1400 -50, 1600 -50, 1600 50, 1400 50, 1400 -50))', '1', '1', 'N3', 20000, 'R1')")
+        End Using
+        Return sGeo
+    End Function
+
+    <Fact>
+    Public Sub J40_set_point_search_lowers_the_critical_outlet_and_reports_the_LP_saving()
+        Dim sGeo = NuevoProyectoPMin()
+        Dim oExt = HydraulicsTests.Arranca(sGeo)
+        Using oResp As New Respondedor
+            Try
+                EligeRed("R1")
+                Dim oCmd As New cmdAjustaPMin
+                oCmd.OnCreate(g_App)
+                oCmd.OnClick()
+                Application.DoEvents()
+                Dim oForm As frmAjustaPMin = theAjustaPminForm
+                Assert.NotNull(oForm)
+                oForm.txtdPMin.Text = "1"
+                oForm.NIter.Text = "1"
+                Pulsa(oForm, "cmdOK")
+                ' Head 100 + 30 = 130; N3 (Z 90, PMin 20) may lose 20 m over the 1.5 km at 30 l/s:
+                ' j150 = 17.6369 and j200 = 4.3436 m/km, so x150 = (20 - 1.5 * 4.3436) / 13.2934 =
+                ' 1.01439 km and z0 = 20000 * 1.01439 + 30000 * 0.48561 = 34856.1. Lowering N3 to 19 m
+                ' gives one more metre: x150 = 1.08961, z1 = 45000 - 10000 * 1.08961 = 34103.9, a
+                ' saving of 10000 / 13.2934 = 752.25.
+                Assert.Equal(2, oForm.DataGridView1.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+                Assert.Equal("Original", CStr(oForm.DataGridView1.Rows(0).Cells(0).Value))
+                Assert.Equal(1, CInt(oForm.DataGridView1.Rows(1).Cells(0).Value))
+                Assert.Equal(752.0, CDbl(oForm.DataGridView1.Rows(1).Cells(1).Value), 0)
+                Assert.Equal("N3", CStr(oForm.DataGridView1.Rows(1).Cells(2).Value))
+                Assert.Equal(19.0, CDbl(oForm.DataGridView1.Rows(1).Cells(3).Value), 1)
+                Assert.Equal(-1.0, CDbl(oForm.DataGridView1.Rows(1).Cells(4).Value), 1)
                 oForm.Close()
             Finally
                 oExt.Shutdown()
