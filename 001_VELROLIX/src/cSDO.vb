@@ -89,9 +89,8 @@ Partial Public Class cSDO
 
         sPathSDOgdb = oGlobals.sSDOPath
         sPathGEOMdb = oGlobals.sGeoPath
-        ' Count 1 with text comparison strips only the first "\SDO.gdb", in any case;
-        ' "...\Proj\SDO.gdb" becomes "...\Proj".
-        sPathSDOGeoFolder = Replace(sPathSDOgdb, "\SDO.gdb", "", 1, , CompareMethod.Text)
+        ' The folder of SDO.gdb: "...\Proj\SDO.gdb" becomes "...\Proj" (whichever separator the path uses).
+        sPathSDOGeoFolder = System.IO.Path.GetDirectoryName(sPathSDOgdb)
 
         sPathSDOPyFolder = oGlobals.sDatosPath + "\SDO\py"
         sPathDatosSDOFolder = oGlobals.sDatosPath + "\SDO"

@@ -42,8 +42,10 @@ Public Class cTomas_Lin
     Public Property Perico_VV As String = "NO"
     Public Property IDSiglaToma As String = ""
     ''' <summary>
-    ''' TAG of the hydrant the outlet hangs on (column ID_HID), and the arc and node it is drawn to.
+    ''' Node of the hydrant the outlet hangs on (column ID_HID), the hydrant's TAG, and the arc and
+    ''' node the outlet is drawn to.
     ''' </summary>
+    Public Property IDNODO_HID As String
     Public Property codiHidrantFK As String
     Public Property iArcId As Integer
     Public Property sGUID_Arco As String
@@ -185,7 +187,7 @@ Public Class cTomas_Lin
                     End If
 
                     If oFeat.Value(oFeat.Fields.FindField("ID_HID")).GetType().ToString() <> "System.DBNull" Then
-                        .codiHidrantFK = oFeat.Value(oFeat.Fields.FindField("ID_HID")) & ""
+                        .IDNODO_HID = oFeat.Value(oFeat.Fields.FindField("ID_HID")) & ""
                     End If
                 End With
                 objTomasLin.Add(oCTomaLin)

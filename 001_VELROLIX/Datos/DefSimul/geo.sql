@@ -442,7 +442,17 @@ CREATE TABLE Hidrantes (
     RED TEXT COLLATE NOCASE,
     sguid TEXT COLLATE NOCASE,
     TAG TEXT COLLATE NOCASE,
-    TIPUS TEXT COLLATE NOCASE
+    TIPUS TEXT COLLATE NOCASE,
+    -- read by cHidrantes (the hydrant list of the SDO build)
+    contratista TEXT COLLATE NOCASE,
+    executat TEXT COLLATE NOCASE,
+    IDRamal INTEGER,
+    NTomas INTEGER,
+    obra TEXT COLLATE NOCASE,
+    obs TEXT COLLATE NOCASE,
+    pk DOUBLE,
+    projecte TEXT COLLATE NOCASE,
+    Ramal TEXT COLLATE NOCASE
 );
 
 CREATE TABLE Parcelas (

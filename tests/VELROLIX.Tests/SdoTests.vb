@@ -1,0 +1,147 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.DataSourcesGDB
+Imports ESRI.ArcGIS.Geodatabase
+Imports Mono.Data.Sqlite
+Imports Xunit
+
+#If SDO_COMPILA Then
+''' <summary>
+''' The jobs of the SDO toolbar (J33-J39), each through its command or tool as the host runs it (created by ProgId,
+''' OnCreate with the application, OnClick), on a sample project made from the template geo.mdb. Needs cSDO, cProjecte
+''' and cGlobalsArcMap in the build (define SDO_COMPILA).
+'''
+'''   N1 RES (0,0) --A1--> N2 (100,0) --A2--> N3 HID H1 (200,0)        branch 1, works key "OB01"
+'''                          |
+'''                          A3 --> N4 HID H2 (100,50)                 branch 2, no works key
+'''
+''' Stations E01-VEN (TAG_OBRA "OB01-E1", branch 1) and E02-VEN (branch 2); hydrants H1 (Agrupacio "AG1", branch 1)
+''' and H2 ("AG2", branch 2); an outlet of each; one enclosure (Recintos) around station E01-VEN.
+''' </summary>
+Public Class SdoTests
+
+    Private Const Sample As String =
+        "INSERT INTO Meta (nomRed, RED, IDNode, IdNodeRES, TIPUS) VALUES ('R1', 'R1', 'N1', 'N1', 'RED');" &
+        "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, IDRamal, TAG, turno) VALUES " &
+        "('POINT ZM (0 0 100 NaN)', 'N1', 'RES', 'R1', 0, 0, 100, 30, 1, NULL, -1)," &
+        "('POINT ZM (100 0 100 NaN)', 'N2', 'NUS', 'R1', 100, 0, 100, 30, 1, NULL, -1)," &
+        "('POINT ZM (200 0 100 NaN)', 'N3', 'HID', 'R1', 200, 0, 100, 30, 1, 'H1', -1)," &
+        "('POINT ZM (100 50 100 NaN)', 'N4', 'HID', 'R1', 100, 50, 100, 30, 2, 'H2', -1);" &
+        "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED, IDRamal, clave_obra, DN, TUB_MATERIAL) VALUES " &
+        "('LINESTRING ZM (0 0 100 0, 100 0 100 100)', 'A1', 'N1', 'N2', 'R', 'R1', 1, 'OB01', 200, '200_PE(PE-10)')," &
+        "('LINESTRING ZM (100 0 100 100, 200 0 100 200)', 'A2', 'N2', 'N3', 'R', 'R1', 1, 'OB01', 200, '200_PE(PE-10)')," &
+        "('LINESTRING ZM (100 0 100 0, 100 50 100 50)', 'A3', 'N2', 'N4', 'R', 'R1', 2, NULL, 200, '200_PE(PE-10)');" &
+        "INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, clave_obra, pkini, contratista, Ramal_Obra, Ramal_Explota, Projecte, Obra) VALUES " &
+        "('R1', 1, 'Ramal 1', 'OB01', 0, 'CONTR1', 'R1-OB', 'R1-EX', 'SI', 'SI')," &
+        "('R1', 2, 'Ramal 2', NULL, 0, 'CONTR1', 'R2-OB', 'R2-EX', 'SI', 'SI');" &
+        "INSERT INTO Ejes_ZM (SHAPE, IDRamal, clave_obra, RED, contratista, projecte, obra, Ramal, Shape_Length) VALUES " &
+        "('LINESTRING ZM (0 0 100 0, 200 0 100 200)', 1, 'OB01', 'R1', 'CONTR1', 'SI', 'SI', 'Ramal 1', 200)," &
+        "('LINESTRING ZM (100 0 100 0, 100 50 100 50)', 2, NULL, 'R1', 'CONTR1', 'SI', 'SI', 'Ramal 2', 50);" &
+        "INSERT INTO Hidrantes (SHAPE, TAG, AGRUPACIO, EXPLOTACIO, IDNode, RED, TIPUS, IDRamal, pk, Ramal, NTomas, contratista, projecte, obra, executat) VALUES " &
+        "('POINT ZM (200 0 100 NaN)', 'H1', 'AG1', 'AG1-01', 'N3', 'R1', 'HID', 1, 200, 'Ramal 1', 1, 'CONTR1', 'SI', 'SI', 'SI')," &
+        "('POINT ZM (100 50 100 NaN)', 'H2', 'AG2', 'AG2-01', 'N4', 'R1', 'HID', 2, 150, 'Ramal 2', 1, 'CONTR1', 'SI', 'SI', 'SI');" &
+        "INSERT INTO Estaciones (SHAPE, ID, TAG, tag_obra, IDRamal, pk, RED, IDFuncion, NEquips, contratista, projecte, obra, X, Y) VALUES " &
+        "('POINT ZM (150 0 100 NaN)', 1, 'E01-VEN', 'OB01-E1', 1, 150, 'R1', 'VEN', 1, 'CONTR1', 'SI', 'SI', 150, 0)," &
+        "('POINT ZM (100 25 100 NaN)', 2, 'E02-VEN', 'OB02-E2', 2, 25, 'R1', 'VEN', 1, 'CONTR1', 'SI', 'SI', 100, 25);" &
+        "INSERT INTO Tomas_Lin (SHAPE, IDNode, AGRUPACIO, EXPLOTACIO, ID_HID, RED, Q_ls, Q_m3h, Q_Min, Q_Max, DToma, TAG_NExplot) VALUES " &
+        "('POINT ZM (205 5 100 NaN)', 'N3', 'AG1', 'AG1-01', 'N3', 'R1', 1, 3.6, 0, 2, '2', '1')," &
+        "('POINT ZM (105 55 100 NaN)', 'N4', 'AG2', 'AG2-01', 'N4', 'R1', 1, 3.6, 0, 2, '2', '1');" &
+        "INSERT INTO Recintos (SHAPE, RED) VALUES ('POLYGON ((140 -10, 160 -10, 160 10, 140 10, 140 -10))', 'R1');" &
+        "INSERT INTO TAB_DensidadPPIs (Material, DNMax, DLPPI) VALUES ('PE', 500, 20);"
+
+    ''' <summary>Rows of a query on the project's SDO.gdb, each row's columns joined by "|".</summary>
+    Private Shared Function SdoRows(oHost As TestHost, sql As String) As List(Of String)
+        Dim l As New List(Of String)
+        Using c As New SqliteConnection("Data Source=" & SdoFile(oHost)), cmd = c.CreateCommand()
+            c.Open()
+            cmd.CommandText = sql
+            Using r = cmd.ExecuteReader()
+                While r.Read()
+                    Dim a(r.FieldCount - 1) As String
+                    For i As Integer = 0 To r.FieldCount - 1
+                        a(i) = If(r.IsDBNull(i), "", Convert.ToString(r.GetValue(i), Globalization.CultureInfo.InvariantCulture))
+                    Next
+                    l.Add(String.Join("|", a))
+                End While
+            End Using
+        End Using
+        Return l
+    End Function
+
+    Private Shared Function SdoFile(oHost As TestHost) As String
+        Return Path.Combine(Path.GetDirectoryName(oHost.GeoPath), "SDO.gdb", "gdb.sqlite")
+    End Function
+
+    ''' <summary>OnClick of the command or tool of that ProgId, answering its boxes; returns the boxes seen.</summary>
+    Private Shared Function Click(oHost As TestHost, progId As String, ParamArray answers() As Object) As List(Of String)
+        Dim oCmd = oHost.Command(progId)
+        Using oDlg As New Dialogs(answers)
+            oCmd.OnClick()
+            Return oDlg.Seen
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' J33 with no selection: notice OK, all elements Yes, clear the local SDO No, non-executed hydrants Yes, 3D axes
+    ''' No, then the enclosure checks and the end notice (OK).
+    ''' </summary>
+    Private Shared Function CreaBD(oHost As TestHost) As List(Of String)
+        Return Click(oHost, "VELROLIX.cmdCreaBD", DialogResult.OK, DialogResult.Yes, DialogResult.No, DialogResult.Yes, DialogResult.No)
+    End Function
+
+    ''' <summary>The SDO.gdb classes as layers of the map, as the user adds them to publish.</summary>
+    Private Shared Sub AddSdoLayers(oHost As TestHost)
+        Dim sGdb = Path.Combine(Path.GetDirectoryName(oHost.GeoPath), "SDO.gdb")
+        ArcMap.Program.OpenGeodatabase(CType(oHost.App.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).Map, sGdb)
+    End Sub
+
+    <Fact>
+    Public Sub J33_cmdCreaBD_builds_the_local_SDO_gdb_from_the_branches_with_a_works_key()
+        Dim oHost As New TestHost(Sample)
+        Dim seen = CreaBD(oHost)
+        Dim sSeen = String.Join(vbLf, seen)
+        Assert.True(File.Exists(SdoFile(oHost)), sSeen)
+        Assert.Contains(seen, Function(s) s.Contains("Base de datos creada"))
+        ' Only branch 1 has a 4-character works key: its axis, its hydrant H1 (with its outlet) and its station.
+        Assert.Equal({"1|OB01|SI|CONTR1"}, SdoRows(oHost, "SELECT idramal, clave_obra, projecte, contratista FROM Ejes_ZM_SDO").ToArray())
+        Assert.True({"H1|AG1|1|OB01"}.SequenceEqual(SdoRows(oHost, "SELECT tag_estacio, tag_obra, idramal, clave_obra FROM Hidrantes_SDO")), sSeen)
+        ' Every station of the network goes in; one on a branch without a works key gets none.
+        Assert.Equal({"E01-VEN|OB01-E1|OB01", "E02-VEN|OB02-E2|"}, SdoRows(oHost, "SELECT tag, tag_obra, clave_obra FROM Estaciones_SDO ORDER BY tag").ToArray())
+        ' Outlets of the hydrants taken, drawn from the hydrant to its node.
+        Assert.Equal({"AG1-01"}, SdoRows(oHost, "SELECT explotacio FROM Tomas_Lin_SDO").ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub J33_with_a_selection_takes_only_the_selected_works_tags()
+        Dim oHost As New TestHost(Sample)
+        ' The user selects station E01-VEN (TAG_OBRA OB01-E1) and hydrant H1 (Agrupacio AG1) on the map.
+        Dim oMap = CType(oHost.App.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).Map
+        For Each sLayer In {"Estaciones", "Hidrantes"}
+            Dim oQF As IQueryFilter = New QueryFilter With {.WhereClause = If(sLayer = "Estaciones", "TAG = 'E01-VEN'", "TAG = 'H1'")}
+            CType(MODGIS_F.GetFlayer(sLayer), IFeatureSelection).SelectFeatures(oQF, esriSelectionResultEnum.esriSelectionResultNew, False)
+        Next
+        Dim seen = CreaBD(oHost)
+        Assert.Contains(seen, Function(s) s.Contains("Se migrarán los 2"))
+        Assert.Equal({"E01-VEN"}, SdoRows(oHost, "SELECT tag FROM Estaciones_SDO").ToArray())
+        Assert.Equal({"H1"}, SdoRows(oHost, "SELECT tag_estacio FROM Hidrantes_SDO").ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub J34_cmd_ActualizaBD_moves_the_SDO_stations_and_hydrants_to_the_project_and_reloads_the_pipe_sections()
+        Dim oHost As New TestHost(Sample)
+        CreaBD(oHost)
+        ' The station E01-VEN and hydrant H1 are moved in the project after the SDO was built.
+        oHost.Execute("UPDATE Estaciones SET SHAPE = 'POINT ZM (160 0 100 NaN)', X = 160, pk = 160 WHERE TAG = 'E01-VEN';" &
+                      "UPDATE Hidrantes SET pk = 199 WHERE TAG = 'H1'")
+        Dim seen = Click(oHost, "VELROLIX.cmd_ActualizaBD")
+        Dim sSeen = String.Join(vbLf, seen)
+        Assert.True(seen.Last().Contains("Proceso Concluido"), sSeen)
+        Assert.Equal({"E01-VEN|160|R1-EX", "E02-VEN|25|R2-EX"}, SdoRows(oHost, "SELECT tag, pk, ramal_explotacio FROM Estaciones_SDO ORDER BY tag").ToArray())
+        Assert.StartsWith("POINT ZM (160 0 ", SdoRows(oHost, "SELECT CAST(SHAPE AS TEXT) FROM Estaciones_SDO WHERE tag = 'E01-VEN'").Single())
+        Assert.Equal({"H1|199|R1-EX"}, SdoRows(oHost, "SELECT tag_estacio, pk, ramal_explotacio FROM Hidrantes_SDO").ToArray())
+        Assert.NotEmpty(SdoRows(oHost, "SELECT OBJECTID FROM TramosTuberiasLin_SDO WHERE red = 'R1'"))
+    End Sub
+
+End Class
+#End If
