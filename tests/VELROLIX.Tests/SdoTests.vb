@@ -12,22 +12,24 @@ Imports Xunit
 ''' OnCreate with the application, OnClick), on a sample project made from the template geo.mdb. Needs cSDO, cProjecte
 ''' and cGlobalsArcMap in the build (define SDO_COMPILA).
 '''
-'''   N1 RES (0,0) --A1--> N2 (100,0) --A2--> N3 HID H1 (200,0)        branch 1, works key "OB01"
+'''   N1 RES (0,0) --A1--> N2 (100,0) --A2--> N3 H1 (200,0)            branch 1, works key "OB01"
 '''                          |
-'''                          A3 --> N4 HID H2 (100,50)                 branch 2, no works key
+'''                          A3 --> N4 H2 (100,50)                     branch 2, no works key
+'''
+''' N3 and N4 are the branches' flag nodes (FlagNode 1, idRamalGen the branch).
 '''
 ''' Stations E01-VEN (TAG_OBRA "OB01-E1", branch 1) and E02-VEN (branch 2); hydrants H1 (Agrupacio "AG1", branch 1)
 ''' and H2 ("AG2", branch 2); an outlet of each; one enclosure (Recintos) around station E01-VEN.
 ''' </summary>
-Public Class SdoTests
+Partial Public Class SdoTests
 
     Private Const Sample As String =
         "INSERT INTO Meta (nomRed, RED, IDNode, IdNodeRES, TIPUS) VALUES ('R1', 'R1', 'N1', 'N1', 'RED');" &
-        "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, IDRamal, TAG, turno) VALUES " &
-        "('POINT ZM (0 0 100 NaN)', 'N1', 'RES', 'R1', 0, 0, 100, 30, 1, NULL, -1)," &
-        "('POINT ZM (100 0 100 NaN)', 'N2', 'NUS', 'R1', 100, 0, 100, 30, 1, NULL, -1)," &
-        "('POINT ZM (200 0 100 NaN)', 'N3', 'HID', 'R1', 200, 0, 100, 30, 1, 'H1', -1)," &
-        "('POINT ZM (100 50 100 NaN)', 'N4', 'HID', 'R1', 100, 50, 100, 30, 2, 'H2', -1);" &
+        "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, TIPUS_RED, RED, X, Y, Z, PMin, IDRamal, TAG, turno, FlagNode, idRamalGen) VALUES " &
+        "('POINT ZM (0 0 100 NaN)', 'N1', 'RES', 'R1', 'R1', 0, 0, 100, 30, 1, NULL, -1, 0, -1)," &
+        "('POINT ZM (100 0 100 NaN)', 'N2', 'NUS', NULL, 'R1', 100, 0, 100, 30, 1, NULL, -1, 0, -1)," &
+        "('POINT ZM (200 0 100 NaN)', 'N3', 'REP', NULL, 'R1', 200, 0, 100, 30, 1, 'H1', -1, 1, 1)," &
+        "('POINT ZM (100 50 100 NaN)', 'N4', 'REP', NULL, 'R1', 100, 50, 100, 30, 2, 'H2', -1, 1, 2);" &
         "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED, IDRamal, clave_obra, DN, TUB_MATERIAL) VALUES " &
         "('LINESTRING ZM (0 0 100 0, 100 0 100 100)', 'A1', 'N1', 'N2', 'R', 'R1', 1, 'OB01', 200, '200_PE(PE-10)')," &
         "('LINESTRING ZM (100 0 100 100, 200 0 100 200)', 'A2', 'N2', 'N3', 'R', 'R1', 1, 'OB01', 200, '200_PE(PE-10)')," &
