@@ -50,7 +50,21 @@ Partial Public Class cNodos
     Public Property dSuperficieDominada As Double
     Public Property SUB_RED As String
     Public Property CONECT As String
+    Private m_sTipusRed As String = ""
+    ''' <summary>
+    ''' Network a source heads: the stored value when the node has one, otherwise the RED of a
+    ''' RES node ("" for any other node). The topology of a network starts at these nodes.
+    ''' </summary>
     Public Property TIPUS_RED As String
+        Get
+            If m_sTipusRed <> "" Then Return m_sTipusRed
+            If TIPUS = "RES" Then Return RED
+            Return ""
+        End Get
+        Set(value As String)
+            m_sTipusRed = If(value, "")
+        End Set
+    End Property
     Public Property Explotacio As String
     Public Property Sector As Integer
     Public Property sGUID As String

@@ -14,9 +14,9 @@ Partial Public Class cParcelas
     End Sub
 
     ''' <summary>
-    ''' The plots of network sRed (every plot when sRed is empty or bOnlySelectedRed is False and
-    ''' sRed is empty), indexed by AGRUPACIO in dic (a new dictionary; the first plot of a
-    ''' grouping wins).
+    ''' The plots of network sRed (every plot when sRed is empty), indexed by AGRUPACIO in dic (a
+    ''' new dictionary; the first plot of a grouping wins). The outlet is ID_ARQUETA (IDNode when
+    ''' the layer has no such field) and the net area AREA_NETA (else Shape_Area).
     ''' </summary>
     Public Function GetListOfParcelas(ByVal sRed As String, ByVal bOnlySelectedRed As Boolean, ByRef dic As Dictionary(Of String, cParcelas)) As List(Of cParcelas)
         Dim lRet As New List(Of cParcelas)
@@ -31,13 +31,13 @@ Partial Public Class cParcelas
                 .OBJECTID = FVal(oFeat, "OBJECTID", 0)
                 .ID_PAR = CStr(FVal(oFeat, "ID_PAR", ""))
                 .AGRUPACIO = CStr(FVal(oFeat, "AGRUPACIO", ""))
-                .ID_ARQUETA = CStr(FVal(oFeat, "ID_ARQUETA", ""))
+                .ID_ARQUETA = CStr(FVal(oFeat, "ID_ARQUETA", FVal(oFeat, "IDNode", "")))
                 .ID_HID = FVal(oFeat, "ID_HID", -1)
                 .RED = FVal(oFeat, "RED", "")
                 .EXPLOTACIO = CStr(FVal(oFeat, "EXPLOTACIO", ""))
                 .ExplotacioColgant = CStr(FVal(oFeat, "ExplotacioColgant", ""))
                 .NPARCELA = CStr(FVal(oFeat, "NPARCELA", ""))
-                .AREA_NETA = FVal(oFeat, "AREA_NETA", 0)
+                .AREA_NETA = FVal(oFeat, "AREA_NETA", FVal(oFeat, "Shape_Area", 0))
                 .IDParcel = FVal(oFeat, "IDParcel", .OBJECTID)
                 .projecte = FVal(oFeat, "projecte", "")
                 .obra = FVal(oFeat, "obra", "")

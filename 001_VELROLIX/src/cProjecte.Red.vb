@@ -428,11 +428,14 @@ Partial Public Class cProjecte
     ''' Builds the topology of the network whose source is oSourceNode: with bInicializa every
     ''' node and arc is first unnumbered; the tree is numbered (ClasificaNodosLR), each arc takes
     ''' the L/R of its end node, the upstream and downstream lists of its nodes and arcs are
-    ''' filled and the PKs computed. aTopologia (a snapshot of an earlier build) is not needed, as
-    ''' the lists are rebuilt. False when the source node is missing.
+    ''' filled and the PKs computed. A root already numbered from an earlier root is left as it is.
+    ''' aTopologia (a snapshot of an earlier build) is not needed, as the lists are rebuilt. False
+    ''' when the source node is missing.
     ''' </summary>
     Public Function CreaTopologia(ByVal oSourceNode As cNodos, ByVal bExcluyeDesconectadas As Boolean, ByVal bInicializa As Boolean, Optional ByVal aTopologia As cTopologia = Nothing) As Boolean
         If oSourceNode Is Nothing Then Return False
+        ' A root already reached from an earlier one is part of that tree.
+        If Not bInicializa And oSourceNode.L <> -1 Then Return True
         If bInicializa Then
             m_iLR = 0
             For Each oNd As cNodos In lNodes

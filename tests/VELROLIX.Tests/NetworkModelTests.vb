@@ -186,8 +186,8 @@ Public Class NetworkModelTests
     End Function
 
     ''' <summary>
-    ''' A project folder whose geo.mdb is built from the template and holds the sample network
-    ''' (its source names the network in TIPUS_RED); the globals point at it.
+    ''' A project folder whose geo.mdb is built from the template and holds the sample network; the
+    ''' globals point at it.
     ''' </summary>
     Private Function NewSampleProject() As cGlobals
         Dim sSimulPath = Path.Combine(Path.GetTempPath(), "netp_" & Guid.NewGuid().ToString("N"))
@@ -202,14 +202,10 @@ Public Class NetworkModelTests
                            End Using
                        End Sub
             Exec(SchemaSql())
-            Try
-                Exec("ALTER TABLE Nodos ADD COLUMN TIPUS_RED TEXT")
-            Catch ex As SqliteException
-            End Try
             Dim Nodo = Sub(id As String, t As String, x As Double, y As Double, z As Double)
                            Exec(String.Format(Globalization.CultureInfo.InvariantCulture,
-                                "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, TIPUS_RED, X, Y, Z, PMin, turno, IDRamal) VALUES ('POINT ZM ({1} {2} {3} NaN)', '{0}', '{4}', 'R1', '{5}', {1}, {2}, {3}, 30, -1, -1)",
-                                id, x, y, z, t, If(t = "RES", Red, "")))
+                                "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, turno, IDRamal) VALUES ('POINT ZM ({1} {2} {3} NaN)', '{0}', '{4}', 'R1', {1}, {2}, {3}, 30, -1, -1)",
+                                id, x, y, z, t))
                        End Sub
             Nodo("N1", "RES", 0, 0, 100)
             Nodo("N2", "NUS", 100, 0, 95)
@@ -223,6 +219,7 @@ Public Class NetworkModelTests
             Arco("A2", "N2", "N3", 1, "LINESTRING Z (100 0 95, 200 0 90)")
             Arco("A3", "N2", "N4", 2, "LINESTRING Z (100 0 95, 100 30 93, 100 50 92)")
             Arco("A4", "N3", "N5", 1, "LINESTRING Z (200 0 90, 300 0 85)")
+            Exec("INSERT INTO Meta (nomRed, RED, Clementtoma) VALUES ('R1', 'R1', 1)")
             Exec("INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal', 0)")
             Exec("INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 2, 'Secundario', 1000)")
         End Using
@@ -289,6 +286,54 @@ Public Class NetworkModelTests
         oP.CalcularPresionEstaticaNodos()
         Assert.Equal(0.0, oP.GetNodo("N1").NOD_PEstatica, 6)
         Assert.Equal(15.0, oP.GetNodo("N5").NOD_PEstatica, 6)
+    End Sub
+    ''' <summary>
+    ''' Adds to the sample project one irrigation pattern (10 l/s/ha, 10 h a day, 30 days), its
+    ''' allocation (1080 m3/ha in July) and a 1 ha plot on each outlet (N4, N5).
+    ''' </summary>
+    Private Sub AddDemanda(oGlobals As cGlobals)
+        Using c As New SqliteConnection("Data Source=" & oGlobals.sGeoPath)
+            c.Open()
+            Dim Exec = Sub(sql As String)
+                           Using cmd = c.CreateCommand()
+                               cmd.CommandText = sql
+                               cmd.ExecuteNonQuery()
+                           End Using
+                       End Sub
+            For Each sCol In {"HRiego DOUBLE", "DRiego DOUBLE", "Mes INTEGER"}
+                Try
+                    Exec("ALTER TABLE Patrones_Reg ADD COLUMN " & sCol)
+                Catch ex As SqliteException
+                End Try
+            Next
+            Try
+                Exec("CREATE TABLE TAB_Dotaciones (OBJECTID INTEGER PRIMARY KEY, ID_HID INTEGER, M1 DOUBLE, M2 DOUBLE, M3 DOUBLE, M4 DOUBLE, M5 DOUBLE, M6 DOUBLE, M7 DOUBLE, M8 DOUBLE, M9 DOUBLE, M10 DOUBLE, M11 DOUBLE, M12 DOUBLE)")
+            Catch ex As SqliteException
+            End Try
+            Exec("INSERT INTO Patrones_Reg (ID_REG, ID_HID, ID_DOT, QCoberturaTotal, HRiego, DRiego, Mes, IncArea) VALUES ('1', '1', '1', 10, 10, 30, 7, 0)")
+            Exec("INSERT INTO TAB_Dotaciones (ID_HID, M1, M2, M3, M4, M5, M6, M7, M8, M9, M10, M11, M12) VALUES (1, 0, 0, 0, 0, 0, 0, 1080, 0, 0, 0, 0, 0)")
+            For Each sNod In {"N4", "N5"}
+                Exec("INSERT INTO Parcelas (SHAPE, ID_PAR, AGRUPACIO, IDNode, ID_HID, RED, Shape_Area) VALUES ('POLYGON ((0 0, 100 0, 100 100, 0 100, 0 0))', 'P" & sNod & "', 'A" & sNod & "', '" & sNod & "', '1', 'R1', 10000)")
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Design_flow_of_each_arc_is_Clements_flow_of_the_outlets_below_it()
+        Dim oGlobals = NewSampleProject()
+        AddDemanda(oGlobals)
+        Dim oP As New cProjecte(oGlobals.sConnString, Red, oGlobals, cProjecte.Tabla.completa, True, True, True, True, False, Nothing, True, False)
+        ' Nominal flow of each outlet: 10 l/s/ha on its 1 ha plot.
+        Assert.Equal(10.0, oP.GetNodo("N4").Qn, 6)
+        oP.CalcularCaudalesDiseno(oP.iTipoProj, -1, Nothing, 7)
+        ' July: p = 1080 m3 / (10 l/s * 3.6 * 10 h * 30 days) = 0.1 for each outlet.
+        Assert.Equal(0.1, oP.GetNodo("N5").dProbAbertura, 6)
+        ' One outlet below A3: 1 + 1.645 * sqrt(0.1 * 0.9 * 100).
+        Assert.Equal(1 + 1.645 * 3, oP.GetArco("A3").dCaudalDisseny, 6)
+        ' Both outlets below A1: 2 + 1.645 * sqrt(2 * 9).
+        Assert.Equal(2 + 1.645 * Math.Sqrt(18), oP.GetArco("A1").dCaudalDisseny, 6)
+        Assert.Equal(2, oP.GetArco("A1").inNodesTom)
+        Assert.Equal(20000.0, oP.GetArco("A1").Sup_Ac, 6)
     End Sub
 #End If
 
