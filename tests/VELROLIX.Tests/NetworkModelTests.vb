@@ -171,8 +171,7 @@ Public Class NetworkModelTests
     End Sub
 
 
-#If PROJECTE_COMPILA Then
-    ' ---- cProjecte on the sample (needs cProjecte in the build: define PROJECTE_COMPILA) ----
+    ' ---- cProjecte on the sample ----
 
     ''' <summary>The project geodatabase template (geo.sql), found above the test folder.</summary>
     Private Function SchemaSql() As String
@@ -335,6 +334,5 @@ Public Class NetworkModelTests
         Assert.Equal(2, oP.GetArco("A1").inNodesTom)
         Assert.Equal(20000.0, oP.GetArco("A1").Sup_Ac, 6)
     End Sub
-#End If
 
 End Class
