@@ -32,6 +32,8 @@ Partial Public Class cProjecte
     ''' <summary>Connection string of the project's tables (the geodatabase).</summary>
     Public Property sConStringGeo As String
     Public Property ProjectName As String
+    ''' <summary>Folder name of the project (under the projects folder), as the web service knows it.</summary>
+    Public Property sCarpetaproyecto As String
     Public Property IDProjecte As String
     Public Property bOnlySelectedRed As Boolean
     Public Property bHasTopologia As Boolean
@@ -95,6 +97,7 @@ Partial Public Class cProjecte
         Me.sRED = sRed
         If oGlobals IsNot Nothing Then
             ProjectName = oGlobals.sSimulName
+            sCarpetaproyecto = oGlobals.sSimulName
             IDProjecte = oGlobals.sSimulName
         End If
         lDotacions = New List(Of cDotaciones)
