@@ -103,6 +103,28 @@ Partial Public Class cArcos
         lVertices.ForEach(Sub(w) w.pkFi = pki + d2)
     End Sub
 
+    ''' <summary>
+    ''' Puts the vertices in the arc's direction (from NINI to NFIN) when the shape was drawn the
+    ''' other way, and counts their PK again from pki.
+    ''' </summary>
+    Public Sub OrientaVertices()
+        If lVertices.Count < 2 Then Exit Sub
+        Dim n0 As cNodos = lNodesArc(0), n1 As cNodos = lNodesArc(1)
+        Dim a As cArcosVertices = lVertices.First, b As cArcosVertices = lVertices.Last
+        Dim D = Function(v As cArcosVertices, n As cNodos) Math.Sqrt((v.X - n.X) ^ 2 + (v.Y - n.Y) ^ 2)
+        If D(a, n1) + D(b, n0) >= D(a, n0) + D(b, n1) Then Exit Sub
+        lVertices.Reverse()
+        Dim dAcum As Double = 0
+        For i As Integer = 0 To lVertices.Count - 1
+            If i > 0 Then dAcum += Math.Sqrt((lVertices(i).X - lVertices(i - 1).X) ^ 2 + (lVertices(i).Y - lVertices(i - 1).Y) ^ 2)
+            lVertices(i).pkIn = pki + dAcum
+        Next
+        For i As Integer = 0 To lVertices.Count - 2
+            lVertices(i).Rumbo1Rad = Math.Atan2(lVertices(i + 1).Y - lVertices(i).Y, lVertices(i + 1).X - lVertices(i).X)
+        Next
+        lVertices.Last.Rumbo1Rad = lVertices(lVertices.Count - 2).Rumbo1Rad
+    End Sub
+
     Private Function ReadArcos(ByVal sRed As String) As List(Of cArcos)
         Dim lRet As New List(Of cArcos)
         Dim oFC As IFeatureClass = OpenRedFClass(m_sGeoPath, "Arcos")
@@ -142,6 +164,8 @@ Partial Public Class cArcos
             If n0 Is Nothing Or n1 Is Nothing Then
                 o.bValidat = False
                 bFoundErrors = True
+            Else
+                o.OrientaVertices()
             End If
             If dicArcos IsNot Nothing AndAlso Not dicArcos.ContainsKey(o.IDArc) Then dicArcos.Add(o.IDArc, o)
         Next

@@ -49,7 +49,7 @@ Public Class NetworkModelTests
             Arco("A1", "N1", "N2", 1, 300, 30, "LINESTRING Z (0 0 100, 60 0 97, 100 0 95)")
             Arco("A2", "N2", "N3", 1, 250, 20, "LINESTRING Z (100 0 95, 200 0 90)")
             Arco("A3", "N2", "N4", 2, 110, 10, "LINESTRING Z (100 0 95, 100 30 93, 100 50 92)")
-            Arco("A4", "N3", "N5", 1, 200, 20, "LINESTRING Z (200 0 90, 300 0 85)")
+            Arco("A4", "N3", "N5", 1, 200, 20, "LINESTRING Z (300 0 85, 250 0 87, 200 0 90)")
         End Using
         Return sPath
     End Function
@@ -94,6 +94,10 @@ Public Class NetworkModelTests
         Assert.Equal({"A2", "A3"}, dic("N2").lArcsFills.Select(Function(w) w.IDArc).OrderBy(Function(s) s).ToArray())
         Assert.Same(a1, dic("N2").oArcPare)
         Assert.Null(dic("N1").oArcPare)
+        ' A4 is drawn from N5 to N3: its vertices come in the arc's direction, N3 first.
+        Dim a4 = lArcos.Find(Function(w) w.IDArc = "A4")
+        Assert.Equal(New Double() {200, 250, 300}, a4.lVertices.Select(Function(v) v.X).ToArray())
+        Assert.Equal(New Double() {0, 50, 100}, a4.lVertices.Select(Function(v) v.pkIn).ToArray())
     End Sub
 
     <Fact>
