@@ -18,12 +18,13 @@ Module ModGIS_S
     ''' <summary>
     ''' Adds the geometry to the map's graphics: a point as a marker of iSize, a line of width
     ''' iSize, a polygon filled with oFillColor and outlined with oColor. iStyle is the line style
-    ''' (1 solid, otherwise the dashed styles 1..4 counted from 0) or, for markers, unused.
-    ''' oLabel, when a text, is drawn beside the geometry; otherwise the name sName is, when given.
-    ''' The new element is returned in oElement and named sName; bRefresh redraws the graphics.
+    ''' (1 or less solid, 2 to 5 the dashed and dotted styles). The new element is returned in
+    ''' oElement. oLabel, when a text, is drawn beside the geometry as a text element returned in
+    ''' oLabelElement; a text given in oLabelElement instead is drawn the same way. bRefresh redraws
+    ''' the graphics.
     ''' </summary>
     Public Sub AddGraphicToMap(ByVal oMap As IMap, ByVal oGeometry As IGeometry, ByVal oColor As System.Drawing.Color, ByVal oFillColor As System.Drawing.Color,
-                               ByRef oElement As IElement, ByVal sName As String, ByVal oLabel As Object, ByVal bRefresh As Boolean,
+                               ByRef oElement As IElement, ByRef oLabelElement As Object, ByVal oLabel As Object, ByVal bRefresh As Boolean,
                                ByVal iSize As Integer, Optional ByVal iStyle As Integer = 1)
         If oMap Is Nothing OrElse oGeometry Is Nothing OrElse oGeometry.IsEmpty Then Exit Sub
         Dim oGC As IGraphicsContainer = oMap
@@ -48,33 +49,37 @@ Module ModGIS_S
                 oElement = oLine
         End Select
         oElement.Geometry = oGeometry
-        If Not sName Is Nothing Then CType(oElement, IElementProperties).Name = sName
         oGC.AddElement(oElement, 0)
 
         Dim sLabel As String = ""
+        Dim bLabelGiven As Boolean = TypeOf oLabelElement Is String
         If TypeOf oLabel Is String Then sLabel = oLabel
-        If sLabel = "" And Not sName Is Nothing Then sLabel = sName
-        If sLabel <> "" Then AddTextToMap(oMap, LabelPoint(oGeometry), 8, oColor, System.Drawing.Color.White, sLabel, False)
+        If sLabel = "" And bLabelGiven Then sLabel = oLabelElement
+        If sLabel <> "" Then
+            Dim oText As IElement = AddTextToMap(oMap, LabelPoint(oGeometry), 8, oColor, System.Drawing.Color.White, sLabel, False)
+            If Not bLabelGiven Then oLabelElement = oText
+        End If
         If bRefresh Then RefreshGraphics()
     End Sub
 
-    ''' <summary>Adds a marker of iSize and oColor at the point to the focus map's graphics, named sName.</summary>
+    ''' <summary>Adds a marker of iSize and oColor at the point to the focus map's graphics, labelled sName when given.</summary>
     Public Sub AddPointGraphicToMap(ByVal oPoint As IPoint, ByVal oColor As System.Drawing.Color, ByVal iSize As Integer, ByVal iStyle As Integer,
                                     ByVal iOutline As Integer, ByVal sName As String)
         Dim oElement As IElement = Nothing
-        AddGraphicToMap(g_oGlobalsArcGis.oMxDoc.FocusMap, oPoint, oColor, oColor, oElement, IIf(sName = "", Nothing, sName), "", True, iSize, iStyle)
+        AddGraphicToMap(g_oGlobalsArcGis.oMxDoc.FocusMap, oPoint, oColor, oColor, oElement, Nothing, sName, True, iSize, iStyle)
     End Sub
 
-    ''' <summary>Adds the text at the point to the map's graphics; the size and colours are those the caller wants the label in.</summary>
-    Public Sub AddTextToMap(ByVal oMap As IMap, ByVal oPoint As IPoint, ByVal iSize As Integer, ByVal oColor As System.Drawing.Color,
-                            ByVal oBackColor As System.Drawing.Color, ByVal sText As String, Optional ByVal bRefresh As Boolean = True)
-        If oMap Is Nothing OrElse oPoint Is Nothing OrElse sText Is Nothing Then Exit Sub
+    ''' <summary>Adds the text at the point to the map's graphics and returns its element; the size and colours are those the caller wants the label in (the text elements here have no symbol).</summary>
+    Public Function AddTextToMap(ByVal oMap As IMap, ByVal oPoint As IPoint, ByVal iSize As Integer, ByVal oColor As System.Drawing.Color,
+                                 ByVal oBackColor As System.Drawing.Color, ByVal sText As String, Optional ByVal bRefresh As Boolean = True) As IElement
+        If oMap Is Nothing OrElse oPoint Is Nothing OrElse sText Is Nothing Then Return Nothing
         Dim oText As ITextElement = New TextElement
         oText.Text = sText
         CType(oText, IElement).Geometry = oPoint
         CType(oMap, IGraphicsContainer).AddElement(oText, 0)
         If bRefresh Then RefreshGraphics()
-    End Sub
+        Return oText
+    End Function
 
     ''' <summary>
     ''' Centres the map on (x, y) keeping the scale; with bAddPoint marks the point (iSize, colours)

@@ -1,6 +1,7 @@
 Imports ESRI.ArcGIS.ArcMapUI
 Imports System.Runtime.InteropServices
 Imports System.Drawing
+Imports Point = ESRI.ArcGIS.Geometry.Point
 Imports ESRI.ArcGIS.ADF.CATIDs
 Imports ESRI.ArcGIS.ADF.BaseClasses
 Imports ESRI.ArcGIS.Geometry

@@ -18,6 +18,11 @@ Partial Public Class cGlobalsArcMap
         Return GetPolylineFromPoints(NewPoint(x1, y1, z1), NewPoint(x2, y2, z2))
     End Function
 
+    ''' <summary>The straight polyline between two points (their Z kept).</summary>
+    Public Function CreateLineFrom2Points(ByVal oP1 As IPoint, ByVal oP2 As IPoint) As IPolyline
+        Return GetPolylineFromPoints(oP1, oP2)
+    End Function
+
     ''' <summary>The polyline from oP1 to oP2 (Z aware, Z and M of the points kept).</summary>
     Public Function GetPolylineFromPoints(ByVal oP1 As IPoint, ByVal oP2 As IPoint) As IPolyline
         Dim oLine As IPointCollection = New Polyline
@@ -163,11 +168,11 @@ Partial Public Class cGlobalsArcMap
 
 #Region "Gráficos"
 
-    ''' <summary>Draws the line on the focus map in the colour, iWidth wide (iStyle as ModGIS_S.AddGraphicToMap, 0 solid), named sName.</summary>
+    ''' <summary>Draws the line on the focus map in the colour, iWidth wide (iStyle as ModGIS_S.AddGraphicToMap, 0 solid), labelled sName when given; iRefresh 0 redraws the graphics.</summary>
     Public Sub AddLineGraphicToMap(ByVal oLine As IPolyline, ByVal oColor As System.Drawing.Color, ByVal iWidth As Integer, ByVal iStyle As Integer,
                                    ByVal iRefresh As Integer, ByVal sName As String)
         Dim oElement As IElement = Nothing
-        ModGIS_S.AddGraphicToMap(oMxDoc.FocusMap, oLine, oColor, oColor, oElement, IIf(sName = "", Nothing, sName), "", iRefresh = 0, iWidth, iStyle)
+        ModGIS_S.AddGraphicToMap(oMxDoc.FocusMap, oLine, oColor, oColor, oElement, Nothing, sName, iRefresh = 0, iWidth, iStyle)
     End Sub
 
     ''' <summary>Draws the straight line (x1, y1)-(x2, y2) on the focus map.</summary>

@@ -4,6 +4,7 @@ Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.SystemUI
 Imports System.Drawing
+Imports Point = ESRI.ArcGIS.Geometry.Point
 Imports System
 
 ''' <summary>

@@ -5,7 +5,8 @@ Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
 ''' Network edits: whether a point joins several arcs, creating a node and splitting the arc under
-''' it in two, storing the classified topology.
+''' it in two, the side of an arc a node is on, common trenches, groupings of exploitations, the
+''' network filter of the map, storing the classified topology.
 ''' </summary>
 Partial Module modGIS_Editor
 
@@ -217,6 +218,100 @@ Partial Module modGIS_Editor
             oFeature = oCursor.NextFeature
         Loop
         If bAvisa Then MsgBox("Topología guardada: " & nArcos & " arcos, " & nNodos & " nodos", MsgBoxStyle.Information, "SIGOPRAM")
+    End Sub
+
+    ''' <summary>
+    ''' "DS" when the arc starts at the point (it runs downstream from the node there), "US" when it
+    ''' ends there (the end nearer to the point decides).
+    ''' </summary>
+    Public Function ArcPosicionFromNode(ByVal oArcFeature As IFeature, ByVal oPoint As IPoint) As String
+        Dim oPC As IPointCollection = oArcFeature.Shape
+        Dim a As IPoint = oPC.Point(0), b As IPoint = oPC.Point(oPC.PointCount - 1)
+        Dim dA As Double = (a.X - oPoint.X) ^ 2 + (a.Y - oPoint.Y) ^ 2
+        Dim dB As Double = (b.X - oPoint.X) ^ 2 + (b.Y - oPoint.Y) ^ 2
+        Return IIf(dA <= dB, "DS", "US")
+    End Function
+
+    ''' <summary>
+    ''' Common trench: when the drawn line starts on (within the search tolerance of) a tertiary arc
+    ''' (TIPUS "T"), that arc is the trench (oTomGeom) and oRasaGeometry is the drawn line with its
+    ''' start moved onto the nearest point of it; otherwise both stay Nothing.
+    ''' </summary>
+    Public Sub GetRasacomunGeo(ByVal oStart As IPoint, ByVal oLine As IGeometry, ByRef oRasaGeometry As IGeometry, ByRef oTomGeom As IGeometry)
+        oRasaGeometry = Nothing
+        oTomGeom = Nothing
+        Dim oArc As IFeature = MODGIS_F.SearchFeature(g_oGlobalsArcGis.oArcFClass, oStart, "TIPUS='T'", "", -1).NextFeature
+        If oArc Is Nothing Then Exit Sub
+        oTomGeom = oArc.ShapeCopy
+        Dim oOn As IPoint = CType(oTomGeom, IProximityOperator).ReturnNearestPoint(oStart, esriSegmentExtension.esriNoExtension)
+        Dim oSrc As IPointCollection = oLine
+        Dim oNew As IPointCollection = New Polyline
+        CType(oNew, IZAware).ZAware = True
+        For i As Integer = 0 To oSrc.PointCount - 1
+            If i = 0 Then
+                Dim oP As IPoint = New Point
+                CType(oP, IZAware).ZAware = True
+                oP.PutCoords(oOn.X, oOn.Y)
+                oP.Z = oSrc.Point(0).Z
+                oNew.AddPoint(oP)
+            Else
+                oNew.AddPoint(oSrc.Point(i))
+            End If
+        Next
+        oRasaGeometry = oNew
+    End Sub
+
+    ''' <summary>
+    ''' Puts the exploitations (EXPLOTACIO) of the list in the grouping sAgrupacio: their plots (with
+    ''' bParcelas) and their nodes (with bNodos) take it as AGRUPACIO. sNewExplot returns the first
+    ''' exploitation moved. False when nothing was moved.
+    ''' </summary>
+    Public Function CabiaCodigosAgrupExplot2(ByVal lsExplotaciones As List(Of String), ByVal sAgrupacio As String, ByVal bParcelas As Boolean,
+                                             ByVal bNodos As Boolean, ByRef sNewExplot As String) As Boolean
+        If lsExplotaciones Is Nothing OrElse lsExplotaciones.Count = 0 Then Return False
+        Dim lQuoted As New List(Of String)
+        For Each sExp As String In lsExplotaciones
+            lQuoted.Add("'" & Replace(sExp, "'", "''") & "'")
+        Next
+        Dim oQF As IQueryFilter = New QueryFilter
+        oQF.WhereClause = "EXPLOTACIO IN (" & String.Join(",", lQuoted) & ")"
+        Dim n As Integer = 0
+        Dim lClasses As New List(Of IFeatureClass)
+        If bParcelas Then lClasses.Add(g_oGlobalsArcGis.oParFClass)
+        If bNodos Then lClasses.Add(g_oGlobalsArcGis.oNodFClass)
+        For Each oFClass As IFeatureClass In lClasses
+            If oFClass Is Nothing OrElse oFClass.FindField("AGRUPACIO") < 0 Then Continue For
+            Dim oCursor As IFeatureCursor = oFClass.Update(oQF, False)
+            Dim oFeature As IFeature = oCursor.NextFeature
+            Do While Not oFeature Is Nothing
+                SetValue(oFeature, "AGRUPACIO", sAgrupacio)
+                oCursor.UpdateFeature(oFeature)
+                n += 1
+                oFeature = oCursor.NextFeature
+            Loop
+        Next
+        If n = 0 Then Return False
+        sNewExplot = lsExplotaciones(0)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Shows in the map only the nodes, arcs and plots meeting the expressions (an empty one shows
+    ''' all); a leading OR/AND left by joining expressions is dropped. sOtros is for other layers,
+    ''' none of which is filtered here.
+    ''' </summary>
+    Public Sub FiltraGeo(ByVal sNodos As String, ByVal sArcos As String, ByVal sParcelas As String, ByVal sOtros As String)
+        Dim dicDefs As New Dictionary(Of String, String) From {{"Nodos", sNodos}, {"Arcos", sArcos}, {"Parcelas", sParcelas}}
+        For Each kv As KeyValuePair(Of String, String) In dicDefs
+            Dim oDef As ESRI.ArcGIS.Carto.IFeatureLayerDefinition = TryCast(MODGIS_F.GetFlayer(kv.Key), ESRI.ArcGIS.Carto.IFeatureLayerDefinition)
+            If oDef Is Nothing Then Continue For
+            Dim sDef As String = Trim(kv.Value & "")
+            For Each sOp As String In New String() {"OR ", "AND "}
+                If sDef.StartsWith(sOp, StringComparison.OrdinalIgnoreCase) Then sDef = Trim(sDef.Substring(sOp.Length))
+            Next
+            oDef.DefinitionExpression = sDef
+        Next
+        g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
     End Sub
 
     Private Sub SetLengths(ByVal oFeature As IFeature, ByVal oPart As IPointCollection)
