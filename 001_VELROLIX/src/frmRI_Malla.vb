@@ -59,7 +59,7 @@ Public Class frmRI_Malla
             lblParcela.Text &= ": margen mayor que la parcela"
             Exit Sub
         End If
-        AddGraphicToMap(g_oGlobalsArcGis.oMxDoc.FocusMap, m_pZona, System.Drawing.Color.Green, System.Drawing.Color.Empty, m_theParcelBuffer, "RI_MallaParcela", Nothing, True, 2, 2)
+        AddGraphicToMap(g_oGlobalsArcGis.oMxDoc.FocusMap, m_pZona, System.Drawing.Color.Green, System.Drawing.Color.Empty, m_theParcelBuffer, "", Nothing, True, 2, 2)
     End Sub
 
     ''' <summary>
@@ -105,7 +105,7 @@ Public Class frmRI_Malla
     Private Sub AddLateral(ByVal pLateral As IPolyline)
         If pLateral Is Nothing OrElse pLateral.IsEmpty OrElse pLateral.Length < 0.001 Then Exit Sub
         Dim oElement As IElement = Nothing
-        AddGraphicToMap(g_oGlobalsArcGis.oMxDoc.FocusMap, pLateral, System.Drawing.Color.Blue, System.Drawing.Color.Blue, oElement, "RI_MallaLateral", Nothing, False, 1)
+        AddGraphicToMap(g_oGlobalsArcGis.oMxDoc.FocusMap, pLateral, System.Drawing.Color.Blue, System.Drawing.Color.Blue, oElement, "", Nothing, False, 1)
         m_lLaterales.Add(pLateral)
         If oElement IsNot Nothing Then m_lElementos.Add(oElement)
     End Sub
@@ -129,30 +129,6 @@ Public Class frmRI_Malla
         m_lLaterales.Clear()
     End Sub
 
-    ''' <summary>
-    ''' Inserts the drawn laterals in the plot's network as pipes (tagged "MALLA"), joining them
-    ''' where they meet the network, and clears the drawing.
-    ''' </summary>
-    Public Sub ConsolidarMallas()
-        If m_lLaterales.Count = 0 Then Exit Sub
-        Me.Cursor = Cursors.WaitCursor
-        Try
-            Dim oProjecte As New cProjecte(g_oGlobals.sConnString, m_sRed, g_oGlobals, cProjecte.Tabla.topologia, True, False, False, True, False, Nothing, False, False)
-            Dim n As Integer = 0
-            For Each pLateral As IPolyline In m_lLaterales
-                Dim lNodes As List(Of cNodos) = Nothing
-                If InsertarTramoV2RI(pLateral, oProjecte, True, lNodes, "MALLA") Then n += 1
-            Next
-            BorraMalla()
-            g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
-            lblParcela.Text = n & " laterales insertados"
-        Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.Critical, "SIGOPRAM")
-        Finally
-            Me.Cursor = Cursors.Default
-        End Try
-    End Sub
-
     Private Sub cmdRedibujar_Click(sender As Object, e As EventArgs) Handles cmdRedibujar.Click
         Dim pPoint As IPoint = New PointClass
         pPoint.PutCoords(LeeNumero(txtX, 0), LeeNumero(txtY, 0))
@@ -161,10 +137,6 @@ Public Class frmRI_Malla
 
     Private Sub cmdBorrar_Click(sender As Object, e As EventArgs) Handles cmdBorrar.Click
         BorraMalla()
-    End Sub
-
-    Private Sub cmdConsolidar_Click(sender As Object, e As EventArgs) Handles cmdConsolidar.Click
-        ConsolidarMallas()
     End Sub
 
     Private Shared Function LeeNumero(ByVal oText As TextBox, ByVal dDefecto As Double) As Double
