@@ -122,13 +122,15 @@ Partial Public Class frmPanelControl
             pFeat.Store()
             lId += 1
         Next
+        ' IDNode and ID_HID (the hydrant node) of the plots, hydrants, intakes and critical points.
         For Each sClase As String In {"Parcelas", "Hidrantes", "Tomas_Lin", "Puntos_Z"}
             For Each pFeat As IFeature In Features(GetFClassFromGeoDataBase(sGeoPath, sClase), "")
-                Dim s As String = GetFieldText(pFeat, "IDNode")
-                If dNodos.ContainsKey(s) Then
-                    SetFieldText(pFeat, "IDNode", dNodos(s))
-                    pFeat.Store()
-                End If
+                Dim b As Boolean = False
+                For Each sCampo As String In {"IDNode", "ID_HID"}
+                    Dim s As String = GetFieldText(pFeat, sCampo)
+                    If dNodos.ContainsKey(s) Then b = SetFieldText(pFeat, sCampo, dNodos(s)) Or b
+                Next
+                If b Then pFeat.Store()
             Next
         Next
     End Sub
