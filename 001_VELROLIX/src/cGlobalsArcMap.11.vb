@@ -39,17 +39,13 @@ Partial Public Class cGlobalsArcMap
         End Try
     End Function
 
-    ''' <summary>
-    ''' A cursor on the rows of sTable of the geodatabase sGeoPath meeting sWhere (all when ""),
-    ''' ordered by sOrderBy when given ("FIELD" or "FIELD DESC").
-    ''' </summary>
-    Public Function getTabCursorFromGeodatabase2(ByVal sGeoPath As String, ByVal sTable As String, ByVal sWhere As String, ByVal sOrderBy As String) As ICursor
+    ''' <summary>A cursor on the rows of sTable of the geodatabase sGeoPath meeting sWhere (all when ""), with the fields sSubFields (all when "").</summary>
+    Public Function getTabCursorFromGeodatabase2(ByVal sGeoPath As String, ByVal sTable As String, ByVal sWhere As String, ByVal sSubFields As String) As ICursor
         Dim oTable As ITable = GetTableFromGeoDataBase(sGeoPath, sTable)
         If oTable Is Nothing Then Return Nothing
         Dim oFilter As IQueryFilter = New QueryFilter
-        Dim sClause As String = IIf(sWhere Is Nothing, "", sWhere)
-        If Not sOrderBy Is Nothing AndAlso sOrderBy <> "" Then sClause = IIf(sClause = "", "1=1", sClause) & " ORDER BY " & sOrderBy
-        If sClause <> "" Then oFilter.WhereClause = sClause
+        If Not sWhere Is Nothing AndAlso sWhere <> "" Then oFilter.WhereClause = sWhere
+        If Not sSubFields Is Nothing AndAlso sSubFields <> "" Then oFilter.SubFields = sSubFields
         Return oTable.Search(oFilter, False)
     End Function
 
@@ -72,7 +68,7 @@ Partial Public Class cGlobalsArcMap
     Private Shared Function SamePath(ByVal s1 As String, ByVal s2 As String) As Boolean
         If s1 Is Nothing Or s2 Is Nothing Then Return False
         Try
-            Return String.Equals(System.IO.Path.GetFullPath(s1).TrimEnd("\"c, "/"c), System.IO.Path.GetFullPath(s2).TrimEnd("\"c, "/"c), StringComparison.OrdinalIgnoreCase)
+            Return String.Equals(System.IO.Path.GetFullPath(RutaLocal(s1)).TrimEnd("\"c, "/"c), System.IO.Path.GetFullPath(RutaLocal(s2)).TrimEnd("\"c, "/"c), StringComparison.OrdinalIgnoreCase)
         Catch ex As Exception
             Return String.Equals(s1, s2, StringComparison.OrdinalIgnoreCase)
         End Try
@@ -84,6 +80,7 @@ Partial Public Class cGlobalsArcMap
     ''' </summary>
     Public Function GetRasterDataset(ByVal sPath As String, Optional ByVal sName As String = "") As IRasterDataset
         If sPath Is Nothing OrElse sPath = "" Then Return Nothing
+        sPath = RutaLocal(sPath)
         If sName Is Nothing OrElse sName = "" Then
             Return MODGIS_F.GetRasterDataset(System.IO.Path.GetDirectoryName(sPath), System.IO.Path.GetFileNameWithoutExtension(sPath), System.IO.Path.GetExtension(sPath))
         End If
