@@ -162,8 +162,8 @@ Partial Public Class cGlobalsArcMap
             Do While Not oFeature Is Nothing
                 Dim oArc As cArcos = Nothing
                 If dicArcos.TryGetValue(CStr(oFeature.Value(oFeature.Fields.FindField("IDArc"))), oArc) Then
-                    SetField(oFeature, "pki", Math.Round(oArc.pki, 3))
-                    SetField(oFeature, "pkf", Math.Round(oArc.pkf, 3))
+                    SetField(oFeature, "pk_ini", Math.Round(oArc.pki, 3))
+                    SetField(oFeature, "pk_fin", Math.Round(oArc.pkf, 3))
                     Dim oTR As cTab_Ramals = Nothing
                     If dicRamals.TryGetValue(oArc.iRamalId, oTR) Then
                         SetField(oFeature, "Ramal", oTR.NomRamal)

@@ -133,17 +133,17 @@ Public Class frmTab_Ramals
             .AllowUserToResizeColumns = True
 
             .Columns("ObjectID").Visible = False
-            .Columns("RED").HeaderText = "Red"
-            .Columns("RED").Visible = False
+            .Columns("Red").HeaderText = "Red"
+            .Columns("Red").Visible = False
             .Columns("IDRamal").HeaderText = "ID Ramal"
             .Columns("Ramal").HeaderText = "Nombre Ramal"
             .Columns("clave_obra").HeaderText = "OT Obra (#4)"
             .Columns("pkini").HeaderText = "Pk Início"
             .Columns("contratista").HeaderText = "Contratista"
-            .Columns("Ramal_obra").HeaderText = "Ramal Obra"
-            .Columns("Ramal_explota").HeaderText = "Ramal Explotación"
+            .Columns("ramal_obra").HeaderText = "Ramal Obra"
+            .Columns("Ramal_Explota").HeaderText = "Ramal Explotación"
             .Columns("Projecte").HeaderText = "Proyecto"
-            .Columns("obra").HeaderText = "Obra"
+            .Columns("Obra").HeaderText = "Obra"
 
 
         End With

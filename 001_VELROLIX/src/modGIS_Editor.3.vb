@@ -188,8 +188,8 @@ Partial Module modGIS_Editor
                 SetValue(oFeature, "IDRamal", oArc.iRamalId)
                 SetValue(oFeature, "L", oArc.L)
                 SetValue(oFeature, "R", oArc.R)
-                SetValue(oFeature, "pki", Math.Round(oArc.pki, 3))
-                SetValue(oFeature, "pkf", Math.Round(oArc.pkf, 3))
+                SetValue(oFeature, "pk_ini", Math.Round(oArc.pki, 3))
+                SetValue(oFeature, "pk_fin", Math.Round(oArc.pkf, 3))
                 oCursor.UpdateFeature(oFeature)
                 nArcos += 1
             End If
