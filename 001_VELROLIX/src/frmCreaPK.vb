@@ -4,9 +4,9 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
-''' Creates the PK (chainage) layer of a network: one point of the pk feature class every
-''' "Intervalo" metres along each branch (TAB_Ramals), from the branch start PK to its end, at the
-''' place the network's arcs give for that PK. With "Borrar" set, the network's old pks go first.
+''' Creates the PK (chainage) layer of a network: a tick of the pk feature class every "Intervalo"
+''' metres along each branch (TAB_Ramals), from the branch start PK to its end, labelled with its PK
+''' (CrearCapaPk). With "Borrar" set, the network's old pks go first.
 ''' </summary>
 Public Class frmCreaPK
 
@@ -59,7 +59,7 @@ Public Class frmCreaPK
         End Try
     End Sub
 
-    ''' <summary>Writes the pk points of network sRed every dIntervalo metres; returns how many.</summary>
+    ''' <summary>Writes the pk ticks of network sRed every dIntervalo metres; returns how many the network has.</summary>
     Public Function CreaPKs(ByVal sRed As String, ByVal dIntervalo As Double, ByVal bBorrar As Boolean) As Integer
         Dim oProjecte As New cProjecte(g_oGlobals.sConnString, sRed, g_oGlobals, cProjecte.Tabla.topologia, True, False, False, True, False, Nothing, False, False)
         Dim pFClass As IFeatureClass = g_oGlobalsArcGis.GetFClassFromGeoDataBase(g_oGlobals.sGeoPath, "pk", True)
@@ -76,50 +76,11 @@ Public Class frmCreaPK
             Loop
         End If
 
-        Dim n As Integer = 0
-        Dim pCursor As IFeatureCursor = pFClass.Insert(True)
-        Dim pBuffer As IFeatureBuffer = pFClass.CreateFeatureBuffer
-        ' Each branch runs from the lowest start PK to the highest end PK of its arcs.
-        For Each g In oProjecte.lArcos.Where(Function(w) w.RED = sRed And w.iRamalId > 0).GroupBy(Function(w) w.iRamalId)
-            Dim dIni As Double = g.Min(Function(w) w.pki)
-            Dim dFin As Double = g.Max(Function(w) w.pkf)
-            Dim sRamal As String = ""
-            Dim oTab As cTab_Ramals = Nothing
-            If oProjecte.dicTabRamals IsNot Nothing AndAlso oProjecte.dicTabRamals.TryGetValue(CStr(g.Key), oTab) Then sRamal = oTab.NomRamal
-            Dim dPk As Double = Math.Ceiling(dIni / dIntervalo - 0.000001) * dIntervalo
-            Do While dPk <= dFin + 0.000001
-                Dim oV As cArcosVertices = oProjecte.GetPointFromRamalPK(g.Key, dPk)
-                If oV IsNot Nothing Then
-                    Dim pPoint As IPoint = New PointClass
-                    pPoint.PutCoords(oV.X, oV.Y)
-                    pPoint.Z = oV.Z
-                    CType(pPoint, IZAware).ZAware = True
-                    pBuffer.Shape = pPoint
-                    SetValue(pBuffer, "IDRamal", g.Key)
-                    SetValue(pBuffer, "Ramal", sRamal)
-                    SetValue(pBuffer, "RED", sRed)
-                    SetValue(pBuffer, "pk", Math.Round(dPk, 3))
-                    SetValue(pBuffer, "label", PKLabel(dPk))
-                    SetValue(pBuffer, "Tipus", "PK")
-                    pCursor.InsertFeature(pBuffer)
-                    n += 1
-                End If
-                dPk += dIntervalo
-            Loop
-        Next
-        pCursor.Flush()
-        Return n
+        ' The ticks and labels of each branch as the branch table's PK recount writes them (CrearCapaPk).
+        g_oGlobalsArcGis.CrearCapaPk(oProjecte, sRed, oProjecte.lTab_Ramals, CInt(dIntervalo), g_PKMajTickdL, g_PKMinTickL, g_PKMajTickL, True)
+        Dim pQFRed As IQueryFilter = New QueryFilterClass
+        pQFRed.WhereClause = "RED='" & Replace(sRed, "'", "''") & "'"
+        Return pFClass.FeatureCount(pQFRed)
     End Function
-
-    ''' <summary>The usual chainage text: 1250 m is "1+250".</summary>
-    Public Shared Function PKLabel(ByVal dPk As Double) As String
-        Dim km As Integer = CInt(Math.Floor(dPk / 1000))
-        Return km & "+" & Format(dPk - km * 1000, "000")
-    End Function
-
-    Private Shared Sub SetValue(ByVal pBuffer As IFeatureBuffer, ByVal sField As String, ByVal oValue As Object)
-        Dim i As Integer = pBuffer.Fields.FindField(sField)
-        If i >= 0 Then pBuffer.Value(i) = oValue
-    End Sub
 
 End Class

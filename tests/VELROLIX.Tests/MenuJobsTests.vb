@@ -108,4 +108,42 @@ Public Class MenuJobsTests
         Assert.Equal(6L, h.Scalar("SELECT COUNT(*) FROM pk WHERE IDRamal=2"))
     End Sub
 
+    <Fact>
+    Public Sub J10_PK_layer_form_writes_ticks_every_interval_of_each_branch()
+        Dim h = Host()
+        Using d As New Dialogs()
+            h.Command("VELROLIX.cmdCreaPK").OnClick()
+            Dim f = theFrmCreapKForm
+            Try
+                f.Controls.Find("txtIntervalo", True)(0).Text = "0"
+                CType(f.Controls.Find("cmdCrear", True)(0), Button).PerformClick()
+                Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM pk"))
+                f.Controls.Find("txtIntervalo", True)(0).Text = "25"
+                CType(f.Controls.Find("cmdCrear", True)(0), Button).PerformClick()
+                Assert.Equal("12 pks creados", f.Controls.Find("lblEstado", True)(0).Text)
+            Finally
+                f.Close()
+            End Try
+            Assert.Contains(d.Seen, Function(s) s.Contains("Intervalo no válido"))
+        End Using
+        ' Branch 1 (200 m): 0, 25 ... 200; branch 2 (50 m): 0, 25, 50; a major tick at each 100 m.
+        Assert.Equal(9L, h.Scalar("SELECT COUNT(*) FROM pk WHERE IDRamal=1"))
+        Assert.Equal("0+175", h.Scalar("SELECT label FROM pk WHERE IDRamal=1 AND pk=175"))
+        Assert.Equal(3L, h.Scalar("SELECT COUNT(*) FROM pk WHERE IDRamal=1 AND Tipus='MajorTick'"))
+        Assert.Equal(3L, h.Scalar("SELECT COUNT(*) FROM pk WHERE IDRamal=2"))
+    End Sub
+
+    <Fact>
+    Public Sub J11_flag_nodes_are_the_end_nodes_of_each_branch()
+        Dim h = Host()
+        h.Execute("UPDATE Nodos SET idRamalGen = 7 WHERE IDNode='N2'")
+        Using d As New Dialogs()
+            Dim oCmd = h.Command("VELROLIX.cmdFlagNodeBuscar")
+            Assert.Contains("IDRamalGen", oCmd.Message)
+            oCmd.OnClick()
+            Assert.Contains(d.Seen, Function(s) s.Contains("Topología guardada"))
+        End Using
+        Assert.Equal("N3=1;N4=2", h.Scalar("SELECT group_concat(IDNode || '=' || idRamalGen, ';') FROM (SELECT * FROM Nodos WHERE idRamalGen <> -1 ORDER BY IDNode)"))
+    End Sub
+
 End Class
