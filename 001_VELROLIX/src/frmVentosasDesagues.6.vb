@@ -199,7 +199,7 @@ Partial Public Class frmVentosasDesagues
                 Else
                     'Assegura't que existeix en castellano!!!!!!!!!!
                     Dim sRamal As String = pRow.Value(pRow.Fields.FindField("Ramal"))
-                    Dim oTabRamal As cTab_Ramals = m_lTabRamals.Find(Function(o) o.Nombre = sRamal)
+                    Dim oTabRamal As cTab_Ramals = m_lTabRamals.Find(Function(o) o.NomRamal = sRamal)
                     'Si som aquí és que el camp "Ramal" (no "IDRamal") és correcte, i l'ha d'invent? dins de la DB
 
                     'inexistent o no es troba
@@ -438,7 +438,7 @@ Partial Public Class frmVentosasDesagues
                             ' ltabRamals is optional. If a Ramal column is read while no list was
                             ' passed, this throws, the Catch shows a message, and the function
                             ' returns Nothing.
-                            Dim oTabRamal As cTab_Ramals = ltabRamals.Find(Function(w) w.Nombre = sRamalName)
+                            Dim oTabRamal As cTab_Ramals = ltabRamals.Find(Function(w) w.NomRamal = sRamalName)
 
                             'Now try to get the ramal
                             If Not oTabRamal Is Nothing Then

@@ -1,4 +1,3 @@
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmVentosasDesagues
     Inherits System.Windows.Forms.Form
 
@@ -13,9 +12,6 @@ Partial Class frmVentosasDesagues
             MyBase.Dispose(disposing)
         End Try
     End Sub
-
-    'Required by the Windows Form Designer
-    Private components As System.ComponentModel.IContainer
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
