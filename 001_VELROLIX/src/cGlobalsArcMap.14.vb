@@ -87,7 +87,7 @@ Partial Public Class cGlobalsArcMap
                     Dim t As Double = (dPk - a.pkIn) / (b.pkIn - a.pkIn)
                     Dim oV As New cArcosVertices With {.X = a.X + t * (b.X - a.X), .Y = a.Y + t * (b.Y - a.Y), .Z = a.Z + t * (b.Z - a.Z),
                         .pkIn = dPk, .pkFi = a.pkFi, .oArco = oArc, .IDArc = oArc.IDArc, .iRamal = a.iRamal, .IDRamal = a.IDRamal,
-                        .Rumbo1Rad = a.Rumbo1Rad, .isDensificado = True}
+                        .Rumbo1Rad = a.Rumbo1Rad}
                     lNew.Add(oV)
                     dPk += dL
                 Loop
