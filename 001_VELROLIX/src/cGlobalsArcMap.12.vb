@@ -28,13 +28,13 @@ Partial Public Class cGlobalsArcMap
     End Function
 
     ''' <summary>The closed rectangle with opposite corners (x1, y1) and (x2, y2).</summary>
-    Public Function CreateRectangleFrom2Points(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As IPolygon
-        Dim oRing As IPointCollection = New Polygon
+    Public Function CreateRectangleFrom2Points(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As IPolyline
+        Dim oRing As IPointCollection = New Polyline
         oRing.AddPoint(NewPoint(x1, y1, 0))
         oRing.AddPoint(NewPoint(x1, y2, 0))
         oRing.AddPoint(NewPoint(x2, y2, 0))
         oRing.AddPoint(NewPoint(x2, y1, 0))
-        CType(oRing, IPolygon).Close()
+        oRing.AddPoint(NewPoint(x1, y1, 0))
         Return oRing
     End Function
 
