@@ -14,7 +14,7 @@ Partial Public Class cArcosVertices
     Public Property Y As Double
     Public Property iRamal As Integer
     Public Property IDRamal As Integer
-    Public Property IDAcuerdo As Integer
+    Public Property IDAcuerdo As Integer = -1
     Public Property Tipo As TipoVertice
     Public Property XPerfilPlot As Double
     Public Property YPerfilPlot As Double

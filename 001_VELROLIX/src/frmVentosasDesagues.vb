@@ -87,11 +87,7 @@ Partial Public Class frmVentosasDesagues
     Property m_oProjecte As cProjecte
     Public m_aRed As String
 
-    ''' <summary>
-    ''' Nothing until assigned, so reading Count or iterating before assignment throws a
-    ''' NullReferenceException.
-    ''' </summary>
-    Public m_lTabRamals As List(Of cTab_Ramals)
+    Public m_lTabRamals As New List(Of cTab_Ramals)
 
     Private oTab_PerfilConfig As cTab_PerfilesConfig
 
@@ -107,9 +103,9 @@ Partial Public Class frmVentosasDesagues
     Private dL As Double
 
     ''' <summary>
-    ''' Nothing until assigned, and a List allows the same field name twice.
+    ''' A List allows the same field name twice.
     ''' </summary>
-    Private m_lExcelFields As List(Of String)
+    Private m_lExcelFields As New List(Of String)
     Private m_xlsPath As String
     Private m_xlsHoja As String
 

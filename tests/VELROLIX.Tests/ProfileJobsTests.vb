@@ -1,0 +1,103 @@
+Imports System.Globalization
+Imports System.Linq
+Imports System.Text
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The long-profile jobs (J04-J09) through the toolbar button "Perfiles Longitudinales" and its form, on a
+''' sample project: network R1, branch 1 N1 (0,0) - N2 (100,0) - N3 (200,0), branch 2 N2 - N4 (100,100), PE
+''' pipes of 200 mm; the terrain rises to a hill at x 150 and falls to a hollow at x 50 along branch 1.
+''' </summary>
+Public Class ProfileJobsTests
+
+    Friend Shared ReadOnly Sample As String =
+        "INSERT INTO Meta (nomRed) VALUES ('R1');" &
+        "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, IDRamal, FlagNode, idRamalGen, pk, TIPUS_RED) VALUES " &
+        "('POINT ZM (0 0 100 NaN)', '1', 'RES', 'R1', 0, 0, 100, 1, 0, -1, 0, 'R1')," &
+        "('POINT ZM (100 0 100 NaN)', '2', 'NUS', 'R1', 100, 0, 100, 1, 0, -1, 100, '')," &
+        "('POINT ZM (200 0 100 NaN)', '3', 'TOM', 'R1', 200, 0, 100, 1, 1, 1, 200, '')," &
+        "('POINT ZM (100 100 100 NaN)', '4', 'TOM', 'R1', 100, 100, 100, 2, 1, 2, 100, '');" &
+        "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN) VALUES " &
+        "('MULTILINESTRING ZM ((0 0 100 0, 100 0 100 100))', '1', '1', '2', 'R', 'R1', 1, 'PE200', 200)," &
+        "('MULTILINESTRING ZM ((100 0 100 0, 200 0 100 100))', '2', '2', '3', 'R', 'R1', 1, 'PE200', 200)," &
+        "('MULTILINESTRING ZM ((100 0 100 0, 100 100 100 100))', '3', '2', '4', 'R', 'R1', 2, 'PE200', 200);" &
+        "INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal', 0), ('R1', 2, 'Norte', 0);" &
+        "INSERT INTO TAB_TUBERIAS (Referencia, Material, DN, Dint, PN, Coste, Rugosidad, Utilisar) VALUES ('PE200', 'PE', 200, 176, 10, 30, 140, 1);" &
+        "INSERT INTO Tab_PerfilesConfig (red, ProfTubMin, ProfTubMax, dAngVentosas, dLRadioVentosa, FactorY, ZAxisLengthMax, " &
+        "BoxTuberiasH, BoxCaualesH, BoxPendientesH, BoxTerrenoH, BoxBaseRasaH, BoxEscavacionH, BoxRecobrimentoH, dGapGuitarraEjeX, " &
+        "dDistaciaTitulosBarras, SeparaVPerfils, SeparaHHojas, LongitudHojaPK, PlotOrigenTotsPerfilsX, PlotOrigenTotsPerfilsY, " &
+        "DIntReduccionQ, FReduccionCaudal, DistMinDesagues, DistMinVentosas, deltaPksBox) VALUES " &
+        "('R1', 1, 1.5, 5, 100, 10, 100, 10, 10, 10, 10, 10, 10, 10, 5, 20, 500, 500, 1000, 0, -1000, 0.8, 1, 20, 20, 10);"
+
+    ''' <summary>Terrain grid (2 m cells over -50..250 x -50..150): 100 m rising 2 m in 100 m northwards, a 6 m hill at (150,0), a 6 m hollow at (50,0).</summary>
+    Friend Shared Function Terreno() As String
+        Dim sb As New StringBuilder("ncols 151" & vbLf & "nrows 101" & vbLf & "xllcorner -51" & vbLf & "yllcorner -51" & vbLf & "cellsize 2" & vbLf & "NODATA_value -9999" & vbLf)
+        For r = 0 To 100
+            Dim y = 150 - r * 2
+            sb.AppendLine(String.Join(" ", Enumerable.Range(0, 151).Select(Function(c)
+                                                                              Dim x = -50 + c * 2
+                                                                              Dim z = 100 + 0.02 * y + 6 * Math.Exp(-((x - 150) ^ 2 + y ^ 2) / 800) - 6 * Math.Exp(-((x - 50) ^ 2 + y ^ 2) / 800)
+                                                                              Return z.ToString("0.###", CultureInfo.InvariantCulture)
+                                                                          End Function)))
+        Next
+        Return sb.ToString()
+    End Function
+
+    ''' <summary>Chooses R1, clicks "Perfiles Longitudinales" and returns its form with both branches selected.</summary>
+    Private Shared Function AbreFormulario(h As TestHost) As frmVentosasDesagues
+        ' The host window owns the form (TestHost makes none).
+        h.App.MainWindow = New Form()
+        h.App.MainWindow.CreateControl()
+        theRedesListCtrl.RefreshRedes()
+        theRedesListCtrl.cbxSimuls.SelectedItem = "R1"
+        h.Command("VELROLIX.cmdPerfilesVentosasDesagues").OnClick()
+        Dim f = theVentosasDesaguesForm
+        Assert.NotNull(f)
+        Application.DoEvents()
+        For i = 0 To f.lstRamales.Items.Count - 1
+            f.lstRamales.SetSelected(i, True)
+        Next
+        Return f
+    End Function
+
+    ''' <summary>The desktop opens the exported file (Process.Start of a .csv): an xdg-open that accepts it.</summary>
+    Private Shared Sub AbreConXdgOpen()
+        Dim sDir = IO.Path.Combine(IO.Path.GetTempPath(), "sigo_bin")
+        IO.Directory.CreateDirectory(sDir)
+        IO.File.WriteAllText(IO.Path.Combine(sDir, "xdg-open"), "#!/bin/sh" & vbLf & "exit 0" & vbLf)
+        Mono.Unix.Native.Syscall.chmod(IO.Path.Combine(sDir, "xdg-open"), Mono.Unix.Native.FilePermissions.ACCESSPERMS)
+        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(sDir) Then
+            Environment.SetEnvironmentVariable("PATH", sDir & ":" & Environment.GetEnvironmentVariable("PATH"))
+        End If
+    End Sub
+
+    <Fact>
+    Public Sub J04_draws_the_profiles_of_both_branches_with_the_pipe_between_the_depth_limits()
+        Dim h As New TestHost(Sample, Terreno())
+        Using d As New Dialogs(DialogResult.OK, "1")
+            Dim f = AbreFormulario(h)
+            Try
+                Assert.Equal(2, f.lstRamales.Items.Count)
+                f.chkTrazarTuberia.Checked = True
+                f.optUbicaVDNo.Checked = True
+                f.chkExportExcel.Checked = True
+                AbreConXdgOpen()
+                f.cmdOK.PerformClick()
+                Assert.DoesNotContain(d.Seen, Function(s) s.StartsWith("VELROLIX"))
+            Finally
+                f.Close()
+            End Try
+        End Using
+        For Each iRamal In {1, 2}
+            Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM Perfiles_Lin WHERE Layer = 'Pipe' AND IDRamal = " & iRamal))
+        Next
+        ' Depth of the pipe under the terrain at each PK box: inside ProfTubMin..ProfTubMax (1 m..1.5 m).
+        Dim sDepths = CStr(h.Scalar("SELECT group_concat(label, ' ') FROM Perfiles_Lin WHERE Layer = 'Box_Depth'"))
+        Dim lDepths = sDepths.Split(" "c).Select(Function(x) Double.Parse(x.Replace(",", "."), CultureInfo.InvariantCulture)).ToList()
+        Assert.True(lDepths.Count > 20)
+        Assert.All(lDepths, Sub(x) Assert.InRange(x, 1.0, 1.5))
+        Assert.True(IO.File.Exists(IO.Path.Combine(IO.Path.GetDirectoryName(h.GeoPath), "ExportPerfil.csv")))
+    End Sub
+
+End Class
