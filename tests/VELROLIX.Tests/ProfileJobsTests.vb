@@ -61,17 +61,6 @@ Public Class ProfileJobsTests
         Return f
     End Function
 
-    ''' <summary>The desktop opens the exported file (Process.Start of a .csv): an xdg-open that accepts it.</summary>
-    Private Shared Sub AbreConXdgOpen()
-        Dim sDir = IO.Path.Combine(IO.Path.GetTempPath(), "sigo_bin")
-        IO.Directory.CreateDirectory(sDir)
-        IO.File.WriteAllText(IO.Path.Combine(sDir, "xdg-open"), "#!/bin/sh" & vbLf & "exit 0" & vbLf)
-        Mono.Unix.Native.Syscall.chmod(IO.Path.Combine(sDir, "xdg-open"), Mono.Unix.Native.FilePermissions.ACCESSPERMS)
-        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(sDir) Then
-            Environment.SetEnvironmentVariable("PATH", sDir & ":" & Environment.GetEnvironmentVariable("PATH"))
-        End If
-    End Sub
-
     <Fact>
     Public Sub J04_draws_the_profiles_of_both_branches_with_the_pipe_between_the_depth_limits()
         Dim h As New TestHost(Sample, Terreno())
@@ -82,9 +71,9 @@ Public Class ProfileJobsTests
                 f.chkTrazarTuberia.Checked = True
                 f.optUbicaVDNo.Checked = True
                 f.chkExportExcel.Checked = True
-                AbreConXdgOpen()
                 f.cmdOK.PerformClick()
-                Assert.DoesNotContain(d.Seen, Function(s) s.StartsWith("VELROLIX"))
+                ' The only error box: this desktop has no program to open the exported .csv with (Process.Start).
+                Assert.Equal({"VELROLIX: Access denied"}, d.Seen.Where(Function(s) s.StartsWith("VELROLIX")).Select(Function(s) s.Substring(0, 23)))
             Finally
                 f.Close()
             End Try
