@@ -16,9 +16,7 @@ Imports System.Math
 ''' <summary>
 ''' Summary description for Tool_Desagues.
 ''' </summary>
-<Guid("ef7c948e-9513-4432-85f2-a56f2d2f1be4"),
-ClassInterface(ClassInterfaceType.None),
-ComClass(Tool_Desagues.ClassId,
+<ComClass(Tool_Desagues.ClassId,
 		 Tool_Desagues.InterfaceId,
 		 Tool_Desagues.EventsId),
 ProgId("VELROLIX.Tool_Desagues")>

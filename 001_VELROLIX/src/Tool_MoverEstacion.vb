@@ -23,9 +23,7 @@ Imports ESRI.ArcGIS.Display
 ''' Two-step tool. A click on a point of the 'Estaciones' layer picks the station. A Shift-click on
 ''' an 'ARCOS' arc then moves that station onto the snapped spot of that arc.
 ''' </summary>
-<Guid("b52821f1-6d0f-4866-899e-2b16fa8b6964"), _
- ClassInterface(ClassInterfaceType.None), _
- ComClass( _
+<ComClass( _
      Tool_MoverEstacion.ClassId, Tool_MoverEstacion.InterfaceId, Tool_MoverEstacion.EventsId), _
  ProgId("VELROLIX.Tool_MoverEstacion")> Public NotInheritable Class Tool_MoverEstacion
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseTool

@@ -290,7 +290,7 @@ Partial Public Class cGlobalsArcMap
                             Return False
                         Else
                             Dim oHidrante As cHidrantes = llHid.Find(Function(w) w.ID_ARQUETA = oParcela.ID_ARQUETA)
-                            Dim oToma As cTomas_Lin = lTomas.Find(Function(w) w.IDNODO_HID = sIdNodo)
+                            Dim oToma As cTomas_Lin = lTomas.Find(Function(w) w.IDNode = sIdNodo)
 
                             ' TAG is the hidrante TAG, then "VH", then the last three characters
                             ' of the zero-padded exploitation number. For example, "H12" and 7

@@ -30,7 +30,7 @@ Partial Public Class cPerfilesL
         Dim lConfig As List(Of cTab_PerfilesConfig) = oTabConfig.GetListOfElements()
         ' Only the first configuration for this project is used. With none, this constructor
         ' leaves oMDT unchanged.
-        Dim oConfig As cTab_PerfilesConfig = lConfig.Find(Function(w) w.IDProjecte = oProjecte.IDProjecte)
+        Dim oConfig As cTab_PerfilesConfig = lConfig.Find(Function(w) w.Red = oProjecte.sRED)
         If oConfig IsNot Nothing Then
             Select Case oConfig.sMDT
                 ' A Nothing sMDT also equals "" in VB string comparison, so it selects the global

@@ -182,7 +182,7 @@ Partial Public Class cPerfilesL
                     ' vertices from cont = 7, av2 becomes lRamalAv(10).
                     av2 = lRamalAv(cont + NºvertInsert - 1)
 
-                    Dim oAcuerdo As cAcuerdos = lAcuerdos.Find(Function(w) w.IDAcuerdo = IDAcuerdoIN)
+                    Dim oAcuerdo As cAcuerdos = lAcuerdos.Find(Function(w) w.ID = IDAcuerdoIN)
 
                     Dim cCircularArc As ICircularArc
                     cCircularArc = oAcuerdo.Curve
