@@ -115,7 +115,7 @@ Partial Public Class cGlobalsArcMap
             cGlobalEvents.addFlagNode(Me, "Nuevo Flag Node", m_LastRamalID)
 
             Dim l_SelectedNodes2 As New List(Of cNodos)
-            l_SelectedNodes2 = oProj.lNodes.FindAll(AddressOf oProj.FindNodoByIdRamalGen)
+            l_SelectedNodes2 = oProj.lNodes.FindAll(Function(x) oProj.FindNodoByIdRamalGen(x) And x.idRamalGen = Me.oGlobals.dUltimoRamal)
             If l_SelectedNodes2.Count > 0 Then
                 Dim Msg As MsgBoxResult
                 Msg = MsgBox("Ya existe un nodo generador del IDramal  =" & Me.oGlobals.dUltimoRamal & "." & vbCrLf & "Quiere borrar el existente y sustituirlo por el nuevo?", MsgBoxStyle.OkCancel, "SIGOPRAM")

@@ -82,7 +82,7 @@ Partial Public Class cProjecte
             lAmunt = oFlagnode.lArcsAmunt.FindAll(Function(w) w.TIPUS = "T")
             lAmunt.ForEach(Sub(w) w.iRamalId = NewRamal)
         Else
-            lAmunt = oFlagnode.lArcsAmunt.FindAll(Function(x) x.estat <> "D")
+            lAmunt = oFlagnode.lArcsAmunt.FindAll(Function(x) x.estat <> "D" And x.iRamalId = -1)
             lAmunt.ForEach(Sub(w) w.iRamalId = NewRamal)
             For Each oArc As cArcos In lAmunt
                 For Each a In oArc.lNodesArc(1).lArcsFills.FindAll(Function(w) w.TIPUS <> "R")
