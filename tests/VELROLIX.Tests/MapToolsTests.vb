@@ -28,9 +28,11 @@ INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, 
  ('LINESTRING Z (100 0 99, 100 100 97)', 'A3', 'N2', 'N4', 'R', 'R1', -1, 'PE110', 110, 0, 100);
 INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal', 0);"
 
-    ''' <summary>The sample project, started, with the map window showing the network.</summary>
+    ''' <summary>The sample project, started, with the host window and the map window showing the network.</summary>
     Private Function Muestra(Optional sql As String = "") As TestHost
         Dim h As New TestHost(RED & sql)
+        h.App.MainWindow = New Form
+        h.App.MainWindow.Show()
         Dim e As IEnvelope = New Envelope
         e.PutCoords(-50, -50, 250, 150)
         h.App.Display.DisplayTransformation.VisibleBounds = e
@@ -56,6 +58,11 @@ INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal'
         t.OnMouseUp(1, iShift, px, py)
     End Sub
 
+    ''' <summary>A number as a box shows it (either decimal separator).</summary>
+    Private Shared Function Numero(s As String) As Double
+        Return Double.Parse(s.Replace(",", "."), CultureInfo.InvariantCulture)
+    End Function
+
     <Fact>
     Public Sub J22_Tool_Ramal_flags_a_node_and_its_arcs_get_the_branch()
         Dim h = Muestra()
@@ -68,6 +75,29 @@ INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal'
         Assert.Equal(2L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A3'"))
         Assert.Equal(1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A2'"))
         Assert.Equal(1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A1'"))
+    End Sub
+
+    <Fact>
+    Public Sub J23_ToolBuscaPK_gives_the_PK_of_a_clicked_arc_and_locates_a_typed_one()
+        Dim h = Muestra()
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.ToolBuscaPK")
+            Try
+                Assert.NotNull(theBuscarPKForm)
+                Clic(h, t, 150, 2)
+                Assert.Equal("Principal", CType(theBuscarPKForm.cbxRamals.SelectedItem, cTab_Ramals).NomRamal)
+                Assert.InRange(Numero(theBuscarPKForm.txtPK.Text), 149.5, 150.5)
+                theBuscarPKForm.txtPK.Text = "50"
+                theBuscarPKForm.cmdBuscar.PerformClick()
+                Dim e As IEnvelope = h.App.Display.DisplayTransformation.VisibleBounds
+                Assert.Equal(50, (e.XMin + e.XMax) / 2, 3)
+                Assert.Equal(0, (e.YMin + e.YMax) / 2, 3)
+                Clic(h, t, 50, 50)
+                Assert.InRange(Numero(theBuscarPKForm.txtPK.Text), 49.5, 50.5)
+            Finally
+                theBuscarPKForm?.Close()
+            End Try
+        End Using
     End Sub
 
 End Class
