@@ -87,7 +87,7 @@ Partial Public Class cGlobalsArcMap
                     Dim t As Double = (dPk - a.pkIn) / (b.pkIn - a.pkIn)
                     Dim oV As New cArcosVertices With {.X = a.X + t * (b.X - a.X), .Y = a.Y + t * (b.Y - a.Y), .Z = a.Z + t * (b.Z - a.Z),
                         .pkIn = dPk, .pkFi = a.pkFi, .oArco = oArc, .IDArc = oArc.IDArc, .iRamal = a.iRamal, .IDRamal = a.IDRamal,
-                        .Rumbo1Rad = a.Rumbo1Rad, .isDensificado = True}
+                        .Rumbo1Rad = a.Rumbo1Rad}
                     lNew.Add(oV)
                     dPk += dL
                 Loop
@@ -162,8 +162,8 @@ Partial Public Class cGlobalsArcMap
             Do While Not oFeature Is Nothing
                 Dim oArc As cArcos = Nothing
                 If dicArcos.TryGetValue(CStr(oFeature.Value(oFeature.Fields.FindField("IDArc"))), oArc) Then
-                    SetField(oFeature, "pki", Math.Round(oArc.pki, 3))
-                    SetField(oFeature, "pkf", Math.Round(oArc.pkf, 3))
+                    SetField(oFeature, "pk_ini", Math.Round(oArc.pki, 3))
+                    SetField(oFeature, "pk_fin", Math.Round(oArc.pkf, 3))
                     Dim oTR As cTab_Ramals = Nothing
                     If dicRamals.TryGetValue(oArc.iRamalId, oTR) Then
                         SetField(oFeature, "Ramal", oTR.NomRamal)
