@@ -308,6 +308,37 @@ Module MODGIS_F
         Return oSel.Next
     End Function
 
+    ''' <summary>Zooms the map to the features selected in its feature layers (a little wider); nothing when none is selected.</summary>
+    Public Sub ZoomSelectFeatures()
+        Dim oEnv As IEnvelope = Nothing
+        For Each oLayer As ILayer In GetMapLayers(g_oGlobalsArcGis.oMxDoc.FocusMap)
+            Dim oSel As IFeatureSelection = TryCast(oLayer, IFeatureSelection)
+            Dim oFLayer As IFeatureLayer = TryCast(oLayer, IFeatureLayer)
+            If oSel Is Nothing OrElse oFLayer Is Nothing OrElse oFLayer.FeatureClass Is Nothing OrElse oSel.SelectionSet Is Nothing Then Continue For
+            Dim oIDs As IEnumIDs = oSel.SelectionSet.IDs
+            oIDs.Reset()
+            Dim iOID As Integer = oIDs.Next
+            Do While iOID <> -1
+                Dim oShape As IGeometry = oFLayer.FeatureClass.GetFeature(iOID).Shape
+                If Not oShape Is Nothing AndAlso Not oShape.IsEmpty Then
+                    Dim e As IEnvelope = oShape.Envelope
+                    If oEnv Is Nothing Then
+                        oEnv = New Envelope
+                        oEnv.PutCoords(e.XMin, e.YMin, e.XMax, e.YMax)
+                    Else
+                        oEnv.PutCoords(Math.Min(oEnv.XMin, e.XMin), Math.Min(oEnv.YMin, e.YMin), Math.Max(oEnv.XMax, e.XMax), Math.Max(oEnv.YMax, e.YMax))
+                    End If
+                End If
+                iOID = oIDs.Next
+            Loop
+        Next
+        If oEnv Is Nothing Then Exit Sub
+        Dim dMargen As Double = Math.Max(Math.Max(oEnv.Width, oEnv.Height) * 0.1, 1)
+        oEnv.PutCoords(oEnv.XMin - dMargen, oEnv.YMin - dMargen, oEnv.XMax + dMargen, oEnv.YMax + dMargen)
+        g_oGlobalsArcGis.oMxDoc.ActiveView.Extent = oEnv
+        g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
+    End Sub
+
 #End Region
 
 #Region "Rasters"

@@ -44,6 +44,7 @@ Partial Public Class cGlobalsArcMap
             If dicArcos.TryGetValue(CStr(oFeature.Value(iIDArc)), oArc) Then
                 oArc.shape = oFeature.ShapeCopy
                 oArc.SetVerticesFromShape()
+                oArc.pkf = oArc.pki + IIf(oProj.bUse3DLength, oArc.dLongitud3D, oArc.dLongitud)
                 If Not oMDT Is Nothing Then
                     For Each oV As cArcosVertices In oArc.lVertices
                         Dim oPt As IPoint = New Point
@@ -162,6 +163,8 @@ Partial Public Class cGlobalsArcMap
             Do While Not oFeature Is Nothing
                 Dim oArc As cArcos = Nothing
                 If dicArcos.TryGetValue(CStr(oFeature.Value(oFeature.Fields.FindField("IDArc"))), oArc) Then
+                    SetField(oFeature, "pk_ini", Math.Round(oArc.pki, 3))
+                    SetField(oFeature, "pk_fin", Math.Round(oArc.pkf, 3))
                     SetField(oFeature, "pki", Math.Round(oArc.pki, 3))
                     SetField(oFeature, "pkf", Math.Round(oArc.pkf, 3))
                     Dim oTR As cTab_Ramals = Nothing

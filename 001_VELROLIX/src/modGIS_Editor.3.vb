@@ -6,7 +6,7 @@ Imports ESRI.ArcGIS.Geometry
 ''' <summary>
 ''' Network edits: whether a point joins several arcs, creating a node and splitting the arc under
 ''' it in two, the side of an arc a node is on, common trenches, groupings of exploitations, the
-''' network filter of the map, storing the classified topology.
+''' network filter of the map, cutting plots, storing the classified topology.
 ''' </summary>
 Partial Module modGIS_Editor
 
@@ -189,6 +189,8 @@ Partial Module modGIS_Editor
                 SetValue(oFeature, "IDRamal", oArc.iRamalId)
                 SetValue(oFeature, "L", oArc.L)
                 SetValue(oFeature, "R", oArc.R)
+                SetValue(oFeature, "pk_ini", Math.Round(oArc.pki, 3))
+                SetValue(oFeature, "pk_fin", Math.Round(oArc.pkf, 3))
                 SetValue(oFeature, "pki", Math.Round(oArc.pki, 3))
                 SetValue(oFeature, "pkf", Math.Round(oArc.pkf, 3))
                 oCursor.UpdateFeature(oFeature)
@@ -312,6 +314,53 @@ Partial Module modGIS_Editor
             oDef.DefinitionExpression = sDef
         Next
         g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Cuts the plots (Parcelas) the drawn line crosses: each becomes one plot per piece left on either
+    ''' side of the line. The first piece keeps the plot's feature; the others are new plots with its
+    ''' attributes and the next ID_PAR. The pieces are separated by a cut 1 mm wide.
+    ''' </summary>
+    Public Sub CortarParcela(ByVal oLine As IGeometry)
+        If oLine Is Nothing OrElse oLine.IsEmpty Then Exit Sub
+        Dim oGAM As cGlobalsArcMap = g_oGlobalsArcGis
+        If Not oGAM.GetProjectFClasses(False) OrElse oGAM.oParFClass Is Nothing Then Exit Sub
+        Dim oCut As IGeometry = CType(oLine, ITopologicalOperator).Buffer(0.0005)
+        Dim oCursor As IFeatureCursor = MODGIS_F.SearchUpdateFeature(oGAM.oParFClass, oLine)
+        Dim lNuevas As New List(Of KeyValuePair(Of IFeature, IGeometry))
+        Dim oFeature As IFeature = oCursor.NextFeature
+        Do While Not oFeature Is Nothing
+            Dim oRest As IGeometry = CType(oFeature.ShapeCopy, ITopologicalOperator).Difference(oCut)
+            Dim oBag As IGeometryCollection = TryCast(CType(oRest, IPolygon4).ExteriorRingBag, IGeometryCollection)
+            If Not oBag Is Nothing AndAlso oBag.GeometryCount > 1 Then
+                For i As Integer = 0 To oBag.GeometryCount - 1
+                    Dim oPiece As IPointCollection = New Polygon
+                    oPiece.AddPointCollection(CType(oBag.Geometry(i), IPointCollection))
+                    CType(oPiece, IPolygon).Close()
+                    If i = 0 Then
+                        oFeature.Shape = oPiece
+                        oCursor.UpdateFeature(oFeature)
+                    Else
+                        lNuevas.Add(New KeyValuePair(Of IFeature, IGeometry)(oFeature, oPiece))
+                    End If
+                Next
+            End If
+            oFeature = oCursor.NextFeature
+        Loop
+        Dim lIDPar As Long = MODGIS_F.GetMaxValue(oGAM.oParFClass, "ID_PAR", "")
+        For Each kv As KeyValuePair(Of IFeature, IGeometry) In lNuevas
+            Dim oNew As IFeature = oGAM.oParFClass.CreateFeature
+            For i As Integer = 0 To kv.Key.Fields.FieldCount - 1
+                Dim oField As IField = kv.Key.Fields.Field(i)
+                If oField.Type = esriFieldType.esriFieldTypeOID Or oField.Type = esriFieldType.esriFieldTypeGeometry Then Continue For
+                Dim j As Integer = oNew.Fields.FindField(oField.Name)
+                If j >= 0 Then oNew.Value(j) = kv.Key.Value(i)
+            Next
+            oNew.Shape = kv.Value
+            lIDPar += 1
+            SetValue(oNew, "ID_PAR", CStr(lIDPar))
+            oNew.Store()
+        Next
     End Sub
 
     Private Sub SetLengths(ByVal oFeature As IFeature, ByVal oPart As IPointCollection)
