@@ -2,13 +2,13 @@ Imports System.Linq
 Imports System.Windows.Forms
 Imports Xunit
 
-#If PROJECTE_COMPILA Then
 ''' <summary>
 ''' The hydraulic jobs (J40, J41, J42, J44, J45) through their commands, on a sample project started as the host
-''' starts it (TestHost: demo mode, a few nodes). Needs cProjecte in the build (define PROJECTE_COMPILA).
+''' starts it (TestHost: demo mode, a few nodes). J40 to J44 need the forms frmAjustaPMin and frmRI_CombinaTurnos
+''' in the build (define HYD_FORMS_COMPILAN once they build).
 '''
 ''' Network R1: N1 (RES, Z 100, PMin 30: head 130) --A1 1000 m, D 200, C 140--> N2 (Z 95)
-'''             --A2 500 m, D 150, C 140--> N3 (TOM, Z 90, PMin 20, turn 1, 10 l/s).
+'''             --A2 500 m, D 150, C 140--> N3 (TOM, Z 90, PMin 20, turn and sector 1, 10 l/s).
 ''' Network R2: N11 (RES, Z 100, HMax 200) --> N12 (Z 150) --> N13 (Z 110) --> N14 (TOM, Z 80); pipe PE16
 '''             (PMaxima 100 m).
 ''' </summary>
@@ -18,14 +18,14 @@ Public Class HydraulicJobsTests
     Private Function MuestraSql(ByVal bPMin As Boolean) As String
         Dim ci = Globalization.CultureInfo.InvariantCulture
         Dim sb As New Text.StringBuilder
-        sb.AppendLine("ALTER TABLE Nodos ADD COLUMN TIPUS_RED TEXT; ALTER TABLE Nodos ADD COLUMN Q_user DOUBLE;")
+        sb.AppendLine("ALTER TABLE Nodos ADD COLUMN TIPUS_RED TEXT; ALTER TABLE Nodos ADD COLUMN Q_user DOUBLE; ALTER TABLE Nodos ADD COLUMN Sector INTEGER;")
         sb.AppendLine("ALTER TABLE Arcos ADD COLUMN TUB_DINT DOUBLE; ALTER TABLE Arcos ADD COLUMN TUB_Rugosidad DOUBLE; ALTER TABLE Arcos ADD COLUMN Q_User DOUBLE;")
         sb.AppendLine("ALTER TABLE Parcelas ADD COLUMN ID_ARQUETA TEXT; ALTER TABLE Parcelas ADD COLUMN AREA_NETA DOUBLE;")
         sb.AppendLine("INSERT INTO TAB_TUBERIAS (Referencia, DN, Dint, Coste, Rugosidad, PMaxima, Utilisar) VALUES ('PE200', 200, 200, 30, 140, 0, 1), ('PE150', 150, 150, 20, 140, 0, 1);")
         Dim Nodo = Sub(id As String, red As String, t As String, x As Double, z As Double, pmin As Double, hmax As Double, turno As Integer, q As Double)
                        sb.AppendLine(String.Format(ci,
-                            "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, TIPUS_RED, X, Y, Z, PMin, Hmax, turno, IDRamal, EN_STATUS, Q_user) VALUES " &
-                            "('POINT ZM ({3} 0 {4} NaN)', '{0}', '{2}', '{1}', '{5}', {3}, 0, {4}, {6}, {7}, {8}, 1, 1, {9});",
+                            "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, TIPUS_RED, X, Y, Z, PMin, Hmax, turno, Sector, IDRamal, EN_STATUS, Q_user) VALUES " &
+                            "('POINT ZM ({3} 0 {4} NaN)', '{0}', '{2}', '{1}', '{5}', {3}, 0, {4}, {6}, {7}, {8}, {8}, 1, 1, {9});",
                             id, red, t, x, z, If(t = "RES", red, ""), pmin, hmax, turno, q))
                    End Sub
         Dim Arco = Sub(id As String, red As String, ini As String, fin As String, x0 As Double, z0 As Double, x1 As Double, z1 As Double, mat As String, dint As Double, q As Double)
@@ -34,20 +34,24 @@ Public Class HydraulicJobsTests
                             "('LINESTRING Z ({4} 0 {5}, {6} 0 {7})', '{0}', '{2}', '{3}', 'R', '{1}', 1, '{8}', {9}, 140, {10});",
                             id, red, ini, fin, x0, z0, x1, z1, mat, dint, If(q > 0, q.ToString(ci), "NULL")))
                    End Sub
-        sb.AppendLine("INSERT INTO Meta (nomRed) VALUES ('R1');")
+        sb.AppendLine("ALTER TABLE Meta ADD COLUMN Tipo_red INTEGER; INSERT INTO Meta (nomRed, Tipo_red) VALUES ('R1', 0);")
         sb.AppendLine("INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'R1', 0);")
         Nodo("N1", "R1", "RES", 0, 100, 30, 0, -1, 0)
         Nodo("N2", "R1", "NUS", 1000, 95, 0, 0, -1, 0)
         Nodo("N3", "R1", "TOM", 1500, 90, 20, 0, 1, 10)
         Arco("A1", "R1", "N1", "N2", 0, 100, 1000, 95, "PE200", 200, If(bPMin, 30, 0))
         Arco("A2", "R1", "N2", "N3", 1000, 95, 1500, 90, "PE150", 150, If(bPMin, 30, 0))
-        sb.AppendLine("INSERT INTO TAB_Programas_RI (ID, Nom, Turno, Red, S_T) VALUES ('1', 'P1', 1, 'R1', 'T');")
+        sb.AppendLine("INSERT INTO TAB_Programas_RI (ID, Nom, Turno, Red, S_T) VALUES ('1', 'P1', 1, 'R1', 'S');")
         If bPMin Then
-            sb.AppendLine("INSERT INTO Patrones_Reg (ID_REG, ID_HID, RED) VALUES ('1', '1', 'R1');")
+            ' The plot's pattern (with an allocation, irrigation hours and days: the check wants them).
+            sb.AppendLine("ALTER TABLE Patrones_Reg ADD COLUMN HRiego DOUBLE; ALTER TABLE Patrones_Reg ADD COLUMN DRiego DOUBLE; ALTER TABLE Patrones_Reg ADD COLUMN Mes INTEGER;")
+            sb.AppendLine("CREATE TABLE IF NOT EXISTS TAB_Dotaciones (OBJECTID INTEGER PRIMARY KEY, ID_HID INTEGER, M1 DOUBLE, M2 DOUBLE, M3 DOUBLE, M4 DOUBLE, M5 DOUBLE, M6 DOUBLE, M7 DOUBLE, M8 DOUBLE, M9 DOUBLE, M10 DOUBLE, M11 DOUBLE, M12 DOUBLE);")
+            sb.AppendLine("INSERT INTO TAB_Dotaciones (ID_HID, M7) VALUES (1, 1000);")
+            sb.AppendLine("INSERT INTO Patrones_Reg (ID_REG, ID_HID, ID_DOT, HRiego, DRiego, Mes, RED) VALUES ('1', '1', '1', 10, 30, 7, 'R1');")
             sb.AppendLine("INSERT INTO Parcelas (SHAPE, ID_PAR, ID_HID, ID_ARQUETA, AREA_NETA, RED) VALUES " &
                           "('POLYGON ((1400 -50, 1600 -50, 1600 50, 1400 50, 1400 -50))', '1', '1', 'N3', 20000, 'R1');")
         Else
-            sb.AppendLine("INSERT INTO Meta (nomRed) VALUES ('R2');")
+            sb.AppendLine("INSERT INTO Meta (nomRed, Tipo_red) VALUES ('R2', 0);")
             sb.AppendLine("INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R2', 1, 'R2', 0);")
             sb.AppendLine("INSERT INTO TAB_TUBERIAS (Referencia, DN, Dint, Coste, Rugosidad, PMaxima, Utilisar) VALUES ('PE16', 110, 100, 10, 140, 100, 1);")
             Nodo("N11", "R2", "RES", 0, 100, 0, 200, -1, 0)
@@ -59,6 +63,14 @@ Public Class HydraulicJobsTests
             Arco("A13", "R2", "N13", "N14", 200, 110, 300, 80, "PE16", 100, 0)
         End If
         Return sb.ToString
+    End Function
+
+    ''' <summary>The sample project started by the host, with its main window (the owner of the job's forms).</summary>
+    Private Function Arranca(ByVal bPMin As Boolean) As TestHost
+        Dim oHost As New TestHost(MuestraSql(bPMin))
+        oHost.App.MainWindow = New Form With {.StartPosition = FormStartPosition.Manual, .Text = "Host"}
+        oHost.App.MainWindow.Show()
+        Return oHost
     End Function
 
     ''' <summary>Chooses network sRed in the toolbar's network list.</summary>
@@ -84,7 +96,7 @@ Public Class HydraulicJobsTests
 
     <Fact>
     Public Sub J45_VRP_study_puts_a_valve_where_the_static_pressure_passes_the_pipes_maximum()
-        Dim oHost As New TestHost(MuestraSql(False))
+        Dim oHost = Arranca(False)
         Using oDlg As New Dialogs(DialogResult.Yes)
             Try
                 EligeRed("R2")
@@ -103,6 +115,7 @@ Public Class HydraulicJobsTests
         End Using
     End Sub
 
+#If HYD_FORMS_COMPILAN Then
     ''' <summary>Opens the shift-combination form of R1 through its command.</summary>
     Private Function AbreCombinaTurnos(ByVal oHost As TestHost) As frmRI_CombinaTurnos
         EligeRed("R1")
@@ -114,15 +127,15 @@ Public Class HydraulicJobsTests
 
     <Fact>
     Public Sub J41_J44_scenario_pressures_of_the_chosen_program_and_of_the_stored_scenario()
-        Dim oHost As New TestHost(MuestraSql(False))
+        Dim oHost = Arranca(False)
         Using oDlg As New Dialogs()
             Try
                 Dim oForm = AbreCombinaTurnos(oHost)
                 Assert.Equal("P1", CStr(oForm.DataGridView1.Rows(0).Cells("NOM").Value))
-                Assert.True(CBool(oForm.DataGridView1.Rows(0).Cells("T1").Value))
+                Assert.True(CBool(oForm.DataGridView1.Rows(0).Cells("S1").Value))
                 oForm.DataGridView1.Rows(0).Selected = True
 
-                ' J41: program P1 opens turn 1 (N3, 10 l/s). A1: 10.67 * 1000 * 0.01^1.852 /
+                ' J41 (the form opens on sectors): program P1 opens sector 1 (N3, 10 l/s). A1: 10.67 * 1000 * 0.01^1.852 /
                 ' (140^1.852 * 0.2^4.871) = 0.5678 m, N2 at 130 - 0.5678 - 95 = 34.432 m;
                 ' A2: 1.1528 m, N3 at 130 - 0.5678 - 1.1528 - 90 = 38.279 m.
                 Pulsa(oForm, "cmdCalcularPresiones")
@@ -131,9 +144,9 @@ Public Class HydraulicJobsTests
                 ' 10 l/s stored in m3/s.
                 Assert.Equal(0.01, CDbl(oHost.Scalar("SELECT TUB_Q FROM Arcos WHERE IDArc='A2'")), 4)
 
-                ' J44: with turn 1 unticked every outlet is closed; the stored scenario (EN_Status)
+                ' J44: with sector 1 unticked every outlet is closed; the stored scenario (EN_Status)
                 ' gives the static pressures 130 - 95 = 35 and 130 - 90 = 40.
-                oForm.DataGridView1.Rows(0).Cells("T1").Value = False
+                oForm.DataGridView1.Rows(0).Cells("S1").Value = False
                 oForm.DataGridView1.Rows(0).Selected = True
                 Pulsa(oForm, "cmdCalcularPresiones")
                 Pulsa(oForm, "Button1")
@@ -147,15 +160,15 @@ Public Class HydraulicJobsTests
     End Sub
 
     <Fact>
-    Public Sub J42_programs_are_saved_one_row_per_ticked_turn()
-        Dim oHost As New TestHost(MuestraSql(False))
+    Public Sub J42_programs_are_saved_one_row_per_ticked_sector()
+        Dim oHost = Arranca(False)
         Using oDlg As New Dialogs()
             Try
                 Dim oForm = AbreCombinaTurnos(oHost)
                 oForm.DataGridView1.Rows(0).Cells("NOM").Value = "Mañana"
                 Pulsa(oForm, "cmdSave")
                 Assert.Equal(1L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_Programas_RI WHERE Red='R1'")))
-                Assert.Equal("Mañana", CStr(oHost.Scalar("SELECT Nom FROM TAB_Programas_RI WHERE Red='R1' AND Turno=1 AND S_T='T'")))
+                Assert.Equal("Mañana", CStr(oHost.Scalar("SELECT Nom FROM TAB_Programas_RI WHERE Red='R1' AND Turno=1 AND S_T='S'")))
             Finally
                 CerrarFormularios()
             End Try
@@ -164,7 +177,7 @@ Public Class HydraulicJobsTests
 
     <Fact>
     Public Sub J40_set_point_search_lowers_the_critical_outlet_and_reports_the_LP_saving()
-        Dim oHost As New TestHost(MuestraSql(True))
+        Dim oHost = Arranca(True)
         Using oDlg As New Dialogs()
             Try
                 EligeRed("R1")
@@ -193,5 +206,6 @@ Public Class HydraulicJobsTests
         End Using
     End Sub
 
-End Class
 #End If
+
+End Class
