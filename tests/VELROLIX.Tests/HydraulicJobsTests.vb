@@ -4,8 +4,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The hydraulic jobs (J40, J41, J42, J44, J45) through their commands, on a sample project started as the host
-''' starts it (TestHost: demo mode, a few nodes). J40 to J44 need the forms frmAjustaPMin and frmRI_CombinaTurnos
-''' in the build (define HYD_FORMS_COMPILAN once they build).
+''' starts it (TestHost: demo mode, a few nodes), checked against hand calculations.
 '''
 ''' Network R1: N1 (RES, Z 100, PMin 30: head 130) --A1 1000 m, D 200, C 140--> N2 (Z 95)
 '''             --A2 500 m, D 150, C 140--> N3 (TOM, Z 90, PMin 20, turn and sector 1, 10 l/s).
@@ -14,13 +13,32 @@ Imports Xunit
 ''' </summary>
 Public Class HydraulicJobsTests
 
+    ''' <summary>The columns (upper case) of a table of the project template geo.mdb.</summary>
+    Private Function ColumnasPlantilla(ByVal sTabla As String) As HashSet(Of String)
+        Dim h As New HashSet(Of String)
+        Using c As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Datos", "DefSimul", "geo.mdb")), cmd = c.CreateCommand()
+            c.Open()
+            cmd.CommandText = "PRAGMA table_info(" & sTabla & ")"
+            Using r = cmd.ExecuteReader()
+                While r.Read()
+                    h.Add(CStr(r("name")).ToUpperInvariant)
+                End While
+            End Using
+        End Using
+        Return h
+    End Function
+
     ''' <summary>SQL of the sample rows (R1 and R2); with bPMin only R1, with its design flows and the plot under N3.</summary>
     Private Function MuestraSql(ByVal bPMin As Boolean) As String
         Dim ci = Globalization.CultureInfo.InvariantCulture
         Dim sb As New Text.StringBuilder
-        sb.AppendLine("ALTER TABLE Nodos ADD COLUMN TIPUS_RED TEXT; ALTER TABLE Nodos ADD COLUMN Q_user DOUBLE; ALTER TABLE Nodos ADD COLUMN Sector INTEGER;")
-        sb.AppendLine("ALTER TABLE Arcos ADD COLUMN TUB_DINT DOUBLE; ALTER TABLE Arcos ADD COLUMN TUB_Rugosidad DOUBLE; ALTER TABLE Arcos ADD COLUMN Q_User DOUBLE;")
-        sb.AppendLine("ALTER TABLE Parcelas ADD COLUMN ID_ARQUETA TEXT; ALTER TABLE Parcelas ADD COLUMN AREA_NETA DOUBLE;")
+        ' Columns the sample uses that the template may lack.
+        For Each sCol In {"Nodos.TIPUS_RED TEXT", "Nodos.Q_user DOUBLE", "Nodos.Sector INTEGER", "Arcos.TUB_DINT DOUBLE",
+                          "Arcos.TUB_Rugosidad DOUBLE", "Arcos.Q_User DOUBLE", "Parcelas.ID_ARQUETA TEXT", "Parcelas.AREA_NETA DOUBLE",
+                          "Meta.Tipo_red INTEGER", "Patrones_Reg.HRiego DOUBLE", "Patrones_Reg.DRiego DOUBLE", "Patrones_Reg.Mes INTEGER"}
+            Dim sTabla As String = sCol.Split("."c)(0), sNombre As String = sCol.Split("."c)(1).Split(" "c)(0)
+            If Not ColumnasPlantilla(sTabla).Contains(sNombre.ToUpperInvariant) Then sb.AppendLine("ALTER TABLE " & sTabla & " ADD COLUMN " & sCol.Split("."c)(1) & ";")
+        Next
         sb.AppendLine("INSERT INTO TAB_TUBERIAS (Referencia, DN, Dint, Coste, Rugosidad, PMaxima, Utilisar) VALUES ('PE200', 200, 200, 30, 140, 0, 1), ('PE150', 150, 150, 20, 140, 0, 1);")
         Dim Nodo = Sub(id As String, red As String, t As String, x As Double, z As Double, pmin As Double, hmax As Double, turno As Integer, q As Double)
                        sb.AppendLine(String.Format(ci,
@@ -34,7 +52,7 @@ Public Class HydraulicJobsTests
                             "('LINESTRING Z ({4} 0 {5}, {6} 0 {7})', '{0}', '{2}', '{3}', 'R', '{1}', 1, '{8}', {9}, 140, {10});",
                             id, red, ini, fin, x0, z0, x1, z1, mat, dint, If(q > 0, q.ToString(ci), "NULL")))
                    End Sub
-        sb.AppendLine("ALTER TABLE Meta ADD COLUMN Tipo_red INTEGER; INSERT INTO Meta (nomRed, Tipo_red) VALUES ('R1', 0);")
+        sb.AppendLine("INSERT INTO Meta (nomRed, Tipo_red) VALUES ('R1', 0);")
         sb.AppendLine("INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'R1', 0);")
         Nodo("N1", "R1", "RES", 0, 100, 30, 0, -1, 0)
         Nodo("N2", "R1", "NUS", 1000, 95, 0, 0, -1, 0)
@@ -44,7 +62,6 @@ Public Class HydraulicJobsTests
         sb.AppendLine("INSERT INTO TAB_Programas_RI (ID, Nom, Turno, Red, S_T) VALUES ('1', 'P1', 1, 'R1', 'S');")
         If bPMin Then
             ' The plot's pattern (with an allocation, irrigation hours and days: the check wants them).
-            sb.AppendLine("ALTER TABLE Patrones_Reg ADD COLUMN HRiego DOUBLE; ALTER TABLE Patrones_Reg ADD COLUMN DRiego DOUBLE; ALTER TABLE Patrones_Reg ADD COLUMN Mes INTEGER;")
             sb.AppendLine("CREATE TABLE IF NOT EXISTS TAB_Dotaciones (OBJECTID INTEGER PRIMARY KEY, ID_HID INTEGER, M1 DOUBLE, M2 DOUBLE, M3 DOUBLE, M4 DOUBLE, M5 DOUBLE, M6 DOUBLE, M7 DOUBLE, M8 DOUBLE, M9 DOUBLE, M10 DOUBLE, M11 DOUBLE, M12 DOUBLE);")
             sb.AppendLine("INSERT INTO TAB_Dotaciones (ID_HID, M7) VALUES (1, 1000);")
             sb.AppendLine("INSERT INTO Patrones_Reg (ID_REG, ID_HID, ID_DOT, HRiego, DRiego, Mes, RED) VALUES ('1', '1', '1', 10, 30, 7, 'R1');")
@@ -115,7 +132,6 @@ Public Class HydraulicJobsTests
         End Using
     End Sub
 
-#If HYD_FORMS_COMPILAN Then
     ''' <summary>Opens the shift-combination form of R1 through its command.</summary>
     Private Function AbreCombinaTurnos(ByVal oHost As TestHost) As frmRI_CombinaTurnos
         EligeRed("R1")
@@ -205,7 +221,5 @@ Public Class HydraulicJobsTests
             End Try
         End Using
     End Sub
-
-#End If
 
 End Class
