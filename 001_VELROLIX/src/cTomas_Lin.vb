@@ -42,10 +42,8 @@ Public Class cTomas_Lin
     Public Property Perico_VV As String = "NO"
     Public Property IDSiglaToma As String = ""
     ''' <summary>
-    ''' Node of the hydrant the outlet hangs on (column ID_HID), the hydrant's TAG, and the arc and
-    ''' node the outlet is drawn to.
+    ''' The hydrant the outlet hangs on (column ID_HID), and the arc and node the outlet is drawn to.
     ''' </summary>
-    Public Property IDNODO_HID As String
     Public Property codiHidrantFK As String
     Public Property iArcId As Integer
     Public Property sGUID_Arco As String
@@ -187,7 +185,7 @@ Public Class cTomas_Lin
                     End If
 
                     If oFeat.Value(oFeat.Fields.FindField("ID_HID")).GetType().ToString() <> "System.DBNull" Then
-                        .IDNODO_HID = oFeat.Value(oFeat.Fields.FindField("ID_HID")) & ""
+                        .codiHidrantFK = oFeat.Value(oFeat.Fields.FindField("ID_HID")) & ""
                     End If
                 End With
                 objTomasLin.Add(oCTomaLin)

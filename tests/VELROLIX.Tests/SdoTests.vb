@@ -18,8 +18,8 @@ Imports Xunit
 '''
 ''' N3 and N4 are the branches' flag nodes (FlagNode 1, idRamalGen the branch).
 '''
-''' Stations E01-VEN (TAG_OBRA "OB01-E1", branch 1) and E02-VEN (branch 2); hydrants H1 (Agrupacio "AG1", branch 1)
-''' and H2 ("AG2", branch 2); an outlet of each; one enclosure (Recintos) around station E01-VEN.
+''' Stations E01-VEN (TAG_OBRA "OB01-E1", branch 1) and E02-VEN (branch 2); hydrants H1 (Agrupacio "OB01-H1", branch 1)
+''' and H2 ("OB02-H2", branch 2); an outlet of each; one enclosure (Recintos) around station E01-VEN.
 ''' </summary>
 Partial Public Class SdoTests
 
@@ -41,14 +41,14 @@ Partial Public Class SdoTests
         "('LINESTRING ZM (0 0 100 0, 200 0 100 200)', 1, 'OB01', 'R1', 'CONTR1', 'SI', 'SI', 'Ramal 1', 200)," &
         "('LINESTRING ZM (100 0 100 0, 100 50 100 50)', 2, NULL, 'R1', 'CONTR1', 'SI', 'SI', 'Ramal 2', 50);" &
         "INSERT INTO Hidrantes (SHAPE, TAG, AGRUPACIO, EXPLOTACIO, IDNode, RED, TIPUS, IDRamal, pk, Ramal, NTomas, contratista, projecte, obra, executat) VALUES " &
-        "('POINT ZM (200 0 100 NaN)', 'H1', 'AG1', 'AG1-01', 'N3', 'R1', 'HID', 1, 200, 'Ramal 1', 1, 'CONTR1', 'SI', 'SI', 'SI')," &
-        "('POINT ZM (100 50 100 NaN)', 'H2', 'AG2', 'AG2-01', 'N4', 'R1', 'HID', 2, 150, 'Ramal 2', 1, 'CONTR1', 'SI', 'SI', 'SI');" &
+        "('POINT ZM (200 0 100 NaN)', 'H1', 'OB01-H1', 'OB01-H1-01', 'N3', 'R1', 'HID', 1, 100, 'Ramal 1', 1, 'CONTR1', 'SI', 'SI', 'SI')," &
+        "('POINT ZM (100 50 100 NaN)', 'H2', 'OB02-H2', 'OB02-H2-01', 'N4', 'R1', 'HID', 2, 150, 'Ramal 2', 1, 'CONTR1', 'SI', 'SI', 'SI');" &
         "INSERT INTO Estaciones (SHAPE, ID, TAG, tag_obra, IDRamal, pk, RED, IDFuncion, NEquips, contratista, projecte, obra, X, Y) VALUES " &
         "('POINT ZM (150 0 100 NaN)', 1, 'E01-VEN', 'OB01-E1', 1, 150, 'R1', 'VEN', 1, 'CONTR1', 'SI', 'SI', 150, 0)," &
         "('POINT ZM (100 25 100 NaN)', 2, 'E02-VEN', 'OB02-E2', 2, 25, 'R1', 'VEN', 1, 'CONTR1', 'SI', 'SI', 100, 25);" &
         "INSERT INTO Tomas_Lin (SHAPE, IDNode, AGRUPACIO, EXPLOTACIO, ID_HID, RED, Q_ls, Q_m3h, Q_Min, Q_Max, DToma, TAG_NExplot) VALUES " &
-        "('POINT ZM (205 5 100 NaN)', 'N3', 'AG1', 'AG1-01', 'N3', 'R1', 1, 3.6, 0, 2, '2', '1')," &
-        "('POINT ZM (105 55 100 NaN)', 'N4', 'AG2', 'AG2-01', 'N4', 'R1', 1, 3.6, 0, 2, '2', '1');" &
+        "('POINT ZM (205 5 100 NaN)', 'N3', 'OB01-H1', 'OB01-H1-01', 'N3', 'R1', 1, 3.6, 0, 2, '2', '1')," &
+        "('POINT ZM (105 55 100 NaN)', 'N4', 'OB02-H2', 'OB02-H2-01', 'N4', 'R1', 1, 3.6, 0, 2, '2', '1');" &
         "INSERT INTO Recintos (SHAPE, RED) VALUES ('POLYGON ((140 -10, 160 -10, 160 10, 140 10, 140 -10))', 'R1');" &
         "INSERT INTO TAB_DensidadPPIs (Material, DNMax, DLPPI) VALUES ('PE', 500, 20);"
 
@@ -107,17 +107,17 @@ Partial Public Class SdoTests
         Assert.Contains(seen, Function(s) s.Contains("Base de datos creada"))
         ' Only branch 1 has a 4-character works key: its axis, its hydrant H1 (with its outlet) and its station.
         Assert.Equal({"1|OB01|SI|CONTR1"}, SdoRows(oHost, "SELECT idramal, clave_obra, projecte, contratista FROM Ejes_ZM_SDO").ToArray())
-        Assert.True({"H1|AG1|1|OB01"}.SequenceEqual(SdoRows(oHost, "SELECT tag_estacio, tag_obra, idramal, clave_obra FROM Hidrantes_SDO")), sSeen)
+        Assert.True({"H1|OB01-H1|1|OB01"}.SequenceEqual(SdoRows(oHost, "SELECT tag_estacio, tag_obra, idramal, clave_obra FROM Hidrantes_SDO")), sSeen)
         ' Every station of the network goes in; one on a branch without a works key gets none.
         Assert.Equal({"E01-VEN|OB01-E1|OB01", "E02-VEN|OB02-E2|"}, SdoRows(oHost, "SELECT tag, tag_obra, clave_obra FROM Estaciones_SDO ORDER BY tag").ToArray())
         ' Outlets of the hydrants taken, drawn from the hydrant to its node.
-        Assert.Equal({"AG1-01"}, SdoRows(oHost, "SELECT explotacio FROM Tomas_Lin_SDO").ToArray())
+        Assert.Equal({"OB01-H1-01"}, SdoRows(oHost, "SELECT explotacio FROM Tomas_Lin_SDO").ToArray())
     End Sub
 
     <Fact>
     Public Sub J33_with_a_selection_takes_only_the_selected_works_tags()
         Dim oHost As New TestHost(Sample)
-        ' The user selects station E01-VEN (TAG_OBRA OB01-E1) and hydrant H1 (Agrupacio AG1) on the map.
+        ' The user selects station E01-VEN (TAG_OBRA OB01-E1) and hydrant H1 (Agrupacio OB01-H1) on the map.
         Dim oMap = CType(oHost.App.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).Map
         For Each sLayer In {"Estaciones", "Hidrantes"}
             Dim oQF As IQueryFilter = New QueryFilter With {.WhereClause = If(sLayer = "Estaciones", "TAG = 'E01-VEN'", "TAG = 'H1'")}
@@ -135,14 +135,124 @@ Partial Public Class SdoTests
         CreaBD(oHost)
         ' The station E01-VEN and hydrant H1 are moved in the project after the SDO was built.
         oHost.Execute("UPDATE Estaciones SET SHAPE = 'POINT ZM (160 0 100 NaN)', X = 160, pk = 160 WHERE TAG = 'E01-VEN';" &
-                      "UPDATE Hidrantes SET pk = 199 WHERE TAG = 'H1'")
+                      "UPDATE Hidrantes SET pk = 99 WHERE TAG = 'H1'")
         Dim seen = Click(oHost, "VELROLIX.cmd_ActualizaBD")
         Dim sSeen = String.Join(vbLf, seen)
         Assert.True(seen.Last().Contains("Proceso Concluido"), sSeen)
         Assert.Equal({"E01-VEN|160|R1-EX", "E02-VEN|25|R2-EX"}, SdoRows(oHost, "SELECT tag, pk, ramal_explotacio FROM Estaciones_SDO ORDER BY tag").ToArray())
         Assert.StartsWith("POINT ZM (160 0 ", SdoRows(oHost, "SELECT CAST(SHAPE AS TEXT) FROM Estaciones_SDO WHERE tag = 'E01-VEN'").Single())
-        Assert.Equal({"H1|199|R1-EX"}, SdoRows(oHost, "SELECT tag_estacio, pk, ramal_explotacio FROM Hidrantes_SDO").ToArray())
+        Assert.Equal({"H1|99|R1-EX"}, SdoRows(oHost, "SELECT tag_estacio, pk, ramal_explotacio FROM Hidrantes_SDO").ToArray())
         Assert.NotEmpty(SdoRows(oHost, "SELECT OBJECTID FROM TramosTuberiasLin_SDO WHERE red = 'R1'"))
+    End Sub
+
+    <Fact>
+    Public Sub J35_cmdGridPublica_wizard_marks_a_branch_for_publishing_within_its_PK_range()
+        Dim oHost As New TestHost(Sample)
+        CreaBD(oHost)
+        Click(oHost, "VELROLIX.cmdGridPublica")
+        Dim oForm = theSDOPublicarForm
+        Assert.NotNull(oForm)
+        Try
+            ' The grid lists the branches with a works key whose root node is a flag node (TipusNodeId 17). This
+            ' model fills neither cNodos.TipusNodeId nor cTab_Ramals.rootNodeId, so no branch passes: the grid is empty.
+            Assert.Equal(0, oForm.dgridSDOPublicar.Rows.Count)
+            ' Branch 1 is the only one the wizard keeps (4-character works key, nodes in the network); its PK range
+            ' is 0 to the ceiling of its highest node PK.
+            Dim oSDO As cSDO = GetType(frmSDOPublicar).GetField("m_oSDO", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oForm)
+            Dim oPub = oSDO.lSDO_publica.Single()
+            Assert.Equal({1.0, 0.0, 100.0}, {CDbl(oPub.idRamal), oPub.minPK, oPub.maxPK})
+            ' With the flag-node check passed, the form lists it; the user then ticks "publicar" with a PK range
+            ' wider than the branch: the range is cut to 0..100 and the branch's classes are marked.
+            oPub.hasFlagNode = True
+            oForm.FillForm()
+            Dim oRow = oForm.dgridSDOPublicar.Rows(0)
+            oRow.Cells("pki").Value = -50
+            oRow.Cells("pkf").Value = 500
+            Using New Dialogs()
+                oForm.dgridSDOPublicar.CurrentCell = oRow.Cells("publicar")
+                oRow.Cells("publicar").Value = True
+            End Using
+            Assert.Equal({0.0, 100.0}, {oPub.pki, oPub.pkf})
+            Assert.Equal({"H1|SI"}, SdoRows(oHost, "SELECT tag_estacio, publicar FROM Hidrantes_SDO").ToArray())
+            Assert.Equal({"1|SI"}, SdoRows(oHost, "SELECT idramal, publicar FROM Ejes_ZM_SDO").ToArray())
+        Finally
+            oForm.Close()
+        End Try
+    End Sub
+
+    ''' <summary>Selects the features of a map layer that match a where clause.</summary>
+    Private Shared Sub Selecciona(sLayer As String, sWhere As String)
+        CType(MODGIS_F.GetFlayer(sLayer), IFeatureSelection).SelectFeatures(New QueryFilter With {.WhereClause = sWhere}, esriSelectionResultEnum.esriSelectionResultNew, False)
+    End Sub
+
+    <Fact>
+    Public Sub J36_toolSDO_PublicaSI_and_NO_mark_the_selection_and_spread_to_the_outlets_of_the_same_works()
+        Dim oHost As New TestHost(Sample)
+        CreaBD(oHost)
+        AddSdoLayers(oHost)
+        Selecciona("Hidrantes_SDO", "tag_estacio = 'H1'")
+        Click(oHost, "VELROLIX.toolSDO_PublicaSI")
+        Assert.Equal({"H1|SI"}, SdoRows(oHost, "SELECT tag_estacio, publicar FROM Hidrantes_SDO").ToArray())
+        ' The outlets whose explotacio starts with the hydrant's works tag (7 characters) follow it.
+        Assert.Equal({"OB01-H1-01|SI"}, SdoRows(oHost, "SELECT explotacio, publicar FROM Tomas_Lin_SDO").ToArray())
+        Click(oHost, "VELROLIX.ToolSDO_PublicaNO")
+        Assert.Equal({"H1|NO"}, SdoRows(oHost, "SELECT tag_estacio, publicar FROM Hidrantes_SDO").ToArray())
+        Assert.Equal({"OB01-H1-01|NO"}, SdoRows(oHost, "SELECT explotacio, publicar FROM Tomas_Lin_SDO").ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Runs a publishing command; the job ends opening the folder of the .bat with Windows Explorer, which is not on
+    ''' this machine (Win32Exception). Returns the lines of the .bat written.
+    ''' </summary>
+    Private Shared Function Publica(oHost As TestHost, progId As String, sBat As String, ParamArray answers() As Object) As String()
+        Dim oCmd = oHost.Command(progId)
+        Using New Dialogs(answers)
+            Assert.Throws(Of System.ComponentModel.Win32Exception)(Sub() oCmd.OnClick())
+        End Using
+        Return File.ReadAllLines(Path.Combine(Path.GetDirectoryName(oHost.GeoPath), "py", sBat))
+    End Function
+
+    <Fact>
+    Public Sub J37_cmdPublicaSDO_writes_the_PPI_publishing_bat_for_the_contractor_SDO()
+        Dim oHost As New TestHost(Sample)
+        CreaBD(oHost)
+        ' Continue OK; delete the context layers No; SDO version "1"; delete the web PPIs No.
+        Dim lines = Publica(oHost, "VELROLIX.cmdPublicaSDO", Path.Combine("Publicar_SDO", "PublicarSDO.bat"), DialogResult.OK, DialogResult.No, "1", DialogResult.No)
+        Dim sAll = String.Join(vbLf, lines)
+        Assert.Contains("SDO_GeneralLogicDelete.py"" ""1=2"" False False False False", sAll)
+        Assert.Contains("ActualizarAgrupacionesExplotaciones.py"" ""Clave_obra='OB01'""", sAll)
+        Assert.Contains("SDO_UpLoad_PPI.py"" """, sAll)
+        Assert.Contains("""Publicar='SI' and Clave_obra='OB01'""", sAll)
+        Assert.DoesNotContain("SDO_Upload_AsBuiltV2.py", sAll)
+        Assert.Contains("pause 9999", lines)
+    End Sub
+
+    <Fact>
+    Public Sub J38_cmdPublicaSDOAsBuilt_writes_the_as_built_publishing_bat()
+        Dim oHost As New TestHost(Sample)
+        CreaBD(oHost)
+        ' Continue OK; delete the context layers Yes; logical delete of the as-built layers Yes.
+        Dim lines = Publica(oHost, "VELROLIX.cmdPublicaSDOAsBuilt", Path.Combine("Publicar_SDO", "PublicarSDO.bat"), DialogResult.OK, DialogResult.Yes, DialogResult.Yes)
+        Dim sAll = String.Join(vbLf, lines)
+        Assert.Contains("SDO_GeneralLogicDelete.py"" """, sAll)
+        Assert.Contains(""" True False False True", sAll)
+        Assert.Contains("Contexto_Upload.py"" """, sAll)
+        Assert.Contains("SDO_Upload_AsBuiltV2.py"" """, sAll)
+        Assert.Contains("""Clave_obra='OB01'""", sAll)
+        Assert.DoesNotContain("SDO_UpLoad_PPI", sAll)
+    End Sub
+
+    <Fact>
+    Public Sub J39_cmdCheckSDOAsBuild_writes_the_compare_bat()
+        Dim oHost As New TestHost(Sample)
+        CreaBD(oHost)
+        ' Continue OK; move the web stations Yes with a safety distance of 35.
+        Dim lines = Publica(oHost, "VELROLIX.cmdCheckSDOAsBuild", Path.Combine("Actualizar_SDO", "CompararSDO.bat"), DialogResult.OK, DialogResult.Yes, "35")
+        Dim sAll = String.Join(vbLf, lines)
+        Assert.Contains("SDO_ComparaSDOLocal.py"" """, sAll)
+        Assert.Contains("""Clave_obra='OB01'"" ""True""  ""35""", sAll)
+        Assert.Contains("ActualizarAgrupacionesExplotaciones.py"" ""Clave_obra='OB01'""", sAll)
+        Assert.Contains("pause 9999", lines)
     End Sub
 
 End Class

@@ -177,12 +177,7 @@ CREATE TABLE Nodos (
     X DOUBLE,
     Y DOUBLE,
     Z DOUBLE,
-    Zanja TEXT COLLATE NOCASE,
-    -- read by cNodos: branch flag nodes (a branch's id on its flag node) for the branch classification
-    FlagNode INTEGER,
-    idRamalGen INTEGER,
-    -- read by cNodos: on a network's source node, the network it feeds (where the topology starts)
-    TIPUS_RED TEXT COLLATE NOCASE
+    Zanja TEXT COLLATE NOCASE
 );
 
 CREATE TABLE Ejes_ZM (
