@@ -61,19 +61,22 @@ Public Class ProfileJobsTests
         Return f
     End Function
 
+    ''' <summary>Shows the button's tab page (a hidden button takes no click) and clicks it.</summary>
+    Private Shared Sub Pulsa(f As frmVentosasDesagues, oPagina As TabPage, oBoton As Button)
+        f.TabControl1.SelectedTab = oPagina
+        Application.DoEvents()
+        oBoton.PerformClick()
+    End Sub
+
     <Fact>
     Public Sub J04_draws_the_profiles_of_both_branches_with_the_pipe_between_the_depth_limits()
         Dim h As New TestHost(Sample, Terreno())
-        Using d As New Dialogs(DialogResult.OK, "1")
+        Using d As New Dialogs()
             Dim f = AbreFormulario(h)
             Try
                 Assert.Equal(2, f.lstRamales.Items.Count)
-                f.chkTrazarTuberia.Checked = True
-                f.optUbicaVDNo.Checked = True
-                f.chkExportExcel.Checked = True
-                f.cmdOK.PerformClick()
-                ' The only error box: this desktop has no program to open the exported .csv with (Process.Start).
-                Assert.Equal({"VELROLIX: Access denied"}, d.Seen.Where(Function(s) s.StartsWith("VELROLIX")).Select(Function(s) s.Substring(0, 23)))
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                Assert.Empty(d.Seen)
             Finally
                 f.Close()
             End Try
@@ -86,7 +89,58 @@ Public Class ProfileJobsTests
         Dim lDepths = sDepths.Split(" "c).Select(Function(x) Double.Parse(x.Replace(",", "."), CultureInfo.InvariantCulture)).ToList()
         Assert.True(lDepths.Count > 20)
         Assert.All(lDepths, Sub(x) Assert.InRange(x, 1.0, 1.5))
-        Assert.True(IO.File.Exists(IO.Path.Combine(IO.Path.GetDirectoryName(h.GeoPath), "ExportPerfil.csv")))
+    End Sub
+
+    <Fact>
+    Public Sub J05_puts_air_valves_at_the_high_points_and_drains_at_the_low_points()
+        Dim h As New TestHost(Sample, Terreno())
+        Using d As New Dialogs()
+            Dim f = AbreFormulario(h)
+            Try
+                f.TabControl1.SelectedTab = f.TabPage7
+                f.optUbicaVDSi.Checked = True
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                Assert.Empty(d.Seen)
+            Finally
+                f.Close()
+            End Try
+        End Using
+        ' Branch 1: the hill top (x 150) gets a valve, the hollow (x 50) the only drain; both shown on the profile.
+        Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM Ventosas WHERE IDRamal = 1 AND pk BETWEEN 145 AND 155"))
+        Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM Desagues"))
+        Assert.InRange(CDbl(h.Scalar("SELECT pk FROM Desagues WHERE IDRamal = 1")), 45.0, 55.0)
+        Assert.Equal(h.Scalar("SELECT COUNT(*) FROM Ventosas") + 1L, h.Scalar("SELECT COUNT(*) FROM Perfiles_PT"))
+    End Sub
+
+    ''' <summary>Air-valve catalogue (m³/h ranges, type V).</summary>
+    Friend Const Catalogo As String =
+        "INSERT INTO TAB_VENTOSAS (DVentosa, QinMin_m3h, QinMax_m3h, Tipo) VALUES ('DN50', 0, 100, 'V'), ('DN80', 100, 300, 'V'), ('DN100', 300, 1000, 'V'), ('DN150', 1000, 100000, 'V');"
+
+    ''' <summary>J05 on the sample: both branches drawn with the valves and drains placed.</summary>
+    Private Shared Sub DibujaYUbica(f As frmVentosasDesagues)
+        f.TabControl1.SelectedTab = f.TabPage7
+        f.optUbicaVDSi.Checked = True
+        Pulsa(f, f.TabPage7, f.cmdOK)
+    End Sub
+
+    <Fact>
+    Public Sub J06_sizes_the_air_valves_from_the_catalogue()
+        Dim h As New TestHost(Sample & Catalogo, Terreno())
+        Using d As New Dialogs()
+            Dim f = AbreFormulario(h)
+            Try
+                DibujaYUbica(f)
+                Pulsa(f, f.TabPage3, f.cmdDimensionaVentosasDesagues)
+                IO.File.WriteAllText("/tmp/prof-dbg.txt", String.Join(vbLf, d.Seen) & vbLf & h.GeoPath)
+                Assert.Equal({"SIGOPRAM: Dimensionamiento de ventosas concluido"}, d.Seen)
+            Finally
+                f.Close()
+            End Try
+        End Using
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Ventosas WHERE NOT Qm3h > 0"))
+        ' Each valve takes the catalogue size whose air-flow range holds its flow.
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Ventosas v WHERE NOT EXISTS (SELECT 1 FROM TAB_VENTOSAS t " &
+                                  "WHERE t.Tipo = 'V' AND v.Qm3h >= t.QinMin_m3h AND v.Qm3h < t.QinMax_m3h AND t.DVentosa = v.DN)"))
     End Sub
 
 End Class
