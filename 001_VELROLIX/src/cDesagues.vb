@@ -132,7 +132,7 @@ Public Class cDesagues
         Dim oArco As cArcos = lArcos.Find(Function(w) w.IDArc = IDArc)
 
 
-        Dim oDat As cTab_Desagues = lTabDes.Find(Function(w) w.Tub_DintMax <= oArco.TUB_DInt And w.Tub_DintMin > oArco.TUB_DInt)
+        Dim oDat As cTab_Desagues = lTabDes.Find(Function(w) w.Tub_DintMin <= oArco.TUB_DInt And w.Tub_DintMax > oArco.TUB_DInt)
 
         If Not oDat Is Nothing Then
             DN = oDat.DN

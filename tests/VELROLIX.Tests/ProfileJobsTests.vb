@@ -143,4 +143,21 @@ Public Class ProfileJobsTests
                                   "WHERE t.Tipo = 'V' AND v.Qm3h >= t.QinMin_m3h AND v.Qm3h < t.QinMax_m3h AND t.DVentosa = v.DN)"))
     End Sub
 
+    <Fact>
+    Public Sub J07_sizes_the_drains_from_the_pipe_bore()
+        Dim h As New TestHost(Sample & "INSERT INTO Tab_Desagues (ID, DN, Tub_DintMin, Tub_DintMax) VALUES (1, 50, 0, 150), (2, 80, 150, 300), (3, 100, 300, 600);", Terreno())
+        Using d As New Dialogs()
+            Dim f = AbreFormulario(h)
+            Try
+                DibujaYUbica(f)
+                Pulsa(f, f.TabPage3, f.Button2)
+                Assert.Equal({"SIGOPRAM: Dimensionamiento de desagües concluido"}, d.Seen)
+            Finally
+                f.Close()
+            End Try
+        End Using
+        ' The 176 mm bore of PE200 lies in the 150..300 mm row: a DN 80 drain.
+        Assert.Equal(80.0, h.Scalar("SELECT DN FROM Desagues"))
+    End Sub
+
 End Class
