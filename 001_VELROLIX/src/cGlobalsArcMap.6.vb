@@ -387,8 +387,8 @@ Partial Public Class cGlobalsArcMap
 
                 Dim oID As Object = pFDes.OID
 
-                ' A stored block is matched to the list by its OID equal to ID_PerfilPT.
-                Dim oMacizos As cMacizosV = lMacizosV.Find(Function(w) w.ID_PerfilPT = oID)
+                ' A stored block is matched to the list by its OID.
+                Dim oMacizos As cMacizosV = lMacizosV.Find(Function(w) w.OBJECTID = oID)
                 If oMacizos Is Nothing Then
                     ' Stored blocks with no match in the list are deleted.
                     g_oGlobalsArcGis.oWorkspace.ExecuteSQL("Delete * from MacizosV where ObjectID=" & oID)

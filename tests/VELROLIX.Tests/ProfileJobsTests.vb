@@ -49,6 +49,12 @@ Public Class ProfileJobsTests
         ' The host window owns the form (TestHost makes none).
         h.App.MainWindow = New Form()
         h.App.MainWindow.CreateControl()
+        ' The form parses its boxes ("2,3") with a comma culture it gives Application.CurrentCulture, whose setter
+        ' Mono ignores: the thread takes that culture here, as on the Spanish desktop the add-in is made for.
+        Dim oCultura = CType(CultureInfo.InvariantCulture.Clone(), CultureInfo)
+        oCultura.NumberFormat.NumberDecimalSeparator = ","
+        oCultura.NumberFormat.NumberGroupSeparator = "."
+        Threading.Thread.CurrentThread.CurrentCulture = oCultura
         theRedesListCtrl.RefreshRedes()
         theRedesListCtrl.cbxSimuls.SelectedItem = "R1"
         h.Command("VELROLIX.cmdPerfilesVentosasDesagues").OnClick()
@@ -60,6 +66,12 @@ Public Class ProfileJobsTests
         Next
         Return f
     End Function
+
+    ''' <summary>Closes the form and gives the thread back its culture.</summary>
+    Private Shared Sub Cierra(f As frmVentosasDesagues)
+        f.Close()
+        Threading.Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
+    End Sub
 
     ''' <summary>Shows the button's tab page (a hidden button takes no click) and clicks it.</summary>
     Private Shared Sub Pulsa(f As frmVentosasDesagues, oPagina As TabPage, oBoton As Button)
@@ -78,7 +90,7 @@ Public Class ProfileJobsTests
                 Pulsa(f, f.TabPage7, f.cmdOK)
                 Assert.Empty(d.Seen)
             Finally
-                f.Close()
+                Cierra(f)
             End Try
         End Using
         For Each iRamal In {1, 2}
@@ -102,7 +114,7 @@ Public Class ProfileJobsTests
                 Pulsa(f, f.TabPage7, f.cmdOK)
                 Assert.Empty(d.Seen)
             Finally
-                f.Close()
+                Cierra(f)
             End Try
         End Using
         ' Branch 1: the hill top (x 150) gets a valve, the hollow (x 50) the only drain; both shown on the profile.
@@ -131,10 +143,9 @@ Public Class ProfileJobsTests
             Try
                 DibujaYUbica(f)
                 Pulsa(f, f.TabPage3, f.cmdDimensionaVentosasDesagues)
-                IO.File.WriteAllText("/tmp/prof-dbg.txt", String.Join(vbLf, d.Seen) & vbLf & h.GeoPath)
                 Assert.Equal({"SIGOPRAM: Dimensionamiento de ventosas concluido"}, d.Seen)
             Finally
-                f.Close()
+                Cierra(f)
             End Try
         End Using
         Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Ventosas WHERE NOT Qm3h > 0"))
@@ -153,11 +164,35 @@ Public Class ProfileJobsTests
                 Pulsa(f, f.TabPage3, f.Button2)
                 Assert.Equal({"SIGOPRAM: Dimensionamiento de desagües concluido"}, d.Seen)
             Finally
-                f.Close()
+                Cierra(f)
             End Try
         End Using
         ' The 176 mm bore of PE200 lies in the 150..300 mm row: a DN 80 drain.
         Assert.Equal(80.0, h.Scalar("SELECT DN FROM Desagues"))
+    End Sub
+
+    <Fact>
+    Public Sub J08_sizes_the_vertical_thrust_block_from_the_thrust_at_the_bend()
+        Dim h As New TestHost(Sample & "UPDATE Arcos SET TUB_PEstatica = 60;" &
+            "INSERT INTO MacizosV (SHAPE, IDRamal, pk, IDArc, X, Y, Z, RED) VALUES ('POINT (150 0)', 1, 150, '2', 150, 0, 104.5, 'R1');" &
+            "INSERT INTO Tab_Macizos (Tipo, VolMin, VolMax) VALUES ('M1', 0, 0.1), ('M2', 0.1, 1), ('M3', 1, 100);", Terreno())
+        Using d As New Dialogs()
+            Dim f = AbreFormulario(h)
+            Try
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                Pulsa(f, f.TabPage3, f.Button3)
+                Assert.Equal({"SIGOPRAM: Dimensionamiento de macizos verticales concluido"}, d.Seen)
+            Finally
+                Cierra(f)
+            End Try
+        End Using
+        ' Volume = thrust 2·P·A·sin(θ/2) (θ the steeper grade's angle) over the density, and the type of its catalogue row.
+        Dim dVol = CDbl(h.Scalar("SELECT Vol FROM MacizosV"))
+        Dim dMax = CDbl(h.Scalar("SELECT mMax FROM MacizosV"))
+        Assert.True(dMax > 0.01)
+        Assert.Equal(2 * 60 * Math.PI * 0.176 ^ 2 / 4 * Math.Sin(Math.Atan(dMax) / 2) / 2.3, dVol, 6)
+        Assert.Equal(h.Scalar("SELECT Tipo FROM Tab_Macizos WHERE VolMin <= " & dVol.ToString(CultureInfo.InvariantCulture) & " AND VolMax >= " & dVol.ToString(CultureInfo.InvariantCulture)),
+                     h.Scalar("SELECT TipoMacizo FROM MacizosV"))
     End Sub
 
 End Class
