@@ -253,8 +253,8 @@ Module MODGIS_F
     ''' <summary>
     ''' Adds to the focus map the data of sFolder\sFile as a layer named sLayerName: a raster grid
     ''' (.asc) as a raster layer, a class of a geodatabase (sFolder the .mdb/.gdb, sFile the class) as
-    ''' a feature layer. Layer files (.lyr) hold the host's symbology, which is not read here: the
-    ''' status bar says so and nothing is added. bVisible sets the layer's visibility; the other
+    ''' a feature layer, a layer file (.lyr) as the layer it holds, whose layers without data take the
+    ''' class of their name from the project's geodatabase. bVisible sets the layer's visibility; the other
     ''' flags (expanded in the table of contents, cached, selectable) and the position have no
     ''' counterpart in this map, which adds layers on top.
     ''' </summary>
@@ -272,8 +272,18 @@ Module MODGIS_F
                 oFLayer.FeatureClass = CType(cGlobalsArcMap.OpenGeoWorkspace(sFolder), IFeatureWorkspace).OpenFeatureClass(sFile)
                 oLayer = oFLayer
             ElseIf sPath.EndsWith(".lyr", StringComparison.OrdinalIgnoreCase) Then
-                g_oGlobalsArcGis.oStatusBar.Message(0) = "No se puede leer el archivo de capa " & sPath
-                Return Nothing
+                Dim oLayerFile As ILayerFile = New LayerFile
+                oLayerFile.Open(sPath)
+                oLayer = oLayerFile.Layer
+                Dim lLayers As New List(Of ILayer) From {oLayer}
+                If TypeOf oLayer Is ICompositeLayer Then
+                    For i As Integer = 0 To CType(oLayer, ICompositeLayer).Count - 1
+                        lLayers.Add(CType(oLayer, ICompositeLayer).Layer(i))
+                    Next
+                End If
+                For Each oFLayer As IFeatureLayer In lLayers.OfType(Of IFeatureLayer)()
+                    If oFLayer.FeatureClass Is Nothing Then oFLayer.FeatureClass = g_oGlobalsArcGis.GetFClassFromGeoDataBase(g_oGlobals.sGeoPath, oFLayer.Name, True)
+                Next
             Else
                 Dim oRDS As IRasterDataset = GetRasterDataset(System.IO.Path.GetDirectoryName(sPath), System.IO.Path.GetFileNameWithoutExtension(sPath), System.IO.Path.GetExtension(sPath))
                 If oRDS Is Nothing Then Return Nothing

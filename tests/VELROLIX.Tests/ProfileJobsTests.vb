@@ -195,4 +195,61 @@ Public Class ProfileJobsTests
                      h.Scalar("SELECT TipoMacizo FROM MacizosV"))
     End Sub
 
+    ''' <summary>Chooses a file in the host's catalog dialog (its folder and name boxes), then OK.</summary>
+    Private Class EligeEnCatalogo
+        Implements IDisposable
+        Private WithEvents m_timer As New Timer With {.Interval = 50}
+        Private ReadOnly m_sCarpeta As String, m_sNombre As String
+        Public Sub New(sCarpeta As String, sNombre As String)
+            m_sCarpeta = sCarpeta
+            m_sNombre = sNombre
+            m_timer.Start()
+        End Sub
+        Private Sub Responde(sender As Object, e As EventArgs) Handles m_timer.Tick
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                If Not f.Modal OrElse Not f.Controls.OfType(Of ListBox)().Any() Then Continue For
+                Dim lBoxes = f.Controls.OfType(Of TextBox)().ToList()
+                lBoxes(0).Text = m_sCarpeta
+                lBoxes(1).Text = m_sNombre
+                f.Controls.OfType(Of Button)().First(Function(b) b.DialogResult = DialogResult.OK).PerformClick()
+            Next
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            m_timer.Dispose()
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub J09_chooses_and_drops_the_profile_terrain_adds_the_profile_layer_file_and_shows_the_import_format()
+        Dim h As New TestHost(Sample, Terreno())
+        Dim sCarpeta = IO.Path.GetDirectoryName(h.GeoPath)
+        Dim f = AbreFormulario(h)
+        Try
+            Using New EligeEnCatalogo(sCarpeta, "MDT.asc")
+                Pulsa(f, f.TabPage2, f.cmdMDT)
+            End Using
+            Dim oMapa = h.App.MxDocument.FocusMap
+            Dim lNombres = Enumerable.Range(0, oMapa.LayerCount).Select(Function(i) oMapa.Layer(i).Name).ToList()
+            Assert.Contains("MDT_Perfiles", lNombres)
+            Using d As New Dialogs()
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                Assert.Equal(IO.Path.Combine(sCarpeta, "MDT.asc"), h.Scalar("SELECT MDT FROM Tab_PerfilesConfig"))
+                Pulsa(f, f.TabPage2, f.cmdEliminaMDT)
+                Assert.Equal("", f.txtMDT.Text)
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                Assert.Equal("", h.Scalar("SELECT ifnull(MDT, '') FROM Tab_PerfilesConfig"))
+                ' "Ver Lyr": the layer file Perfiles.lyr, its layers on the project's Perfiles_Lin and Perfiles_PT.
+                Pulsa(f, f.TabPage7, f.cmdVerLyr)
+                Dim oGrupo = CType(Enumerable.Range(0, oMapa.LayerCount).Select(Function(i) oMapa.Layer(i)).Single(Function(l) l.Name = "Perfiles Longitudinales"), ESRI.ArcGIS.Carto.ICompositeLayer)
+                Assert.Equal(2, oGrupo.Count)
+                Assert.True(CType(oGrupo.Layer(0), ESRI.ArcGIS.Carto.IFeatureLayer).FeatureClass.FeatureCount(Nothing) > 0)
+                Pulsa(f, f.TabPage7, f.Button1)
+                Assert.Single(d.Seen)
+                Assert.StartsWith("SIGOPRAM: Estructura de campos del fichero de importación", d.Seen(0))
+            End Using
+        Finally
+            Cierra(f)
+        End Try
+    End Sub
+
 End Class

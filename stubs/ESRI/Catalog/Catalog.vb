@@ -46,7 +46,9 @@ Namespace ESRI.ArcGIS.Catalog
 
         Public ReadOnly Property BaseName As String Implements IGxObject.BaseName
             Get
-                If m_parent IsNot Nothing Then Return Name
+                ' A dataset of a geodatabase is named as it is; a file in a folder without its extension.
+                If m_parent IsNot Nothing AndAlso (m_parent.FullName.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase) OrElse
+                    m_parent.FullName.EndsWith(".gdb", StringComparison.OrdinalIgnoreCase)) Then Return Name
                 Return Path.GetFileNameWithoutExtension(m_fullName.TrimEnd(Path.DirectorySeparatorChar))
             End Get
         End Property
