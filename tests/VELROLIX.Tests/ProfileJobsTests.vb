@@ -252,4 +252,56 @@ Public Class ProfileJobsTests
         End Try
     End Sub
 
+    ' ---- The rules the jobs rest on ----
+
+    <Fact>
+    Public Sub Slope_breaks_give_a_valve_at_a_summit_and_where_a_climb_flattens_past_the_angle_and_a_drain_at_a_sag()
+        Dim h As New TestHost(Sample)
+        Dim oPerfil As New cPerfilesL(New cProjecte(g_oGlobals.sConnString, "R1", g_oGlobals)) With {.dAngVentosas = 5}
+        ' Grades 0.3, 0.05, 0.05, -0.1, -0.05, 0.05: 16.7° to 2.9° at pk 10 (a break), equal at 20, summit at 30,
+        ' steeper to gentler fall at 40 (none), sag at 50.
+        Dim aZ() As Double = {100, 103, 103.5, 104, 103, 102.5, 103}
+        oPerfil.lTuberiaAV = Enumerable.Range(0, aZ.Length).Select(Function(i) New cArcosVertices With {.pkIn = i * 10, .Z = aZ(i), .iRamal = 1, .IDArc = "1"}).ToList()
+        oPerfil.oBaseTuberiaPolylineNormalizada = oPerfil.GetPolylinePerfilFromPoints(oPerfil.lTuberiaAV, cPerfilesL.AVProperty.Z)
+        Dim lVentosas As New List(Of cVentosas), lDesagues As New List(Of cDesagues)
+        oPerfil.UbicaDesaguesVentosas2(1, lVentosas, lDesagues)
+        Assert.Equal({10.0, 30.0}, lVentosas.Select(Function(v) v.pK))
+        Assert.Equal({50.0}, lDesagues.Select(Function(v) v.pK))
+    End Sub
+
+    <Fact>
+    Public Sub Profile_vertices_read_back_are_classified_local_maximum_and_minimum()
+        Dim h As New TestHost(Sample, Terreno())
+        Dim f = AbreFormulario(h)
+        Try
+            Using New Dialogs()
+                Pulsa(f, f.TabPage7, f.cmdOK)
+            End Using
+            Dim oPerfil As New cPerfilesL(f.m_oProjecte)
+            oPerfil.GetPerfilTuberiaFromFeature("1", "R1", True)
+            Dim lAV = oPerfil.lTuberiaAV
+            Assert.Equal(cArcosVertices.TipoVertice.Máximo_Local, lAV.OrderByDescending(Function(a) a.Z).First().Tipo)
+            Assert.Equal(cArcosVertices.TipoVertice.Minimo_Local, lAV.OrderBy(Function(a) a.Z).First().Tipo)
+            Assert.Equal(cArcosVertices.TipoVertice.SinClasificar, lAV(0).Tipo)
+        Finally
+            Cierra(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub A_valve_flow_no_catalogue_valve_holds_takes_an_air_valve_plus_the_first_valve_that_covers_the_rest()
+        Dim oArco As New cArcos With {.IDArc = "1", .TUB_Material = "PE200", .TUB_DInt = 176}
+        Dim oVentosa As New cVentosas With {.IDArc = "1", .m1 = 0.1, .m2 = -0.2}
+        Dim lCatalogo As New List(Of cTab_ventosas) From {
+            New cTab_ventosas With {.DVentosa = "V50", .Qmin = 0, .QMax = 100, .Tipo = "V"},
+            New cTab_ventosas With {.DVentosa = "V80", .Qmin = 100, .QMax = 200, .Tipo = "V"},
+            New cTab_ventosas With {.DVentosa = "A1", .Qmin = 0, .QMax = 500, .Tipo = "A"}}
+        oVentosa.CalculaQAduccion(New List(Of cArcos) From {oArco}, New List(Of cTuberias) From {New cTuberias With {.Referencia = "PE200", .C_HW = 140}},
+                                  lCatalogo, 200, 0.5)
+        ' Steeper grade 0.2, bore 176 mm (6.93"), C 140: 0.133576·√(0.2·6.93⁵)·1.4·60 = 634 m³/h (bore under 200 mm: no reduction);
+        ' no V valve holds it, A1 (500) + V50 (100) falls short, A1 + V80 (200) covers it.
+        Assert.Equal(0.133576 * Math.Sqrt(0.2 * (176 / 25.4) ^ 5) * 1.4 * 60, oVentosa.Qm3h, 6)
+        Assert.Equal({"V80", "A1"}, oVentosa.lSelVentosas.Select(Function(v) v.DVentosa))
+    End Sub
+
 End Class
