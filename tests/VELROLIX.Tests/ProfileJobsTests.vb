@@ -304,4 +304,50 @@ Public Class ProfileJobsTests
         Assert.Equal({"V80", "A1"}, oVentosa.lSelVentosas.Select(Function(v) v.DVentosa))
     End Sub
 
+    ''' <summary>A workbook (Office Open XML) with one sheet Hoja1 of the import format and these rows.</summary>
+    Private Shared Sub EscribeLibro(sPath As String, ParamArray aFilas()() As Object)
+        Dim Celda = Function(v As Object) If(TypeOf v Is String, "<c t=""inlineStr""><is><t>" & CStr(v) & "</t></is></c>",
+                                               "<c><v>" & Convert.ToString(v, CultureInfo.InvariantCulture) & "</v></c>")
+        Dim sFilas = String.Concat({New Object() {"IDRamal", "Ramal", "Red", "pk", "Tipo", "Obs", "DN", "PN", "PROP2", "PROP3", "PROP4"}}.Concat(aFilas).
+            Select(Function(r) "<row>" & String.Concat(r.Select(Celda)) & "</row>"))
+        Const M = "http://schemas.openxmlformats.org/spreadsheetml/2006/main"
+        Using z = IO.Compression.ZipFile.Open(sPath, IO.Compression.ZipArchiveMode.Create)
+            Dim Parte = Sub(sNombre As String, sXml As String)
+                            Using w As New IO.StreamWriter(z.CreateEntry(sNombre).Open())
+                                w.Write(sXml)
+                            End Using
+                        End Sub
+            Parte("xl/workbook.xml", "<workbook xmlns=""" & M & """ xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><sheets><sheet name=""Hoja1"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>")
+            Parte("xl/_rels/workbook.xml.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Target=""worksheets/sheet1.xml""/></Relationships>")
+            Parte("xl/worksheets/sheet1.xml", "<worksheet xmlns=""" & M & """><sheetData>" & sFilas & "</sheetData></worksheet>")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J04_with_the_Excel_import_places_the_listed_valve_and_drain_on_the_branch()
+        Dim h As New TestHost(Sample, Terreno())
+        Dim sLibro = IO.Path.Combine(IO.Path.GetDirectoryName(h.GeoPath), "Elementos.xlsx")
+        EscribeLibro(sLibro, New Object() {1, "Principal", "R1", 120, "V", "", "DN80", "10", "", "", ""},
+                             New Object() {1, "Principal", "R1", 50, "D", "", "100", "10", "", "", ""})
+        Dim f = AbreFormulario(h)
+        Try
+            f.TabControl1.SelectedTab = f.TabPage7
+            f.optUbicaVDSi.Checked = True
+            f.chkImportarExcel.Checked = True
+            Using New EligeEnCatalogo(sLibro, "Hoja1")
+                f.cmdSelectXls.PerformClick()
+            End Using
+            Using d As New Dialogs(DialogResult.OK)
+                f.cmdOK.PerformClick()
+                Assert.Single(d.Seen)
+            End Using
+        Finally
+            Cierra(f)
+        End Try
+        ' Each element on the branch at its PK: plan position from the axis, height from the pipe.
+        Assert.Equal(120.0, h.Scalar("SELECT X FROM Ventosas WHERE pk = 120 AND IDRamal = 1 AND DN = 'DN80'"))
+        Assert.Equal(50.0, h.Scalar("SELECT X FROM Desagues WHERE pk = 50 AND IDRamal = 1"))
+        Assert.InRange(CDbl(h.Scalar("SELECT Z FROM Desagues")), 92.0, 94.0)
+    End Sub
+
 End Class
