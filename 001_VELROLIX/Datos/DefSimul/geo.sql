@@ -952,8 +952,49 @@ CREATE TABLE Patrones_Reg (
     PerdFiltro DOUBLE,
     ErrTopo DOUBLE,
     QCoberturaTotal DOUBLE,
+    CFC DOUBLE,
+    HRiego DOUBLE,
+    DRiego DOUBLE,
+    Mes INTEGER,
     nomred TEXT COLLATE NOCASE,
     RED TEXT COLLATE NOCASE
+);
+
+-- columns named after the readers of cDotaciones, cTab_VariacionP, cTab_Emisores, cPiezasEspeciales
+CREATE TABLE TAB_Dotaciones (
+    OBJECTID INTEGER PRIMARY KEY,
+    ID_HID TEXT COLLATE NOCASE,
+    M1 DOUBLE, M2 DOUBLE, M3 DOUBLE, M4 DOUBLE, M5 DOUBLE, M6 DOUBLE,
+    M7 DOUBLE, M8 DOUBLE, M9 DOUBLE, M10 DOUBLE, M11 DOUBLE, M12 DOUBLE
+);
+
+CREATE TABLE TAB_VariacionP (
+    OBJECTID INTEGER PRIMARY KEY,
+    RED TEXT COLLATE NOCASE,
+    NTomasMin INTEGER,
+    NTomasMax INTEGER,
+    Factor DOUBLE
+);
+
+CREATE TABLE TAB_Emisores (
+    OBJECTID INTEGER PRIMARY KEY,
+    ID TEXT COLLATE NOCASE,
+    Modelo TEXT COLLATE NOCASE,
+    QnLH DOUBLE,
+    C DOUBLE,
+    Exp DOUBLE
+);
+
+CREATE TABLE PiezasEspeciales (
+    OBJECTID INTEGER PRIMARY KEY,
+    RED TEXT COLLATE NOCASE,
+    IDRamal INTEGER,
+    IDArc TEXT COLLATE NOCASE,
+    IDNode TEXT COLLATE NOCASE,
+    Tipo TEXT COLLATE NOCASE,
+    PK DOUBLE,
+    X DOUBLE,
+    Y DOUBLE
 );
 
 -- columns named after cNodosRed members
