@@ -1,4 +1,5 @@
 Imports System.Globalization
+Imports System.Linq
 Imports System.Windows.Forms
 Imports ESRI.ArcGIS.ADF.BaseClasses
 Imports ESRI.ArcGIS.Geometry
@@ -28,13 +29,20 @@ INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, 
  ('LINESTRING Z (100 0 99, 100 100 97)', 'A3', 'N2', 'N4', 'R', 'R1', -1, 'PE110', 110, 0, 100);
 INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal', 0);"
 
+    ''' <summary>The drawn profile of branch 1 (as J04 draws it) below the plan: x = PK, y = Z - 300; pipe 1 m deep.</summary>
+    Private Const PERFIL As String = "
+INSERT INTO Perfiles_Lin (SHAPE, Layer, RED, IDRamal, OffSetXPK, OffSetYZ, OffSetYZFactor) VALUES
+ ('LINESTRING Z (0 -201 0, 100 -202 0, 200 -203 0)', 'Pipe', 'R1', 1, 0, -300, 1),
+ ('LINESTRING Z (0 -200 0, 100 -201 0, 200 -202 0)', 'MDT', 'R1', 1, 0, -300, 1),
+ ('LINESTRING Z (-10 -230 0, -10 -170 0)', 'YAxis', 'R1', 1, 0, -300, 1);"
+
     ''' <summary>The sample project, started, with the host window and the map window showing the network.</summary>
     Private Function Muestra(Optional sql As String = "") As TestHost
         Dim h As New TestHost(RED & sql)
         h.App.MainWindow = New Form
         h.App.MainWindow.Show()
         Dim e As IEnvelope = New Envelope
-        e.PutCoords(-50, -50, 250, 150)
+        e.PutCoords(-50, -250, 250, 150)
         h.App.Display.DisplayTransformation.VisibleBounds = e
         Return h
     End Function
@@ -97,6 +105,28 @@ INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal'
             Finally
                 theBuscarPKForm?.Close()
             End Try
+        End Using
+    End Sub
+
+    ''' <summary>The centre of the map window.</summary>
+    Private Shared Function Centro(h As TestHost) As Double()
+        Dim e As IEnvelope = h.App.Display.DisplayTransformation.VisibleBounds
+        Return {(e.XMin + e.XMax) / 2, (e.YMin + e.YMax) / 2}
+    End Function
+
+    <Fact>
+    Public Sub J24_Tool_Perfil_InsertarNodo_links_plan_and_profile_at_a_PK()
+        Dim h = Muestra(PERFIL)
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.Tool_Perfil_InsertarNodo")
+            Clic(h, t, 150, 1)
+            Assert.InRange(Centro(h)(0), 149, 151)
+            Assert.InRange(Centro(h)(1), -203, -202)
+            Clic(h, t, 50, -200.5)
+            Assert.InRange(Centro(h)(0), 49, 51)
+            Assert.InRange(Centro(h)(1), -1, 1)
+            Clic(h, t, 60, -100)
+            Assert.Contains("Debe clickar sobre una tuberia de la red!", d.Seen.Last())
         End Using
     End Sub
 
