@@ -37,8 +37,8 @@ INSERT INTO Perfiles_Lin (SHAPE, Layer, RED, IDRamal, OffSetXPK, OffSetYZ, OffSe
  ('LINESTRING Z (-10 -230 0, -10 -170 0)', 'YAxis', 'R1', 1, 0, -300, 1);"
 
     ''' <summary>The sample project, started, with the host window and the map window showing the network.</summary>
-    Private Function Muestra(Optional sql As String = "") As TestHost
-        Dim h As New TestHost(RED & sql)
+    Private Function Muestra(Optional sql As String = "", Optional mdt As String = Nothing) As TestHost
+        Dim h As New TestHost(RED & sql, mdt)
         h.App.MainWindow = New Form
         h.App.MainWindow.Show()
         Dim e As IEnvelope = New Envelope
@@ -128,6 +128,57 @@ INSERT INTO Perfiles_Lin (SHAPE, Layer, RED, IDRamal, OffSetXPK, OffSetYZ, OffSe
             Clic(h, t, 60, -100)
             Assert.Contains("Debe clickar sobre una tuberia de la red!", d.Seen.Last())
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub J25_Tool_Ventosa_places_an_air_valve_in_plan_and_profile()
+        Dim h = Muestra(PERFIL)
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.Tool_Ventosa")
+            Clic(h, t, 150, 1)
+            Clic(h, t, 60, -100)
+        End Using
+        Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM Ventosas"))
+        Assert.InRange(CDbl(h.Scalar("SELECT pk FROM Ventosas")), 149, 151)
+        Assert.Equal("A2", h.Scalar("SELECT IDArc FROM Ventosas"))
+        Assert.Equal("Ventosas", h.Scalar("SELECT p.Layer FROM Perfiles_PT p JOIN Ventosas v ON v.ID_PerfilPT = p.ID"))
+        Assert.InRange(CDbl(h.Scalar("SELECT Z FROM Perfiles_PT")), 97.4, 97.6)
+    End Sub
+
+    <Fact>
+    Public Sub J26_Tool_Desagues_with_Shift_on_the_profile_places_a_drain_at_a_typed_PK()
+        Dim h = Muestra(PERFIL)
+        Using d As New Dialogs("60")
+            Dim t = Activa(h, "VELROLIX.Tool_Desagues")
+            Clic(h, t, 50, -200.5, 1)
+        End Using
+        Assert.Equal(60.0, CDbl(h.Scalar("SELECT pk FROM Desagues")), 3)
+        Assert.Equal(60.0, CDbl(h.Scalar("SELECT x FROM Desagues")), 3)
+        Assert.Equal("Desagues", h.Scalar("SELECT Layer FROM Perfiles_PT"))
+    End Sub
+
+    <Fact>
+    Public Sub J27_Tool_ElementPlanta_places_a_generic_element_with_its_two_properties()
+        Dim h = Muestra(PERFIL)
+        Using d As New Dialogs("Valvula|V1")
+            Dim t = Activa(h, "VELROLIX.Tool_ElementPlanta")
+            Clic(h, t, 50, 1)
+        End Using
+        Assert.Equal("V1", h.Scalar("SELECT PROP2 FROM ElementosGenericos WHERE PROP1 = 'Valvula'"))
+        Assert.Equal("V1", h.Scalar("SELECT label FROM Perfiles_PT WHERE TIPO = 'Valvula'"))
+    End Sub
+
+    <Fact>
+    Public Sub J28_Tool_MacizoV_without_a_profile_takes_Z_from_the_terrain()
+        Dim h = Muestra("", "ncols 4" & vbLf & "nrows 3" & vbLf & "xllcorner -50" & vbLf & "yllcorner -50" & vbLf & "cellsize 100" & vbLf &
+                            "NODATA_value -9999" & vbLf & "95 95 95 95" & vbLf & "95 95 95 95" & vbLf & "95 95 95 95" & vbLf)
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.Tool_MacizoV")
+            Clic(h, t, 50, 1)
+        End Using
+        Assert.Equal(-1L, h.Scalar("SELECT ID_PerfilPT FROM MacizosV"))
+        Assert.Equal(95.0, CDbl(h.Scalar("SELECT z FROM MacizosV")), 3)
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Perfiles_PT"))
     End Sub
 
 End Class
