@@ -36,6 +36,17 @@ INSERT INTO Perfiles_Lin (SHAPE, Layer, RED, IDRamal, OffSetXPK, OffSetYZ, OffSe
  ('LINESTRING Z (0 -200 0, 100 -201 0, 200 -202 0)', 'MDT', 'R1', 1, 0, -300, 1),
  ('LINESTRING Z (-10 -230 0, -10 -170 0)', 'YAxis', 'R1', 1, 0, -300, 1);"
 
+    ''' <summary>An air valve on A2 (PK 150) and a drain on A1 (PK 80), each with its point on the drawn profile.</summary>
+    Private Const ELEMENTOS As String = PERFIL & "
+INSERT INTO Perfiles_PT (SHAPE, ID, Layer, label, RED, IDRamal, pk) VALUES
+ ('POINT (150 -202.5)', 1, 'Ventosas', 'Ventosa', 'R1', 1, 150), ('POINT (80 -201.8)', 2, 'Desagues', 'Desague', 'R1', 1, 80);
+INSERT INTO Ventosas (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES ('POINT (150 0)', 'A2', 'R1', 1, 150, 1, 150, 0);
+INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES ('POINT (80 0)', 'A1', 'R1', 1, 80, 2, 80, 0);"
+
+    ''' <summary>A flat terrain grid at Z 95 over the plan.</summary>
+    Private Const MDT As String = "ncols 4" & vbLf & "nrows 3" & vbLf & "xllcorner -50" & vbLf & "yllcorner -50" & vbLf & "cellsize 100" & vbLf &
+                                  "NODATA_value -9999" & vbLf & "95 95 95 95" & vbLf & "95 95 95 95" & vbLf & "95 95 95 95" & vbLf
+
     ''' <summary>The sample project, started, with the host window and the map window showing the network.</summary>
     Private Function Muestra(Optional sql As String = "", Optional mdt As String = Nothing) As TestHost
         Dim h As New TestHost(RED & sql, mdt)
@@ -170,14 +181,44 @@ INSERT INTO Perfiles_Lin (SHAPE, Layer, RED, IDRamal, OffSetXPK, OffSetYZ, OffSe
 
     <Fact>
     Public Sub J28_Tool_MacizoV_without_a_profile_takes_Z_from_the_terrain()
-        Dim h = Muestra("", "ncols 4" & vbLf & "nrows 3" & vbLf & "xllcorner -50" & vbLf & "yllcorner -50" & vbLf & "cellsize 100" & vbLf &
-                            "NODATA_value -9999" & vbLf & "95 95 95 95" & vbLf & "95 95 95 95" & vbLf & "95 95 95 95" & vbLf)
+        Dim h = Muestra("", MDT)
         Using d As New Dialogs()
             Dim t = Activa(h, "VELROLIX.Tool_MacizoV")
             Clic(h, t, 50, 1)
         End Using
         Assert.Equal(-1L, h.Scalar("SELECT ID_PerfilPT FROM MacizosV"))
         Assert.Equal(95.0, CDbl(h.Scalar("SELECT z FROM MacizosV")), 3)
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Perfiles_PT"))
+    End Sub
+
+    <Fact>
+    Public Sub J29_Tool_MoverElemento_moves_an_air_valve_onto_another_arc_in_plan_and_profile()
+        Dim h = Muestra(ELEMENTOS, MDT)
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.Tool_MoverElemento")
+            Clic(h, t, 60, 60)
+            Clic(h, t, 150, 0.5)
+            Clic(h, t, 50, 0.5, 1)
+        End Using
+        Assert.Equal("A1", h.Scalar("SELECT IDArc FROM Ventosas"))
+        Assert.InRange(CDbl(h.Scalar("SELECT pk FROM Ventosas")), 49, 51)
+        Assert.Equal(95.0, CDbl(h.Scalar("SELECT Z FROM Ventosas")), 3)
+        Assert.InRange(CDbl(h.Scalar("SELECT pk FROM Perfiles_PT WHERE ID = 1")), 49, 51)
+        Assert.InRange(CDbl(h.Scalar("SELECT Z FROM Perfiles_PT WHERE ID = 1")), 98.4, 98.6)
+    End Sub
+
+    <Fact>
+    Public Sub J30_Tool_DeleteVentosaDesague_deletes_an_element_with_its_profile_point()
+        Dim h = Muestra(ELEMENTOS)
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.Tool_DeleteVentosaDesague")
+            Clic(h, t, 60, 60)
+            Clic(h, t, 150, 0.5)
+            Clic(h, t, 80, -201.5)
+            Assert.Equal(2, d.Seen.Count)
+        End Using
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Ventosas"))
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Desagues"))
         Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Perfiles_PT"))
     End Sub
 
