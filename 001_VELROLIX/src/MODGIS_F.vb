@@ -133,11 +133,13 @@ Module MODGIS_F
 
     ''' <summary>
     ''' The layer sLayerName of the document's focus map; with sGroupName, only inside the group layer
-    ''' of that name; with sGeoPath, only a feature layer whose class is in that geodatabase.
+    ''' of that name (the whole map when it has no such group: a document holding the project's layers
+    ''' ungrouped); with sGeoPath, only a feature layer whose class is in that geodatabase.
     ''' </summary>
     Public Function GetFlayer(ByVal oMxDoc As IMxDocument, ByVal sLayerName As String, ByVal sGroupName As String, ByVal sGeoPath As String) As ILayer
         If oMxDoc Is Nothing OrElse oMxDoc.FocusMap Is Nothing Then Return Nothing
         Dim lLayers As List(Of ILayer) = GetMapLayers(oMxDoc.FocusMap, sGroupName)
+        If lLayers.Count = 0 Then lLayers = GetMapLayers(oMxDoc.FocusMap)
         For Each oLayer As ILayer In lLayers
             If UCase(oLayer.Name) = UCase(sLayerName) AndAlso LayerInGeo(oLayer, sGeoPath) Then Return oLayer
         Next
