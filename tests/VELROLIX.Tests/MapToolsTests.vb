@@ -247,6 +247,24 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
         Assert.Equal("123D002", h.Scalar("SELECT Tag_Obra FROM Desagues"))
     End Sub
 
+    <Fact>
+    Public Sub J32_Tool_MoverEstacion_moves_a_station_and_its_equipment_onto_another_arc()
+        Dim h = Muestra(ELEMENTOS & "INSERT INTO Estaciones (SHAPE, ID, RED, IDRamal, pk, X, Y) VALUES ('POINT (150 0)', 7, 'R1', 1, 150, 150, 0);
+UPDATE Ventosas SET IDEstacion = 7;", MDT)
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.Tool_MoverEstacion")
+            Clic(h, t, 60, 60)
+            Clic(h, t, 150, 0.5)
+            Clic(h, t, 50, 0.5, 1)
+            Assert.Empty(d.Seen)
+        End Using
+        Assert.InRange(CDbl(h.Scalar("SELECT pk FROM Estaciones")), 49, 51)
+        Assert.InRange(CDbl(h.Scalar("SELECT X FROM Estaciones")), 49, 51)
+        Assert.Equal("A1", h.Scalar("SELECT IDArc FROM Ventosas"))
+        Assert.InRange(CDbl(h.Scalar("SELECT pk FROM Ventosas")), 49, 51)
+        Assert.Equal(80.0, CDbl(h.Scalar("SELECT pk FROM Desagues")), 3)
+    End Sub
+
 End Class
 Partial Public Class MapToolsTests
     Friend Shared Function Dump(h As TestHost) As String
