@@ -11,7 +11,7 @@ Imports Xunit
 ''' sample network R1: N1 (RES, 0 0) -A1- N2 (100 0) -A2- N3 (200 0), and N2 -A3- N4 (HID, 100 100). The main
 ''' branch 1 (flag N3) holds A1, A2; A3 has no branch yet.
 ''' </summary>
-Partial Public Class MapToolsTests
+Public Class MapToolsTests
 
     Private Const RED As String = "INSERT INTO Meta (nomRed) VALUES ('R1');
 ALTER TABLE Nodos ADD COLUMN TIPUS_RED TEXT; ALTER TABLE Nodos ADD COLUMN idRamalGen INTEGER; ALTER TABLE Nodos ADD COLUMN FlagNode INTEGER;
@@ -265,24 +265,33 @@ UPDATE Ventosas SET IDEstacion = 7;", MDT)
         Assert.Equal(80.0, CDbl(h.Scalar("SELECT pk FROM Desagues")), 3)
     End Sub
 
-End Class
-Partial Public Class MapToolsTests
-    Friend Shared Function Dump(h As TestHost) As String
-        Dim s As String = ""
-        For Each t In {"Arcos", "Nodos"}
-            Using c As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & h.GeoPath), cmd = c.CreateCommand()
-                c.Open()
-                cmd.CommandText = "SELECT * FROM " & t
-                Using r = cmd.ExecuteReader()
-                    While r.Read()
-                        For i = 0 To r.FieldCount - 1
-                            If Not IsDBNull(r(i)) Then s &= r.GetName(i) & "=" & CStr(r(i)) & " "
-                        Next
-                        s &= vbLf
-                    End While
-                End Using
-            End Using
-        Next
-        Return s
-    End Function
+    <Fact>
+    Public Sub PK_of_a_point_beside_an_arc_is_its_projection_along_the_branch()
+        Dim h = Muestra()
+        Dim oProj As New cProjecte(g_oGlobals.sConnString, "R1", g_oGlobals)
+        g_oGlobalsArcGis.GetArcosVerticesSegments(oProj, Nothing, "A2", "1", True)
+        Assert.Equal(150.0, oProj.GetArco2("A2").GetPk(150, 3), 3)
+    End Sub
+
+    <Fact>
+    Public Sub An_element_between_profile_vertices_lands_on_the_profile_pipe_line()
+        Dim h = Muestra(PERFIL)
+        Dim oProj As New cProjecte(g_oGlobals.sConnString, "R1", g_oGlobals)
+        g_oGlobalsArcGis.AddElementoPerfilPlanta(oProj, oProj.lTab_Ramals(0), 50, cGlobalsArcMap.tipoElementPerfilPlanta.Ventosa)
+        Dim sShape As String = CStr(h.Scalar("SELECT CAST(SHAPE AS TEXT) FROM Perfiles_PT"))
+        Dim lXY = Text.RegularExpressions.Regex.Matches(sShape, "-?[0-9.]+").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) Double.Parse(m.Value, CultureInfo.InvariantCulture)).ToList()
+        Assert.Equal(50.0, lXY(0), 3)
+        Assert.Equal(-201.5, lXY(1), 3)
+    End Sub
+
+    <Fact>
+    Public Sub Deleting_an_element_without_a_profile_point_leaves_the_profile_points()
+        Dim h = Muestra(ELEMENTOS & "UPDATE Desagues SET ID_PerfilPT = NULL;")
+        Using d As New Dialogs()
+            Clic(h, Activa(h, "VELROLIX.Tool_DeleteVentosaDesague"), 80, 0.5)
+        End Using
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Desagues"))
+        Assert.Equal(2L, h.Scalar("SELECT COUNT(*) FROM Perfiles_PT"))
+    End Sub
+
 End Class
