@@ -113,6 +113,7 @@ CREATE TABLE Nodos (
     EMI_IDPAR TEXT COLLATE NOCASE,
     EN_STATUS INTEGER,
     Explotacio TEXT COLLATE NOCASE,
+    FlagNode INTEGER,
     Hmax DOUBLE,
     HRiego DOUBLE,
     ID INTEGER,
@@ -125,6 +126,7 @@ CREATE TABLE Nodos (
     FlagNode INTEGER,
     idRamalGen INTEGER,
     IDRamal INTEGER,
+    idRamalGen INTEGER,
     label TEXT COLLATE NOCASE,
     Layer TEXT COLLATE NOCASE,
     Length_3D DOUBLE,
@@ -445,7 +447,17 @@ CREATE TABLE Hidrantes (
     RED TEXT COLLATE NOCASE,
     sguid TEXT COLLATE NOCASE,
     TAG TEXT COLLATE NOCASE,
-    TIPUS TEXT COLLATE NOCASE
+    TIPUS TEXT COLLATE NOCASE,
+    -- read by cHidrantes (the hydrant list of the SDO build)
+    contratista TEXT COLLATE NOCASE,
+    executat TEXT COLLATE NOCASE,
+    IDRamal INTEGER,
+    NTomas INTEGER,
+    obra TEXT COLLATE NOCASE,
+    obs TEXT COLLATE NOCASE,
+    pk DOUBLE,
+    projecte TEXT COLLATE NOCASE,
+    Ramal TEXT COLLATE NOCASE
 );
 
 CREATE TABLE Parcelas (
