@@ -18,7 +18,7 @@ Public Class HydraulicJobsTests
     Private Function MuestraSql(ByVal bPMin As Boolean) As String
         Dim ci = Globalization.CultureInfo.InvariantCulture
         Dim sb As New Text.StringBuilder
-        sb.AppendLine("ALTER TABLE Nodos ADD COLUMN TIPUS_RED TEXT; ALTER TABLE Nodos ADD COLUMN Q_user DOUBLE; ALTER TABLE Nodos ADD COLUMN Sector INTEGER;")
+        sb.AppendLine("ALTER TABLE Nodos ADD COLUMN Q_user DOUBLE; ALTER TABLE Nodos ADD COLUMN Sector INTEGER;")
         sb.AppendLine("ALTER TABLE Arcos ADD COLUMN TUB_DINT DOUBLE; ALTER TABLE Arcos ADD COLUMN TUB_Rugosidad DOUBLE; ALTER TABLE Arcos ADD COLUMN Q_User DOUBLE;")
         sb.AppendLine("ALTER TABLE Parcelas ADD COLUMN ID_ARQUETA TEXT; ALTER TABLE Parcelas ADD COLUMN AREA_NETA DOUBLE;")
         sb.AppendLine("INSERT INTO TAB_TUBERIAS (Referencia, DN, Dint, Coste, Rugosidad, PMaxima, Utilisar) VALUES ('PE200', 200, 200, 30, 140, 0, 1), ('PE150', 150, 150, 20, 140, 0, 1);")
