@@ -8,7 +8,8 @@ Imports Xunit
 
 ''' <summary>
 ''' The map tools of the branches toolbar (J22-J32), activated and clicked on the map panel as the host does, on a
-''' sample network R1: N1 (RES, 0 0) -A1- N2 (100 0) -A2- N3 (REP, 200 0), and N2 -A3- N4 (HID, 100 100). The main
+''' sample network R1: N1 (RES, 0 0) -A1- N2 (100 0) -A2- N3 (REP, 200 0), N2 -A3- N4 (HID, 100 100) and its service
+''' line N4 -A4 (T)- N5 (TOM, 150 100). The main
 ''' branch 1 (flag N3) holds A1, A2 (A2's end PK not stored yet); A3 has no branch yet.
 ''' </summary>
 Public Class MapToolsTests
@@ -18,11 +19,13 @@ INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, TIPUS_RED, X, Y, Z, PMin, IDRamal,
  ('POINT ZM (0 0 100 NaN)', 'N1', 'RES', 'R1', 'R1', 0, 0, 100, 30, 1, -1, 0),
  ('POINT ZM (100 0 99 NaN)', 'N2', 'NUS', 'R1', '', 100, 0, 99, 30, 1, -1, 0),
  ('POINT ZM (200 0 98 NaN)', 'N3', 'REP', 'R1', '', 200, 0, 98, 30, 1, 1, 1),
- ('POINT ZM (100 100 97 NaN)', 'N4', 'HID', 'R1', '', 100, 100, 97, 30, -1, -1, 0);
+ ('POINT ZM (100 100 97 NaN)', 'N4', 'HID', 'R1', '', 100, 100, 97, 30, -1, -1, 0),
+ ('POINT ZM (150 100 97 NaN)', 'N5', 'TOM', 'R1', '', 150, 100, 97, 30, -1, -1, 0);
 INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN, pk_ini, pk_fin) VALUES
  ('LINESTRING Z (0 0 100, 100 0 99)', 'A1', 'N1', 'N2', 'R', 'R1', 1, 'PE200', 200, 0, 100),
  ('LINESTRING Z (100 0 99, 200 0 98)', 'A2', 'N2', 'N3', 'R', 'R1', 1, 'PE200', 200, 100, 0),
- ('LINESTRING Z (100 0 99, 100 100 97)', 'A3', 'N2', 'N4', 'R', 'R1', -1, 'PE110', 110, 0, 100);
+ ('LINESTRING Z (100 0 99, 100 100 97)', 'A3', 'N2', 'N4', 'R', 'R1', -1, 'PE110', 110, 0, 100),
+ ('LINESTRING Z (100 100 97, 150 100 97)', 'A4', 'N4', 'N5', 'T', 'R1', -1, 'PE32', 32, 0, 50);
 INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal', 0);"
 
     ''' <summary>The drawn profile of branch 1 (as J04 draws it) below the plan: x = PK, y = Z - 300; pipe 1 m deep.</summary>
@@ -94,6 +97,17 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
         Assert.Equal(-1L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N4'"))
         Assert.Equal(-1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A3'"))
         Assert.Equal(1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A2'"))
+    End Sub
+
+    <Fact>
+    Public Sub A_tertiary_branch_Ctrl_Shift_stays_on_the_outlet_and_takes_its_service_line()
+        Dim h = Muestra()
+        Using d As New Dialogs("3")
+            Clic(h, Activa(h, "VELROLIX.Tool_Ramal"), 150, 100, 3)
+        End Using
+        Assert.Equal(3L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N5'"))
+        Assert.Equal(3L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A4'"))
+        Assert.Equal(-1L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N4'"))
     End Sub
 
     <Fact>
