@@ -341,6 +341,94 @@ Module MODGIS_F
 
 #End Region
 
+#Region "Google Earth"
+
+    ''' <summary>
+    ''' The symbology of the KML group layer as a layer file (.lyr): layer files are the host's format,
+    ''' which is not written here; the status bar says so and the file is left as it is.
+    ''' </summary>
+    Public Sub SaveKMLLyrFile(ByVal sLyrFile As String)
+        g_oGlobalsArcGis.oStatusBar.Message(0) = "No se guarda la simbología en " & sLyrFile
+    End Sub
+
+    ''' <summary>
+    ''' Writes the features of the layers inside the group layer KML (the group that sLyrFile loads) to
+    ''' the Google Earth file sKmzFile (a zip holding doc.kml): one folder per layer, one placemark per
+    ''' feature, named by its first text field, in WGS 84 longitude/latitude.
+    ''' </summary>
+    Public Sub ExportKMZ(ByVal sLyrFile As String, ByVal sKmzFile As String)
+        Dim oWGS84 As ISpatialReference = GetSpatialReferenceFromEPSG(4326)
+        Dim ci As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+        Dim sb As New System.Text.StringBuilder
+        sb.AppendLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sb.AppendLine("<kml xmlns=""http://www.opengis.net/kml/2.2""><Document><name>" & Security.SecurityElement.Escape(g_oGlobals.sSimulName) & "</name>")
+        For Each oLayer As ILayer In GetMapLayers(g_oGlobalsArcGis.oMxDoc.FocusMap, "KML")
+            Dim oFLayer As IFeatureLayer = TryCast(oLayer, IFeatureLayer)
+            If oFLayer Is Nothing OrElse oFLayer.FeatureClass Is Nothing OrElse Not oFLayer.Visible Then Continue For
+            sb.AppendLine("<Folder><name>" & Security.SecurityElement.Escape(oLayer.Name) & "</name>")
+            Dim oCursor As IFeatureCursor = oFLayer.Search(Nothing, False)
+            Dim iName As Integer = -1
+            For i As Integer = 0 To oCursor.Fields.FieldCount - 1
+                If oCursor.Fields.Field(i).Type = esriFieldType.esriFieldTypeString Then iName = i : Exit For
+            Next
+            Dim oFeature As IFeature = oCursor.NextFeature
+            Do While Not oFeature Is Nothing
+                Dim oShape As IGeometry = oFeature.ShapeCopy
+                If Not oShape Is Nothing AndAlso Not oShape.IsEmpty Then
+                    oShape.Project(oWGS84)
+                    Dim sName As String = IIf(iName >= 0, CStr(oFeature.Value(iName) & ""), CStr(oFeature.OID))
+                    sb.Append("<Placemark><name>" & Security.SecurityElement.Escape(sName) & "</name>")
+                    sb.Append(KmlGeometry(oShape, ci))
+                    sb.AppendLine("</Placemark>")
+                End If
+                oFeature = oCursor.NextFeature
+            Loop
+            sb.AppendLine("</Folder>")
+        Next
+        sb.AppendLine("</Document></kml>")
+        Dim sPath As String = RutaLocal(sKmzFile)
+        If File.Exists(sPath) Then File.Delete(sPath)
+        Using oZip As System.IO.Compression.ZipArchive = New System.IO.Compression.ZipArchive(File.Create(sPath), System.IO.Compression.ZipArchiveMode.Create)
+            Using w As New StreamWriter(oZip.CreateEntry("doc.kml").Open(), New System.Text.UTF8Encoding(False))
+                w.Write(sb.ToString)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>The KML element of a geometry: a point, a line per part, or a polygon per ring.</summary>
+    Private Function KmlGeometry(ByVal oShape As IGeometry, ByVal ci As Globalization.CultureInfo) As String
+        If TypeOf oShape Is IPoint Then
+            Dim p As IPoint = oShape
+            Return "<Point><coordinates>" & p.X.ToString(ci) & "," & p.Y.ToString(ci) & "</coordinates></Point>"
+        End If
+        Dim lParts As New List(Of IPointCollection)
+        Dim oColl As IGeometryCollection = TryCast(oShape, IGeometryCollection)
+        If oColl Is Nothing Then
+            lParts.Add(TryCast(oShape, IPointCollection))
+        Else
+            For i As Integer = 0 To oColl.GeometryCount - 1
+                lParts.Add(TryCast(oColl.Geometry(i), IPointCollection))
+            Next
+        End If
+        Dim bPolygon As Boolean = TypeOf oShape Is IPolygon
+        Dim sb As New System.Text.StringBuilder("<MultiGeometry>")
+        For Each oPC As IPointCollection In lParts
+            If oPC Is Nothing Then Continue For
+            Dim lCoords As New List(Of String)
+            For i As Integer = 0 To oPC.PointCount - 1
+                lCoords.Add(oPC.Point(i).X.ToString(ci) & "," & oPC.Point(i).Y.ToString(ci))
+            Next
+            If bPolygon Then
+                sb.Append("<Polygon><outerBoundaryIs><LinearRing><coordinates>" & String.Join(" ", lCoords) & "</coordinates></LinearRing></outerBoundaryIs></Polygon>")
+            Else
+                sb.Append("<LineString><coordinates>" & String.Join(" ", lCoords) & "</coordinates></LineString>")
+            End If
+        Next
+        Return sb.Append("</MultiGeometry>").ToString
+    End Function
+
+#End Region
+
 #Region "Rasters"
 
     ''' <summary>

@@ -101,6 +101,17 @@ Module ModF
     ''' <summary>Shift bit of the Shift argument of the tools' mouse events.</summary>
     Public Const vbShiftMask As Integer = 1
 
+    ''' <summary>
+    ''' True when the current project (simulation) can be worked on: its geodatabase exists and its
+    ''' network classes open. Otherwise, with bAvisa, the user is told which project is missing.
+    ''' </summary>
+    Public Function CheckCurrentSimul(ByVal bAvisa As Boolean) As Boolean
+        If g_oGlobals Is Nothing OrElse g_oGlobalsArcGis Is Nothing Then Return False
+        If g_oGlobalsArcGis.GetProjectFClasses(False) Then Return True
+        If bAvisa Then MsgBox("No se encuentra el proyecto " & g_oGlobals.sGeoPath, MsgBoxStyle.Exclamation, "SIGOPRAM")
+        Return False
+    End Function
+
     ''' <summary>A path of the add-in (written with "\") with this system's folder separator.</summary>
     Public Function RutaLocal(ByVal sPath As String) As String
         If sPath Is Nothing Then Return Nothing
