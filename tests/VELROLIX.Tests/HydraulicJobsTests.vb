@@ -107,7 +107,7 @@ Public Class HydraulicJobsTests
     ''' <summary>Closes the forms a job left open (the next test starts them anew).</summary>
     Private Sub CerrarFormularios()
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Close()
+            If f.Text = "Host" Then f.Hide() Else f.Close()
         Next
     End Sub
 
@@ -142,7 +142,7 @@ Public Class HydraulicJobsTests
     End Function
 
     <Fact>
-    Public Sub J41_J44_scenario_pressures_of_the_chosen_program_and_of_the_stored_scenario()
+    Public Sub J41_scenario_pressures_of_the_chosen_program()
         Dim oHost = Arranca(False)
         Using oDlg As New Dialogs()
             Try
@@ -159,12 +159,24 @@ Public Class HydraulicJobsTests
                 Assert.Equal(38.279, CDbl(oHost.Scalar("SELECT Nod_PDinamica FROM Nodos WHERE IDNode='N3'")), 2)
                 ' 10 l/s stored in m3/s.
                 Assert.Equal(0.01, CDbl(oHost.Scalar("SELECT TUB_Q FROM Arcos WHERE IDArc='A2'")), 4)
+            Finally
+                CerrarFormularios()
+            End Try
+        End Using
+    End Sub
 
-                ' J44: with sector 1 unticked every outlet is closed; the stored scenario (EN_Status)
+    <Fact>
+    Public Sub J44_stored_scenario_is_written_to_the_nodes_and_its_pressures_recomputed()
+        Dim oHost = Arranca(False)
+        Using oDlg As New Dialogs()
+            Try
+                Dim oForm = AbreCombinaTurnos(oHost)
+                ' With sector 1 unticked every outlet is closed; the stored scenario (EN_Status)
                 ' gives the static pressures 130 - 95 = 35 and 130 - 90 = 40.
                 oForm.DataGridView1.Rows(0).Cells("S1").Value = False
                 oForm.DataGridView1.Rows(0).Selected = True
                 Pulsa(oForm, "cmdCalcularPresiones")
+                oHost.Execute("UPDATE Nodos SET Nod_PDinamica = -1")
                 Pulsa(oForm, "Button1")
                 Assert.Equal(0L, CLng(oHost.Scalar("SELECT EN_Status FROM Nodos WHERE IDNode='N3'")))
                 Assert.Equal(35.0, CDbl(oHost.Scalar("SELECT Nod_PDinamica FROM Nodos WHERE IDNode='N2'")), 3)
