@@ -27,7 +27,7 @@ Module ModNetClass
     ''' project gets the open outlets' demands (Q_user, else Qn, l/s), the sources at Z plus
     ''' PL_SourceHead or PMin, each arc as a pipe (length plus the network's share of minor losses,
     ''' the project's head-loss formula) and each VRP as a PRV set at its EN_Setting (its PMin when
-    ''' none). Results go to the nodes (NOD_PDinamica) and arcs (TUB_Q in l/s) and, with
+    ''' none). Results go to the nodes (NOD_PDinamica) and arcs (TUB_Q, m3/s as Arcos keeps it) and, with
     ''' bGrabaResultados, to Nodos.Nod_PDinamica and Arcos TUB_Q (m3/s), TUB_Velocidad,
     ''' TUB_PDinamica. Returns the toolkit's code (0: solved).
     ''' </summary>
@@ -78,7 +78,7 @@ Module ModNetClass
                     If oA Is Nothing Then Continue For
                     Dim dQ As Double
                     clsEPANET.ENgetlinkvalue(i, clsEPANET.EN_FLOW, dQ)
-                    oA.TUB_Q = dQ
+                    oA.TUB_Q = dQ / 1000
                 Next
             End If
             clsEPANET.ENcloseH()
@@ -169,8 +169,8 @@ Module ModNetClass
         Do Until oFt Is Nothing
             Dim oA As cArcos = Nothing
             If dicA.TryGetValue(CStr(FieldVal(oFt, "IDArc", "")), oA) Then
-                oFt.Value(oFt.Fields.FindField("TUB_Q")) = oA.TUB_Q / 1000
-                If oA.TUB_DInt > 0 Then oFt.Value(oFt.Fields.FindField("TUB_Velocidad")) = Math.Abs(oA.TUB_Q / 1000) / (Math.PI * (oA.TUB_DInt / 1000) ^ 2 / 4)
+                oFt.Value(oFt.Fields.FindField("TUB_Q")) = oA.TUB_Q
+                If oA.TUB_DInt > 0 Then oFt.Value(oFt.Fields.FindField("TUB_Velocidad")) = Math.Abs(oA.TUB_Q) / (Math.PI * (oA.TUB_DInt / 1000) ^ 2 / 4)
                 oFt.Value(oFt.Fields.FindField("TUB_PDinamica")) = oA.lNodesArc(1).NOD_PDinamica
                 oCursor.UpdateFeature(oFt)
             End If
