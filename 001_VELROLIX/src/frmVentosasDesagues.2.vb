@@ -24,7 +24,7 @@ Partial Public Class frmVentosasDesagues
         culture = CType(Application.CurrentCulture.Clone(), System.Globalization.CultureInfo)
         culture.NumberFormat.NumberDecimalSeparator = ","
         culture.NumberFormat.NumberGroupSeparator = "."
-        Application.CurrentCulture = culture
+        System.Threading.Thread.CurrentThread.CurrentCulture = culture
 
         ' The form is only filled when the geodatabase path is set, because SetUpForm reads the
         ' profile table from it.

@@ -21,7 +21,7 @@ Partial Public Class frmVentosasDesagues
         ' dialog still keeps the changed settings.
         ActualizaPerfilConfig(oTab_PerfilConfig)
         oTab_PerfilConfig.GuardarConfiguracion()
-        Application.CurrentCulture = oCultureInfo
+        System.Threading.Thread.CurrentThread.CurrentCulture = oCultureInfo
 
         Dim c As DialogResult
         If chkTrazarTuberia.Checked Then

@@ -331,7 +331,7 @@ Partial Public Class frmVentosasDesagues
         Culture = CType(Application.CurrentCulture.Clone(), System.Globalization.CultureInfo)
         Culture.NumberFormat.NumberDecimalSeparator = ","
         Culture.NumberFormat.NumberGroupSeparator = "."
-        Application.CurrentCulture = Culture
+        System.Threading.Thread.CurrentThread.CurrentCulture = Culture
 
         Dim sRed As String = m_oProjecte.sRED
         Dim oPerfil As New cPerfilesL(m_oProjecte)
@@ -553,7 +553,7 @@ Partial Public Class frmVentosasDesagues
             Culture = CType(Application.CurrentCulture.Clone(), System.Globalization.CultureInfo)
             Culture.NumberFormat.NumberDecimalSeparator = ","
             Culture.NumberFormat.NumberGroupSeparator = "."
-            Application.CurrentCulture = Culture
+            System.Threading.Thread.CurrentThread.CurrentCulture = Culture
 
             Dim lVentosas As List(Of cVentosas)
             Dim oVentosa As cVentosas = New cVentosas(g_oGlobals.sGeoPath)

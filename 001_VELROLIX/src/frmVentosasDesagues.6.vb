@@ -337,7 +337,7 @@ Partial Public Class frmVentosasDesagues
             DirectCast(System.Windows.Forms.Application.CurrentCulture.Clone(), System.Globalization.CultureInfo)
             theNewCinfo.NumberFormat.NumberDecimalSeparator = ","
             theNewCinfo.NumberFormat.NumberGroupSeparator = "."
-            System.Windows.Forms.Application.CurrentCulture = theNewCinfo
+            System.Threading.Thread.CurrentThread.CurrentCulture = theNewCinfo
 
             Dim oDes As New cDesagues(g_oGlobals.sGeoPath)
             Dim lD As List(Of cDesagues) = oDes.GetListOfDesagues("")

@@ -19,7 +19,7 @@ Partial Public Class frmVentosasDesagues
         Dim oCultureInfo = CType(System.Windows.Forms.Application.CurrentCulture.Clone(), System.Globalization.CultureInfo)
         oCultureInfo.NumberFormat.NumberDecimalSeparator = ","
         oCultureInfo.NumberFormat.NumberGroupSeparator = "."
-        System.Windows.Forms.Application.CurrentCulture = oCultureInfo
+        System.Threading.Thread.CurrentThread.CurrentCulture = oCultureInfo
 
         Dim dDensidadTerreno As Double
         Dim dCoeficienteSeguridad As Double

@@ -49,12 +49,6 @@ Public Class ProfileJobsTests
         ' The host window owns the form (TestHost makes none).
         h.App.MainWindow = New Form()
         h.App.MainWindow.CreateControl()
-        ' The form parses its boxes ("2,3") with a comma culture it gives Application.CurrentCulture, whose setter
-        ' Mono ignores: the thread takes that culture here, as on the Spanish desktop the add-in is made for.
-        Dim oCultura = CType(CultureInfo.InvariantCulture.Clone(), CultureInfo)
-        oCultura.NumberFormat.NumberDecimalSeparator = ","
-        oCultura.NumberFormat.NumberGroupSeparator = "."
-        Threading.Thread.CurrentThread.CurrentCulture = oCultura
         theRedesListCtrl.RefreshRedes()
         theRedesListCtrl.cbxSimuls.SelectedItem = "R1"
         h.Command("VELROLIX.cmdPerfilesVentosasDesagues").OnClick()
@@ -67,7 +61,7 @@ Public Class ProfileJobsTests
         Return f
     End Function
 
-    ''' <summary>Closes the form and gives the thread back its culture.</summary>
+    ''' <summary>Closes the form and gives the thread back the culture the form changed (comma decimals).</summary>
     Private Shared Sub Cierra(f As frmVentosasDesagues)
         f.Close()
         Threading.Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
