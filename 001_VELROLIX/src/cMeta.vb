@@ -10,7 +10,7 @@ Public Class cMeta
     Public Property bUsaVarp As Boolean
     Public Property ClementToma As Integer
     Public Property dPercentPerdSing As Double
-    Public Property spAplica As String
+    Public Property spAplica As Integer
     ''' <summary>False when the Meta table could not be read.</summary>
     Public Property bValidat As Boolean = True
     Public Property DeltaN As Double
@@ -56,7 +56,7 @@ Public Class cMeta
             o.bUsaVarp = CInt(DRVal(oRow, "UsaVarP", 0)) <> 0
             o.ClementToma = DRVal(oRow, "ClementToma", 0)
             o.dPercentPerdSing = DRVal(oRow, "PercentPerdSing", 0)
-            o.spAplica = DRVal(oRow, "SPAplica", "")
+            o.spAplica = DRVal(oRow, "SPAplica", 0)
             o.DeltaN = DRVal(oRow, "DeltaN", 0)
             o.DeltaH = DRVal(oRow, "DeltaH", 0)
             o.PMinH = DRVal(oRow, "PMinH", 0)

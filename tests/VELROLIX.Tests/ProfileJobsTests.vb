@@ -81,6 +81,9 @@ Public Class ProfileJobsTests
             Dim f = AbreFormulario(h)
             Try
                 Assert.Equal(2, f.lstRamales.Items.Count)
+                f.chkUbicaPE.Checked = True
+                f.chkUbicaNodos.Checked = True
+                f.chkRepresentaPiezometricas.Checked = True
                 Pulsa(f, f.TabPage7, f.cmdOK)
                 Assert.Empty(d.Seen)
             Finally
