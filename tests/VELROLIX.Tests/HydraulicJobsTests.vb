@@ -13,38 +13,10 @@ Imports Xunit
 ''' </summary>
 Public Class HydraulicJobsTests
 
-    ''' <summary>The columns (upper case) of a table of the project template geo.mdb.</summary>
-    Private Function ColumnasPlantilla(ByVal sTabla As String) As HashSet(Of String)
-        Dim h As New HashSet(Of String)
-        Using c As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Datos", "DefSimul", "geo.mdb")), cmd = c.CreateCommand()
-            c.Open()
-            cmd.CommandText = "PRAGMA table_info(" & sTabla & ")"
-            Using r = cmd.ExecuteReader()
-                While r.Read()
-                    h.Add(CStr(r("name")).ToUpperInvariant)
-                End While
-            End Using
-        End Using
-        Return h
-    End Function
-
     ''' <summary>SQL of the sample rows (R1 and R2); with bPMin only R1, with its design flows and the plot under N3.</summary>
     Private Function MuestraSql(ByVal bPMin As Boolean) As String
         Dim ci = Globalization.CultureInfo.InvariantCulture
         Dim sb As New Text.StringBuilder
-<<<<<<< HEAD
-        sb.AppendLine("ALTER TABLE Nodos ADD COLUMN Q_user DOUBLE; ALTER TABLE Nodos ADD COLUMN Sector INTEGER;")
-        sb.AppendLine("ALTER TABLE Arcos ADD COLUMN TUB_DINT DOUBLE; ALTER TABLE Arcos ADD COLUMN TUB_Rugosidad DOUBLE; ALTER TABLE Arcos ADD COLUMN Q_User DOUBLE;")
-        sb.AppendLine("ALTER TABLE Parcelas ADD COLUMN ID_ARQUETA TEXT; ALTER TABLE Parcelas ADD COLUMN AREA_NETA DOUBLE;")
-=======
-        ' Columns the sample uses that the template may lack.
-        For Each sCol In {"Nodos.TIPUS_RED TEXT", "Nodos.Q_user DOUBLE", "Nodos.Sector INTEGER", "Arcos.TUB_DINT DOUBLE",
-                          "Arcos.TUB_Rugosidad DOUBLE", "Arcos.Q_User DOUBLE", "Parcelas.ID_ARQUETA TEXT", "Parcelas.AREA_NETA DOUBLE",
-                          "Meta.Tipo_red INTEGER", "Patrones_Reg.HRiego DOUBLE", "Patrones_Reg.DRiego DOUBLE", "Patrones_Reg.Mes INTEGER"}
-            Dim sTabla As String = sCol.Split("."c)(0), sNombre As String = sCol.Split("."c)(1).Split(" "c)(0)
-            If Not ColumnasPlantilla(sTabla).Contains(sNombre.ToUpperInvariant) Then sb.AppendLine("ALTER TABLE " & sTabla & " ADD COLUMN " & sCol.Split("."c)(1) & ";")
-        Next
->>>>>>> h/hyd
         sb.AppendLine("INSERT INTO TAB_TUBERIAS (Referencia, DN, Dint, Coste, Rugosidad, PMaxima, Utilisar) VALUES ('PE200', 200, 200, 30, 140, 0, 1), ('PE150', 150, 150, 20, 140, 0, 1);")
         Dim Nodo = Sub(id As String, red As String, t As String, x As Double, z As Double, pmin As Double, hmax As Double, turno As Integer, q As Double)
                        sb.AppendLine(String.Format(ci,

@@ -303,16 +303,6 @@ Public Class NetworkModelTests
                                cmd.ExecuteNonQuery()
                            End Using
                        End Sub
-            For Each sCol In {"HRiego DOUBLE", "DRiego DOUBLE", "Mes INTEGER"}
-                Try
-                    Exec("ALTER TABLE Patrones_Reg ADD COLUMN " & sCol)
-                Catch ex As SqliteException
-                End Try
-            Next
-            Try
-                Exec("CREATE TABLE TAB_Dotaciones (OBJECTID INTEGER PRIMARY KEY, ID_HID INTEGER, M1 DOUBLE, M2 DOUBLE, M3 DOUBLE, M4 DOUBLE, M5 DOUBLE, M6 DOUBLE, M7 DOUBLE, M8 DOUBLE, M9 DOUBLE, M10 DOUBLE, M11 DOUBLE, M12 DOUBLE)")
-            Catch ex As SqliteException
-            End Try
             Exec("INSERT INTO Patrones_Reg (ID_REG, ID_HID, ID_DOT, QCoberturaTotal, HRiego, DRiego, Mes, IncArea) VALUES ('1', '1', '1', 10, 10, 30, 7, 0)")
             Exec("INSERT INTO TAB_Dotaciones (ID_HID, M1, M2, M3, M4, M5, M6, M7, M8, M9, M10, M11, M12) VALUES (1, 0, 0, 0, 0, 0, 0, 1080, 0, 0, 0, 0, 0)")
             For Each sNod In {"N4", "N5"}

@@ -15,6 +15,9 @@
 -- arcs of the network; Arcos and Nodos share the fields the network code reads on either
 CREATE TABLE Arcos (
     OBJECTID INTEGER PRIMARY KEY,
+    TUB_DINT DOUBLE,
+    TUB_Rugosidad DOUBLE,
+    Q_User DOUBLE,
     SHAPE POLYLINE,
     AGRUPACIO TEXT COLLATE NOCASE,
     CFC INTEGER,
@@ -98,6 +101,8 @@ CREATE TABLE Arcos (
 -- nodes of the network; see Arcos
 CREATE TABLE Nodos (
     OBJECTID INTEGER PRIMARY KEY,
+    Q_user DOUBLE,
+    Sector INTEGER,
     SHAPE POINT,
     AGRUPACIO TEXT COLLATE NOCASE,
     CFC INTEGER,
@@ -460,6 +465,8 @@ CREATE TABLE Hidrantes (
 
 CREATE TABLE Parcelas (
     OBJECTID INTEGER PRIMARY KEY,
+    ID_ARQUETA TEXT COLLATE NOCASE,
+    AREA_NETA DOUBLE,
     SHAPE POLYGON,
     AGRUPACIO TEXT COLLATE NOCASE,
     CFC INTEGER,
@@ -879,6 +886,7 @@ CREATE TABLE Arcos_T (
 -- one row per network (nomRed); columns from the project code that reads it with the network classes
 CREATE TABLE Meta (
     OBJECTID INTEGER PRIMARY KEY,
+    Tipo_red INTEGER,
     AGRUPACIO TEXT COLLATE NOCASE,
     CFC INTEGER,
     Clementtoma INTEGER,
