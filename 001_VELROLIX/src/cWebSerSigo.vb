@@ -18,7 +18,7 @@ Public Class WebSerSigo(Of T)
             'Creamos el cliente para conectar al servidor
             Dim client = New RestClient
             With client
-                .BaseUrl = New Uri("https://webservices.example/SigopramWS/")
+                .BaseUrl = New Uri(My.Settings.sWebServiceUrl)
             End With
 
 

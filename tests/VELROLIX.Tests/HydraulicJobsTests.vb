@@ -166,6 +166,25 @@ Public Class HydraulicJobsTests
     End Sub
 
     <Fact>
+    Public Sub J43_EPANET_export_asks_the_web_service_and_stops_at_its_licence_refusal()
+        Dim oHost = Arranca(False)
+        Using oServer As New StandInServer("WebServiceStandIn.exe"), oDlg As New Dialogs()
+            VELROLIX.My.MySettings.Default.sWebServiceUrl = "http://127.0.0.1:" & oServer.Port & "/SigopramWS/"
+            Try
+                Dim oForm = AbreCombinaTurnos(oHost)
+                oForm.DataGridView1.Rows(0).Selected = True
+                Pulsa(oForm, "cmdExportEPANET")
+                ' The service refuses the licence: its message is shown and the .inp stays empty.
+                Assert.Contains(oDlg.Seen, Function(s) s.Contains("Licencia no válida"))
+                Assert.Equal(0L, New IO.FileInfo(g_oGlobals.sENNetFile).Length)
+            Finally
+                VELROLIX.My.MySettings.Default.Reload()
+                CerrarFormularios()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J42_programs_are_saved_one_row_per_ticked_sector()
         Dim oHost = Arranca(False)
         Using oDlg As New Dialogs()

@@ -1,3 +1,4 @@
+Imports System.Diagnostics
 Imports System.IO
 Imports System.Linq
 Imports System.Windows.Forms
@@ -22,6 +23,8 @@ Friend Class TestHost
     Public Sub New(Optional sql As String = "", Optional mdt As String = Nothing)
         Dim sDir = Path.Combine(Path.GetTempPath(), "sigo_" & Guid.NewGuid().ToString("N"), "Demo")
         Directory.CreateDirectory(sDir)
+        Directory.CreateDirectory(Path.Combine(sDir, "EPANET"))
+        Directory.CreateDirectory(Path.Combine(sDir, "Temp"))
         GeoPath = Path.Combine(sDir, "geo.mdb")
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Datos", "DefSimul", "geo.mdb"), GeoPath)
         If sql <> "" Then Execute(sql)
@@ -113,6 +116,33 @@ Friend Class Dialogs
     Public Sub Dispose() Implements IDisposable.Dispose
         m_timer.Stop()
         m_timer.Dispose()
+    End Sub
+
+End Class
+
+''' <summary>
+''' A local stand-in server of stubs/ (WebServiceStandIn.exe, PVGISStandIn.exe) on a free port of 127.0.0.1, started
+''' by the test that needs it and stopped when disposed (its stdin closes).
+''' </summary>
+Friend Class StandInServer
+    Implements IDisposable
+
+    Public ReadOnly Port As Integer
+    Private ReadOnly m_proc As Process
+
+    Public Sub New(ByVal exe As String)
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Port = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        m_proc = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, exe) & """ " & Port & " 300") With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
+        Assert.StartsWith("listening", m_proc.StandardOutput.ReadLine())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_proc.StandardInput.Close()
+        m_proc.WaitForExit(5000)
     End Sub
 
 End Class

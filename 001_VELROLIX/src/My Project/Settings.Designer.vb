@@ -137,6 +137,18 @@ Namespace My
                 Me("sEpanetPath") = value
             End Set
         End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:18731/SigopramWS/")>  _
+        Public Property sWebServiceUrl() As String
+            Get
+                Return CType(Me("sWebServiceUrl"),String)
+            End Get
+            Set
+                Me("sWebServiceUrl") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
