@@ -361,6 +361,51 @@ Partial Module modGIS_Editor
         Next
     End Sub
 
+    ''' <summary>
+    ''' Checks a drawn line before it is inserted in the network: the project node at each end
+    ''' (oStartNode, oEndNode: an empty node, IDNode Nothing, when there is none) and the arc each end
+    ''' lies on (oFirstArc, oLastArc). A line that touches the network only at its end was drawn
+    ''' against the flow: bEsReves is True and the ends are swapped. Returns the new arc (its network
+    ''' and its type from the types of its end nodes, GetArcTipus), or Nothing when the line touches
+    ''' no node or arc of the project.
+    ''' </summary>
+    Public Function GetInsertTramoArcTipus(ByVal oLine As IPolyline, ByVal oProj As cProjecte, ByRef bEsReves As Boolean, ByRef oStartNode As cNodos,
+                                           ByRef oEndNode As cNodos, ByRef oFirstArc As cArcos, ByRef oLastArc As cArcos) As cArcos
+        Dim dTol As Double = MODGIS_F.SearchTolerance()
+        Dim oPC As IPointCollection = oLine
+        Dim oP0 As IPoint = oPC.Point(0), oP1 As IPoint = oPC.Point(oPC.PointCount - 1)
+        oStartNode = NodoEn(oProj, oP0, dTol)
+        oEndNode = NodoEn(oProj, oP1, dTol)
+        oFirstArc = ArcoEn(oProj, oP0, dTol)
+        oLastArc = ArcoEn(oProj, oP1, dTol)
+        Dim bIni As Boolean = oStartNode.IDNode IsNot Nothing OrElse oFirstArc IsNot Nothing
+        Dim bFin As Boolean = oEndNode.IDNode IsNot Nothing OrElse oLastArc IsNot Nothing
+        If Not bIni And Not bFin Then Return Nothing
+        bEsReves = Not bIni And bFin
+        If bEsReves Then
+            Dim oNodTmp As cNodos = oStartNode : oStartNode = oEndNode : oEndNode = oNodTmp
+            Dim oArcTmp As cArcos = oFirstArc : oFirstArc = oLastArc : oLastArc = oArcTmp
+        End If
+        Dim oArc As New cArcos
+        oArc.RED = IIf(oStartNode.IDNode IsNot Nothing, oStartNode.RED, IIf(oFirstArc IsNot Nothing, oFirstArc?.RED, oProj.sRED))
+        Dim sStd As String = ""
+        Dim sTipoIni As String = IIf(oStartNode.IDNode IsNot Nothing, oStartNode.TIPUS, "NOD")
+        Dim sTipoFin As String = IIf(oEndNode.IDNode IsNot Nothing, oEndNode.TIPUS, "NOD")
+        oArc.TIPUS = g_oGlobalsArcGis.GetArcTipus(sTipoIni, sTipoFin, sStd, True, False)
+        oArc.shape = oLine
+        Return oArc
+    End Function
+
+    Private Function NodoEn(ByVal oProj As cProjecte, ByVal oP As IPoint, ByVal dTol As Double) As cNodos
+        Dim oNod As cNodos = oProj.lNodes.Find(Function(w) Math.Sqrt((w.X - oP.X) ^ 2 + (w.Y - oP.Y) ^ 2) <= dTol)
+        If oNod Is Nothing Then oNod = New cNodos
+        Return oNod
+    End Function
+
+    Private Function ArcoEn(ByVal oProj As cProjecte, ByVal oP As IPoint, ByVal dTol As Double) As cArcos
+        Return oProj.lArcos.Find(Function(w) Not w.shape Is Nothing AndAlso CType(w.shape, IProximityOperator).ReturnDistance(oP) <= dTol)
+    End Function
+
     Private Sub SetLengths(ByVal oFeature As IFeature, ByVal oPart As IPointCollection)
         Dim d2 As Double = 0, d3 As Double = 0
         For i As Integer = 1 To oPart.PointCount - 1
