@@ -6,7 +6,8 @@ Imports ESRI.ArcGIS.Geometry
 ''' <summary>
 ''' Network edits: whether a point joins several arcs, creating a node and splitting the arc under
 ''' it in two, the side of an arc a node is on, common trenches, groupings of exploitations, the
-''' network filter of the map, cutting plots, storing the classified topology.
+''' network filter of the map, cutting plots and updating groupings, checking a drawn line, storing
+''' the classified topology.
 ''' </summary>
 Partial Module modGIS_Editor
 
@@ -405,6 +406,30 @@ Partial Module modGIS_Editor
     Private Function ArcoEn(ByVal oProj As cProjecte, ByVal oP As IPoint, ByVal dTol As Double) As cArcos
         Return oProj.lArcos.Find(Function(w) Not w.shape Is Nothing AndAlso CType(w.shape, IProximityOperator).ReturnDistance(oP) <= dTol)
     End Function
+
+    ''' <summary>
+    ''' After plots were deleted or moved: the hydrants of each grouping of the list take again the
+    ''' exploitations of the plots left in it (EXPLOTACIO, joined with ",") and their number (NTomas);
+    ''' lParcelas are the project's plots as they are now.
+    ''' </summary>
+    Public Sub ActualizaAgrupacioesn2(ByVal lsAgrupaciones As List(Of String), ByVal lParcelas As List(Of cParcelas))
+        Dim oHid As IFeatureClass = g_oGlobalsArcGis.oHidFClass
+        If oHid Is Nothing OrElse lsAgrupaciones Is Nothing Then Exit Sub
+        For Each sAgr As String In lsAgrupaciones.Distinct
+            Dim lExplot As List(Of String) = lParcelas.Where(Function(w) String.Equals(w.AGRUPACIO, sAgr, StringComparison.OrdinalIgnoreCase) AndAlso w.EXPLOTACIO <> "") _
+                                                      .Select(Function(w) w.EXPLOTACIO).Distinct(StringComparer.OrdinalIgnoreCase).OrderBy(Function(w) w).ToList
+            Dim oQF As IQueryFilter = New QueryFilter
+            oQF.WhereClause = "AGRUPACIO='" & Replace(sAgr, "'", "''") & "'"
+            Dim oCursor As IFeatureCursor = oHid.Update(oQF, False)
+            Dim oFeature As IFeature = oCursor.NextFeature
+            Do While Not oFeature Is Nothing
+                SetValue(oFeature, "EXPLOTACIO", String.Join(",", lExplot))
+                SetValue(oFeature, "NTomas", lExplot.Count)
+                oCursor.UpdateFeature(oFeature)
+                oFeature = oCursor.NextFeature
+            Loop
+        Next
+    End Sub
 
     Private Sub SetLengths(ByVal oFeature As IFeature, ByVal oPart As IPointCollection)
         Dim d2 As Double = 0, d3 As Double = 0
