@@ -15,6 +15,9 @@
 -- arcs of the network; Arcos and Nodos share the fields the network code reads on either
 CREATE TABLE Arcos (
     OBJECTID INTEGER PRIMARY KEY,
+    TUB_DINT DOUBLE,
+    TUB_Rugosidad DOUBLE,
+    Q_User DOUBLE,
     SHAPE POLYLINE,
     AGRUPACIO TEXT COLLATE NOCASE,
     CFC INTEGER,
@@ -98,6 +101,8 @@ CREATE TABLE Arcos (
 -- nodes of the network; see Arcos
 CREATE TABLE Nodos (
     OBJECTID INTEGER PRIMARY KEY,
+    Q_user DOUBLE,
+    Sector INTEGER,
     SHAPE POINT,
     AGRUPACIO TEXT COLLATE NOCASE,
     CFC INTEGER,
@@ -266,7 +271,7 @@ CREATE TABLE Ventosas (
     OBJECTID INTEGER PRIMARY KEY,
     SHAPE POINT,
     BH DOUBLE,
-    DN DOUBLE,
+    DN TEXT COLLATE NOCASE,
     F DOUBLE,
     ID INTEGER,
     ID_PerfilPT INTEGER,
@@ -460,6 +465,8 @@ CREATE TABLE Hidrantes (
 
 CREATE TABLE Parcelas (
     OBJECTID INTEGER PRIMARY KEY,
+    ID_ARQUETA TEXT COLLATE NOCASE,
+    AREA_NETA DOUBLE,
     SHAPE POLYGON,
     AGRUPACIO TEXT COLLATE NOCASE,
     CFC INTEGER,
@@ -879,6 +886,7 @@ CREATE TABLE Arcos_T (
 -- one row per network (nomRed); columns from the project code that reads it with the network classes
 CREATE TABLE Meta (
     OBJECTID INTEGER PRIMARY KEY,
+    Tipo_red INTEGER,
     AGRUPACIO TEXT COLLATE NOCASE,
     CFC INTEGER,
     Clementtoma INTEGER,
@@ -952,8 +960,49 @@ CREATE TABLE Patrones_Reg (
     PerdFiltro DOUBLE,
     ErrTopo DOUBLE,
     QCoberturaTotal DOUBLE,
+    CFC DOUBLE,
+    HRiego DOUBLE,
+    DRiego DOUBLE,
+    Mes INTEGER,
     nomred TEXT COLLATE NOCASE,
     RED TEXT COLLATE NOCASE
+);
+
+-- columns named after the readers of cDotaciones, cTab_VariacionP, cTab_Emisores, cPiezasEspeciales
+CREATE TABLE TAB_Dotaciones (
+    OBJECTID INTEGER PRIMARY KEY,
+    ID_HID TEXT COLLATE NOCASE,
+    M1 DOUBLE, M2 DOUBLE, M3 DOUBLE, M4 DOUBLE, M5 DOUBLE, M6 DOUBLE,
+    M7 DOUBLE, M8 DOUBLE, M9 DOUBLE, M10 DOUBLE, M11 DOUBLE, M12 DOUBLE
+);
+
+CREATE TABLE TAB_VariacionP (
+    OBJECTID INTEGER PRIMARY KEY,
+    RED TEXT COLLATE NOCASE,
+    NTomasMin INTEGER,
+    NTomasMax INTEGER,
+    Factor DOUBLE
+);
+
+CREATE TABLE TAB_Emisores (
+    OBJECTID INTEGER PRIMARY KEY,
+    ID TEXT COLLATE NOCASE,
+    Modelo TEXT COLLATE NOCASE,
+    QnLH DOUBLE,
+    C DOUBLE,
+    Exp DOUBLE
+);
+
+CREATE TABLE PiezasEspeciales (
+    OBJECTID INTEGER PRIMARY KEY,
+    RED TEXT COLLATE NOCASE,
+    IDRamal INTEGER,
+    IDArc TEXT COLLATE NOCASE,
+    IDNode TEXT COLLATE NOCASE,
+    Tipo TEXT COLLATE NOCASE,
+    PK DOUBLE,
+    X DOUBLE,
+    Y DOUBLE
 );
 
 -- columns named after cNodosRed members
