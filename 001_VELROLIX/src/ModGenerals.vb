@@ -21,27 +21,19 @@ Module ModGenerals
     End Enum
 
     ''' <summary>
-    ''' A window handle (the host window, g_App.hWnd) as the owner of a form: Form.Show(owner). The
-    ''' same wrapper as cGlobalsArcMap.Win32Window, for the callers that name it so.
+    ''' A window handle (the host window, g_App.hWnd) as the owner of a form: Form.Show(owner). It is
+    ''' cGlobalsArcMap.Win32Window under the name these callers use, taking the Integer hWnd too.
     ''' </summary>
     Public Class Win32HWNDWrapper
-        Implements System.Windows.Forms.IWin32Window
-
-        Private ReadOnly m_hWnd As IntPtr
+        Inherits cGlobalsArcMap.Win32Window
 
         Public Sub New(ByVal handle As IntPtr)
-            m_hWnd = handle
+            MyBase.New(handle)
         End Sub
 
         Public Sub New(ByVal hWnd As Integer)
-            m_hWnd = New IntPtr(hWnd)
+            MyBase.New(New IntPtr(hWnd))
         End Sub
-
-        Public ReadOnly Property Handle As IntPtr Implements System.Windows.Forms.IWin32Window.Handle
-            Get
-                Return m_hWnd
-            End Get
-        End Property
     End Class
 
     ''' <summary>
