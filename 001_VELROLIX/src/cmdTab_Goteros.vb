@@ -11,9 +11,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Carto
 
-<Guid("c0eadeca-ec7f-46cd-8909-ba684e046d7e"), _
- ClassInterface(ClassInterfaceType.None), _
- ComClass( _
+<ComClass( _
      cmdTab_Goteros.ClassId, cmdTab_Goteros.InterfaceId, cmdTab_Goteros.EventsId _
      ), _
  ProgId("VELROLIX.cmdTab_Goteros")> Partial Public NotInheritable Class cmdTab_Goteros
