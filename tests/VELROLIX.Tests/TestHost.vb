@@ -33,6 +33,9 @@ Friend Class TestHost
         Dim oDoc As New MxDocument("Demo")
         ArcMap.Program.OpenGeodatabase(oDoc.Map, GeoPath)
         App = New MxApplication(oDoc)
+        ' The host window (hWnd), the owner of the add-in's forms.
+        App.MainWindow = New Form With {.Text = "Host", .StartPosition = FormStartPosition.Manual}
+        App.MainWindow.Show()
         AddIn = New ArcMap.AddIn("VELROLIX", App)
         AddIn.StartExtensions(Nothing)
         AddIn.RegisterAll()
