@@ -1,0 +1,150 @@
+Imports System.Linq
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The catalogue jobs (J48 drains, J49 drippers, J50 air valves, J51 pipes) from the host start on a sample project:
+''' the command opens its form, the grid is edited (once with an empty cell the save rejects) and saved.
+''' </summary>
+Public Class CatalogueJobsTests
+
+    ''' <summary>The sample project started by the host, with its main window (the owner of the forms).</summary>
+    Private Function Arranca(ByVal sql As String) As TestHost
+        Dim oHost As New TestHost(sql)
+        oHost.App.MainWindow = New Form With {.StartPosition = FormStartPosition.Manual, .Text = "Host"}
+        oHost.App.MainWindow.Show()
+        Return oHost
+    End Function
+
+    ''' <summary>Clicks a button of a form by its field name.</summary>
+    Private Sub Pulsa(oForm As Form, sBoton As String)
+        Dim oBtn As Button = CType(oForm.GetType.GetProperty(sBoton, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(oForm), Button)
+        oBtn.PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Closes the forms a job left open (the next test starts them anew).</summary>
+    Private Sub CerrarFormularios()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If f.Text = "Host" Then f.Hide() Else f.Close()
+        Next
+    End Sub
+
+    ''' <summary>Adds a row to a grid (unbound: a new grid row; bound: a new row of its DataTable) with the given cells.</summary>
+    Private Sub AddRow(g As DataGridView, ParamArray cells() As Object)
+        If TypeOf g.DataSource Is DataTable Then
+            Dim r = CType(g.DataSource, DataTable).NewRow()
+            For i = 0 To cells.Length - 1 Step 2 : r(CStr(cells(i))) = cells(i + 1) : Next
+            CType(g.DataSource, DataTable).Rows.Add(r)
+        Else
+            Dim n = g.Rows.Add()
+            For i = 0 To cells.Length - 1 Step 2 : g.Rows(n).Cells(CStr(cells(i))).Value = cells(i + 1) : Next
+        End If
+    End Sub
+
+    <Fact>
+    Public Sub J48_drains_catalogue_is_saved_as_chained_ranges_and_cancel_reloads_it()
+        Dim oHost = Arranca("INSERT INTO Tab_Desagues (ID, DN, Tub_DintMax, Tub_DintMin) VALUES (1, 80, 200, 0);")
+        Using oDlg As New Dialogs()
+            Try
+                oHost.Command("VELROLIX.cmdTab_Desagues").OnClick()
+                Dim g = theTab_DesaguesForm.DataGridView1
+                Assert.Equal(80.0, CDbl(g.Rows(0).Cells("DN").Value))
+                AddRow(g, "DN", "100", "Tub_DintMax", "")
+                ' An empty diameter stops the save: the message is shown and the table stays as it was.
+                Pulsa(theTab_DesaguesForm, "cmdGuardar")
+                Assert.NotEmpty(oDlg.Seen)
+                Assert.Equal(1L, CLng(oHost.Scalar("SELECT COUNT(*) FROM Tab_Desagues")))
+                g.Rows(1).Cells("Tub_DintMax").Value = "300"
+                AddRow(g, "DN", "50", "Tub_DintMax", "100")
+                Pulsa(theTab_DesaguesForm, "cmdGuardar")
+                ' Ranges 0-100 (DN 50), 100-200 (DN 80), 200-300 (DN 100).
+                Assert.Equal(3L, CLng(oHost.Scalar("SELECT COUNT(*) FROM Tab_Desagues")))
+                Assert.Equal(200.0, CDbl(oHost.Scalar("SELECT Tub_DintMin FROM Tab_Desagues WHERE DN=100")))
+                Assert.Equal(0.0, CDbl(oHost.Scalar("SELECT Tub_DintMin FROM Tab_Desagues WHERE DN=50")))
+                g.Rows(0).Cells("DN").Value = "999"
+                Pulsa(theTab_DesaguesForm, "cmdCancelar")
+                Assert.Equal(3, g.RowCount - 1)
+                Assert.Equal(50.0, CDbl(g.Rows(0).Cells("DN").Value))
+            Finally
+                CerrarFormularios()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J49_drippers_catalogue_gives_new_rows_the_next_ids_and_stores_metres()
+        Dim oHost = Arranca("INSERT INTO TAB_Goteros (OBJECTID, ID, Fabricante, Modelo, QnLH, Dint, Rugosidad, C_HW) VALUES (5, 3, 'F', 'M1', 2, 0.016, 0.00001, 140);")
+        Using oDlg As New Dialogs()
+            Try
+                oHost.Command("VELROLIX.cmdTab_Goteros").OnClick()
+                Dim g = theTab_GoterosForm.DataGridView1
+                Assert.Equal("16", CStr(g.Rows(0).Cells("Dinterior").Value))
+                Dim lCells() As Object = {"Modelo", "M2", "Qn", "", "Material", "PE", "Dinterior", "20", "Fabricante", "F", "Ks", "1",
+                                          "DN", "20", "PN", "10", "PMin", "5", "PMax", "40", "Rugosidad", "1", "C_HW", "150"}
+                AddRow(g, lCells)
+                ' An empty flow stops the save before anything is deleted.
+                Pulsa(theTab_GoterosForm, "cmdGuardar")
+                Assert.NotEmpty(oDlg.Seen)
+                Assert.Equal(1L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_Goteros")))
+                g.Rows(1).Cells("Qn").Value = "4"
+                Pulsa(theTab_GoterosForm, "cmdGuardar")
+                Assert.Equal(2L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_Goteros")))
+                Assert.Equal(0.016, CDbl(oHost.Scalar("SELECT Dint FROM TAB_Goteros WHERE OBJECTID=5 AND ID=3")), 6)
+                Assert.Equal(4.0, CDbl(oHost.Scalar("SELECT QnLH FROM TAB_Goteros WHERE OBJECTID=6 AND ID=4 AND Modelo='M2'")))
+                Assert.Equal(0.02, CDbl(oHost.Scalar("SELECT Dint FROM TAB_Goteros WHERE OBJECTID=6")), 6)
+            Finally
+                CerrarFormularios()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J50_air_valve_catalogue_is_replaced_by_the_grid()
+        Dim oHost = Arranca("INSERT INTO TAB_VENTOSAS (OBJECTID, DVentosa, QinMin_m3h, QinMax_m3h, Tipo) VALUES (7, '1', 0, 10, 'V');")
+        Using oDlg As New Dialogs()
+            Try
+                oHost.Command("VELROLIX.cmdTab_Ventosas").OnClick()
+                Dim g = theTab_VentosasForm.DataGridView1
+                Assert.Equal("1", CStr(g.Rows(0).Cells("DN").Value))
+                AddRow(g, "DN", "2", "QMin", "", "QMax", "50", "Tipo", "A")
+                ' An empty flow stops the save.
+                Pulsa(theTab_VentosasForm, "cmdGuardar")
+                Assert.NotEmpty(oDlg.Seen)
+                Assert.Equal(7L, CLng(oHost.Scalar("SELECT OBJECTID FROM TAB_VENTOSAS")))
+                g.Rows(1).Cells("QMin").Value = "10"
+                Pulsa(theTab_VentosasForm, "cmdGuardar")
+                ' Renumbered from 1 in grid order.
+                Assert.Equal(2L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_VENTOSAS")))
+                Assert.Equal("A", CStr(oHost.Scalar("SELECT Tipo FROM TAB_VENTOSAS WHERE OBJECTID=2 AND DVentosa='2' AND QinMin_m3h=10 AND QinMax_m3h=50")))
+                Assert.Equal("V", CStr(oHost.Scalar("SELECT Tipo FROM TAB_VENTOSAS WHERE OBJECTID=1 AND DVentosa='1'")))
+            Finally
+                CerrarFormularios()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J51_pipe_catalogue_is_rewritten_in_grid_order()
+        Dim oHost = Arranca("INSERT INTO TAB_TUBERIAS (OBJECTID, Referencia, Material, DN, PN, Dint, Rugosidad, Coste, Espesor, PTrabajo, PMaxima, Peso, Utilisar) VALUES " &
+                            "(10, '110_(PVC-10)', 'PVC', 110, 10, 100, 0, 5, 2, 100, 120, 3, 1);")
+        Using oDlg As New Dialogs()
+            Try
+                oHost.Command("VELROLIX.cmdTuberias").OnClick()
+                Dim g = theTuberiasForm.DataGridView1
+                Assert.Equal("110_(PVC-10)", CStr(g.Rows(0).Cells("Referencia").Value))
+                Assert.Equal(New Object() {"PVC"}, theTuberiasForm.chkMat.Items.Cast(Of Object).ToArray())
+                ' A new pipe whose "Utilizar" cell was left empty is stored as not in use.
+                AddRow(g, "Referencia", "160_(PE-6)", "Material", "PE", "DN", "160", "PN", "6", "Dint", "150", "Rugosidad", "0",
+                       "Coste", "9", "Espesor", "5", "PTrabajo", "60", "PMaxima", "70", "Peso", "4")
+                Pulsa(theTuberiasForm, "Button1")
+                Assert.Equal(2L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_TUBERIAS")))
+                Assert.Equal(1L, CLng(oHost.Scalar("SELECT Utilisar FROM TAB_TUBERIAS WHERE Referencia='110_(PVC-10)' AND ORDEN=1")))
+                Assert.Equal(0L, CLng(oHost.Scalar("SELECT Utilisar FROM TAB_TUBERIAS WHERE Referencia='160_(PE-6)' AND ORDEN=2 AND Dint=150")))
+            Finally
+                CerrarFormularios()
+            End Try
+        End Using
+    End Sub
+
+End Class
