@@ -48,7 +48,7 @@ Public Class frmTab_Goteros
             .AllowUserToAddRows = True
             .AllowUserToDeleteRows = True
             .AllowUserToResizeColumns = True
-            .Columns.Item("ObjectID").Visible = False
+            .Columns.Item("OBJECTID").Visible = False
             .Columns.Item("Modelo").HeaderText = "Modelo"
             .Columns.Item("Modelo").Width = 200
             .Columns.Item("Autocompensante").HeaderText = "AutoCompensante"
@@ -71,8 +71,8 @@ Public Class frmTab_Goteros
             .Columns.Item("PMax").Width = 50
             .Columns.Item("C").HeaderText = "C"
             .Columns.Item("C").Visible = False
-            .Columns.Item("Exp").HeaderText = "Exp"
-            .Columns.Item("Exp").Visible = False
+            .Columns.Item("EXP").HeaderText = "Exp"
+            .Columns.Item("EXP").Visible = False
             .Columns.Item("ID").HeaderText = "ID"
             .Columns.Item("ID").Visible = False
             .Columns.Item("Rugosidad").HeaderText = "Rugosidad (mm)"

@@ -93,9 +93,9 @@ Public Class frmTuberias
                 .Width = 86
             End With
 
-            ' The column was generated as "Dint". The lookup still finds it because column names
-            ' are matched without regard to case.
-            With .Columns("DInt")
+            ' The column was generated as "Dint"; it is looked up as spelt (Mono matches column
+            ' names with case).
+            With .Columns("Dint")
                 .HeaderText = "DInt"
                 .Name = "Dint"
                 .Width = 85

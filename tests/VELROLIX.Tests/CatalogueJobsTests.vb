@@ -4,7 +4,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The catalogue jobs (J48 drains, J49 drippers, J50 air valves, J51 pipes) from the host start on a sample project:
-''' the command opens its form, the grid is edited (once with an empty cell the save rejects) and saved.
+''' the command opens its form, the grid is edited (once with a mistyped number the save rejects) and saved.
 ''' </summary>
 Public Class CatalogueJobsTests
 
@@ -50,8 +50,8 @@ Public Class CatalogueJobsTests
                 oHost.Command("VELROLIX.cmdTab_Desagues").OnClick()
                 Dim g = theTab_DesaguesForm.DataGridView1
                 Assert.Equal(80.0, CDbl(g.Rows(0).Cells("DN").Value))
-                AddRow(g, "DN", "100", "Tub_DintMax", "")
-                ' An empty diameter stops the save: the message is shown and the table stays as it was.
+                AddRow(g, "DN", "100", "Tub_DintMax", "3OO")
+                ' A diameter typed with letters stops the save: the message is shown and the table stays as it was.
                 Pulsa(theTab_DesaguesForm, "cmdGuardar")
                 Assert.NotEmpty(oDlg.Seen)
                 Assert.Equal(1L, CLng(oHost.Scalar("SELECT COUNT(*) FROM Tab_Desagues")))
@@ -74,20 +74,21 @@ Public Class CatalogueJobsTests
 
     <Fact>
     Public Sub J49_drippers_catalogue_gives_new_rows_the_next_ids_and_stores_metres()
-        Dim oHost = Arranca("INSERT INTO TAB_Goteros (OBJECTID, ID, Fabricante, Modelo, QnLH, Dint, Rugosidad, C_HW) VALUES (5, 3, 'F', 'M1', 2, 0.016, 0.00001, 140);")
+        Dim oHost = Arranca("INSERT INTO TAB_Goteros (OBJECTID, ID, Fabricante, Modelo, QnLH, Material, Dint, Ks, DN, PN, PMin, PMax, Rugosidad, C_HW) VALUES " &
+                            "(5, 3, 'F', 'M1', 2, 'PE', 0.016, 1, '16', '10', 5, 40, 0.00001, 140);")
         Using oDlg As New Dialogs()
             Try
                 oHost.Command("VELROLIX.cmdTab_Goteros").OnClick()
                 Dim g = theTab_GoterosForm.DataGridView1
                 Assert.Equal("16", CStr(g.Rows(0).Cells("Dinterior").Value))
-                Dim lCells() As Object = {"Modelo", "M2", "Qn", "", "Material", "PE", "Dinterior", "20", "Fabricante", "F", "Ks", "1",
+                Dim lCells() As Object = {"Modelo", "M2", "Qn", "4", "Dinterior", "20", "Fabricante", "F", "Ks", "1",
                                           "DN", "20", "PN", "10", "PMin", "5", "PMax", "40", "Rugosidad", "1", "C_HW", "150"}
                 AddRow(g, lCells)
-                ' An empty flow stops the save before anything is deleted.
+                ' A row left without its material stops the save before anything is deleted.
                 Pulsa(theTab_GoterosForm, "cmdGuardar")
                 Assert.NotEmpty(oDlg.Seen)
                 Assert.Equal(1L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_Goteros")))
-                g.Rows(1).Cells("Qn").Value = "4"
+                g.Rows(1).Cells("Material").Value = "PE"
                 Pulsa(theTab_GoterosForm, "cmdGuardar")
                 Assert.Equal(2L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_Goteros")))
                 Assert.Equal(0.016, CDbl(oHost.Scalar("SELECT Dint FROM TAB_Goteros WHERE OBJECTID=5 AND ID=3")), 6)
@@ -107,8 +108,8 @@ Public Class CatalogueJobsTests
                 oHost.Command("VELROLIX.cmdTab_Ventosas").OnClick()
                 Dim g = theTab_VentosasForm.DataGridView1
                 Assert.Equal("1", CStr(g.Rows(0).Cells("DN").Value))
-                AddRow(g, "DN", "2", "QMin", "", "QMax", "50", "Tipo", "A")
-                ' An empty flow stops the save.
+                AddRow(g, "DN", "2", "QMin", "1O", "QMax", "50", "Tipo", "A")
+                ' A flow typed with a letter stops the save.
                 Pulsa(theTab_VentosasForm, "cmdGuardar")
                 Assert.NotEmpty(oDlg.Seen)
                 Assert.Equal(7L, CLng(oHost.Scalar("SELECT OBJECTID FROM TAB_VENTOSAS")))
@@ -125,22 +126,27 @@ Public Class CatalogueJobsTests
     End Sub
 
     <Fact>
-    Public Sub J51_pipe_catalogue_is_rewritten_in_grid_order()
+    Public Sub J51_pipe_catalogue_is_rewritten_in_grid_order_filtered_rows_included()
         Dim oHost = Arranca("INSERT INTO TAB_TUBERIAS (OBJECTID, Referencia, Material, DN, PN, Dint, Rugosidad, Coste, Espesor, PTrabajo, PMaxima, Peso, Utilisar) VALUES " &
-                            "(10, '110_(PVC-10)', 'PVC', 110, 10, 100, 0, 5, 2, 100, 120, 3, 1);")
+                            "(10, '110_(PVC-10)', 'PVC', 110, 10, 100, 0, 5, 2, 100, 120, 3, 1), (11, '160_(PE-6)', 'PE', 160, 6, 150, 0, 9, 5, 60, 70, 4, 1);")
         Using oDlg As New Dialogs()
             Try
                 oHost.Command("VELROLIX.cmdTuberias").OnClick()
                 Dim g = theTuberiasForm.DataGridView1
-                Assert.Equal("110_(PVC-10)", CStr(g.Rows(0).Cells("Referencia").Value))
-                Assert.Equal(New Object() {"PVC"}, theTuberiasForm.chkMat.Items.Cast(Of Object).ToArray())
+                Assert.Equal("160_(PE-6)", CStr(g.Rows(1).Cells("Referencia").Value))
+                Assert.Equal(New Object() {"PE", "PVC"}, theTuberiasForm.chkMat.Items.Cast(Of Object).ToArray())
+                ' The filter lists the materials sorted; unticking PE hides its row.
+                theTuberiasForm.chkMat.SetItemChecked(0, False)
+                theTuberiasForm.chkMat.SelectedIndex = 0
+                Assert.False(g.Rows(1).Visible)
                 ' A new pipe whose "Utilizar" cell was left empty is stored as not in use.
-                AddRow(g, "Referencia", "160_(PE-6)", "Material", "PE", "DN", "160", "PN", "6", "Dint", "150", "Rugosidad", "0",
-                       "Coste", "9", "Espesor", "5", "PTrabajo", "60", "PMaxima", "70", "Peso", "4")
+                AddRow(g, "Referencia", "125_(PVC-16)", "Material", "PVC", "DN", "125", "PN", "16", "Dint", "110", "Rugosidad", "0",
+                       "Coste", "7", "Espesor", "6", "PTrabajo", "160", "PMaxima", "190", "Peso", "5")
                 Pulsa(theTuberiasForm, "Button1")
-                Assert.Equal(2L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_TUBERIAS")))
-                Assert.Equal(1L, CLng(oHost.Scalar("SELECT Utilisar FROM TAB_TUBERIAS WHERE Referencia='110_(PVC-10)' AND ORDEN=1")))
-                Assert.Equal(0L, CLng(oHost.Scalar("SELECT Utilisar FROM TAB_TUBERIAS WHERE Referencia='160_(PE-6)' AND ORDEN=2 AND Dint=150")))
+                ' The hidden row is saved too; ORDEN numbers the rows in grid order.
+                Assert.Equal(3L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_TUBERIAS")))
+                Assert.Equal(1L, CLng(oHost.Scalar("SELECT Utilisar FROM TAB_TUBERIAS WHERE Referencia='160_(PE-6)' AND ORDEN=2 AND Dint=150")))
+                Assert.Equal(0L, CLng(oHost.Scalar("SELECT Utilisar FROM TAB_TUBERIAS WHERE Referencia='125_(PVC-16)' AND ORDEN=3 AND PMaxima=190")))
             Finally
                 CerrarFormularios()
             End Try
