@@ -4,7 +4,8 @@ Imports ESRI.ArcGIS.Geodatabase
 
 ''' <summary>
 ''' Information of a pumping station (EB) or equivalent-length node (LEQ) clicked with the node/arc information tool: its fields in a grid;
-''' "Guardar" writes the edited values back to the feature.
+''' "Guardar" writes the edited values back to the feature. frmVRP, frmBalsas and
+''' frmNodeInfo2 are this form under the names and fill methods the tool gives them.
 ''' </summary>
 Public Class frmEB
 
@@ -38,6 +39,11 @@ Public Class frmEB
 
     Private Sub frmEB_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' The tool creates a new form on the next click.
+        ClearInstance()
+    End Sub
+
+    ''' <summary>Forgets the tool's instance of this form (each form that inherits it keeps its own).</summary>
+    Protected Overridable Sub ClearInstance()
         theEBForm = Nothing
     End Sub
 

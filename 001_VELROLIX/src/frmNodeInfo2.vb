@@ -3,41 +3,21 @@ Option Compare Text
 Imports ESRI.ArcGIS.Geodatabase
 
 ''' <summary>
-''' Information of a plain network node (NOD) clicked with the node/arc information tool: its fields in a grid;
-''' "Guardar" writes the edited values back to the feature.
+''' Information of a plain network node (NOD) clicked with the node/arc information tool: frmEB's grid of its fields.
 ''' </summary>
 Public Class frmNodeInfo2
+    Inherits frmEB
 
-    Private m_pFeature As IFeature
+    Public Sub New()
+        Me.Name = "frmNodeInfo2"
+        Me.Text = "Información Nodo"
+    End Sub
 
-    ''' <summary>Shows the fields of the clicked node (the form is reused for the next click).</summary>
     Public Sub FillNodeInfoForm(ByVal pFeat As IFeature)
-        m_pFeature = pFeat
-        lblID.Text = GetFieldText(pFeat, "TIPUS") & " " & GetFieldText(pFeat, "IDNode") & "   (" & GetFieldText(pFeat, "RED") & ")"
-        FillFieldsGrid(dgvAtributos, pFeat)
+        FillForm(pFeat)
     End Sub
 
-    Private Sub frmNodeInfo2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        g_oRegional.UpdateControlText("", Me)
-    End Sub
-
-    Private Sub cmdGuardar_Click(sender As Object, e As EventArgs) Handles cmdGuardar.Click
-        If m_pFeature Is Nothing Then Exit Sub
-        Try
-            dgvAtributos.EndEdit()
-            SaveFieldsGrid(dgvAtributos, m_pFeature)
-            g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
-        Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.Critical, "SIGOPRAM")
-        End Try
-    End Sub
-
-    Private Sub cmdCerrar_Click(sender As Object, e As EventArgs) Handles cmdCerrar.Click
-        Me.Close()
-    End Sub
-
-    Private Sub frmNodeInfo2_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        ' The tool creates a new form on the next click.
+    Protected Overrides Sub ClearInstance()
         theNodeInfoForm2 = Nothing
     End Sub
 
