@@ -129,7 +129,7 @@ Partial Public Class cGlobalsArcMap
                     'Atención: El agrupamiento por distancia en CrearCapa() el aCrearCapa sabe que s'ha calculat amb un radi x
                     'per tant, les estacions ja estaran agrupades en funció del radi que hi havia en el moment del càlcul, i segons la manera
                     'de triar cada estació quan hi havia més d'una.
-                    lEstacioID = lEstacionesRaw.FindAll(Function(w) w.idEstacion = MaxEstacionID)
+                    lEstacioID = lEstacionesRaw.FindAll(Function(w) w.idEstacion <= 0 AndAlso Math.Sqrt((w.X - currEstacio.X) ^ 2 + (w.Y - currEstacio.Y) ^ 2) <= radioBusqueda)
                     lEstacioID.ForEach(Sub(w) w.idestacion = MaxEstacionID)
                     lEstacioID.Add(currEstacio)
                 End If
