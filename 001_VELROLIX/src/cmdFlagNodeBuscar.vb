@@ -125,11 +125,14 @@ Public NotInheritable Class cmdFlagNodeBuscar
     End Sub
 
     Public Overrides Sub OnClick()
-        ' The end node of each branch (no child arc of the same IDRamal) becomes its flag node; the topology is stored.
+        ' The end node of each branch (reached by the branch, no child arc of it) becomes its flag node; the topology is stored.
         Dim sRed As String = ModF.getSelectedTextFromCombo(theRedesListCtrl.cbxSimuls)
         Dim oProj As New cProjecte(g_oGlobals.sConnString, sRed, g_oGlobals, 2, True, False, False, True, False, Nothing, False, False)
-        oProj.lNodes.ForEach(Sub(w) w.idRamalGen = -1)
-        oProj.lArcos.FindAll(Function(w) w.iRamalId <> -1 AndAlso Not w.lNodesArc(1).lArcsFills.Exists(Function(x) x.iRamalId = w.iRamalId)).ForEach(Sub(w) w.lNodesArc(1).idRamalGen = w.iRamalId)
+        For Each oNod As cNodos In oProj.lNodes
+            Dim oArc As cArcos = oNod.oArcPare
+            oNod.idRamalGen = If(oArc IsNot Nothing AndAlso oArc.iRamalId <> -1 AndAlso Not oNod.lArcsFills.Exists(Function(x) x.iRamalId = oArc.iRamalId), oArc.iRamalId, -1)
+            oNod.FlagNode = If(oNod.idRamalGen = -1, 0, 1)
+        Next
         NetClass_SaveTopologicalData2(oProj, sRed, True)
     End Sub
 End Class

@@ -143,7 +143,7 @@ Public Class MenuJobsTests
             oCmd.OnClick()
             Assert.Contains(d.Seen, Function(s) s.Contains("Topología guardada"))
         End Using
-        Assert.Equal("N3=1;N4=2", h.Scalar("SELECT group_concat(IDNode || '=' || idRamalGen, ';') FROM (SELECT * FROM Nodos WHERE idRamalGen <> -1 ORDER BY IDNode)"))
+        Assert.Equal("N3=1;N4=2", h.Scalar("SELECT group_concat(IDNode || '=' || idRamalGen, ';') FROM (SELECT * FROM Nodos WHERE FlagNode = 1 AND idRamalGen <> -1 ORDER BY IDNode)"))
     End Sub
 
     <Fact>
@@ -157,6 +157,50 @@ Public Class MenuJobsTests
         ' The air valve and the drain 10 m apart make one station at their mean PK; the other air valve its own.
         Assert.Equal("1:2:55.0:55.0;2:1:45.0:100.0", h.Scalar("SELECT group_concat(IDRamal || ':' || NEquips || ':' || pk || ':' || X, ';') FROM (SELECT * FROM Estaciones ORDER BY IDRamal)"))
         Assert.Equal(h.Scalar("SELECT tag_obra FROM Estaciones WHERE IDRamal=1"), h.Scalar("SELECT Tag_Obra FROM Desagues"))
+    End Sub
+
+    Private Const EjesZM As String =
+        "INSERT INTO Ejes_ZM (SHAPE, RED, IDRamal) VALUES ('MULTILINESTRING ZM ((0 0 100 0, 50 0.3 97.5 0, 100 0 95 0, 205 3 90 0))', 'R1', 1)," &
+        "('MULTILINESTRING ZM ((100 0 95 0, 110 25 93 0, 100 80 92 0))', 'R1', 2)"
+
+    <Fact>
+    Public Sub J13_generalizing_Ejes_ZM_drops_the_vertices_within_the_tolerance_and_checks_the_starts()
+        Dim h = Host()
+        h.Execute(EjesZM)
+        Using d As New Dialogs("1")
+            h.Command("VELROLIX.cmdGeneralizaEjesZM").OnClick()
+            Assert.Contains(d.Seen, Function(s) s.Contains("Vértices eliminados de Ejes_ZM: 1"))
+            ' The main axis starts on no other axis: the check names it.
+            Assert.Contains(d.Seen, Function(s) s.Contains("Verifique inicio de polilínea FID: 1"))
+        End Using
+        Assert.Equal("MULTILINESTRING ZM ((0 0 100 0, 100 0 95 0, 205 3 90 0))", h.Scalar("SELECT SHAPE FROM Ejes_ZM WHERE IDRamal=1"))
+    End Sub
+
+    <Fact>
+    Public Sub Generalization_keeps_a_vertex_farther_than_the_tolerance()
+        Dim h = Host()
+        h.Execute(EjesZM)
+        Using d As New Dialogs()
+            g_oGlobalsArcGis.GeneralizaEjesM(0.2)
+        End Using
+        Assert.Equal(4L, h.Scalar("SELECT length(SHAPE) - length(replace(SHAPE, ',', '')) + 1 FROM Ejes_ZM WHERE IDRamal=1"))
+    End Sub
+
+    <Fact>
+    Public Sub J14_flag_nodes_move_to_the_end_of_their_axis_within_the_safety_limit()
+        Dim h = Host()
+        h.Execute(EjesZM & ";UPDATE Nodos SET FlagNode=1, idRamalGen=IDRamal WHERE IDNode IN ('N3', 'N4')")
+        Using d As New Dialogs("30")
+            Dim oCmd = h.Command("VELROLIX.cmd_MoverBanderolas")
+            Assert.IsType(Of cmdAjustarBanderolas)(oCmd)
+            oCmd.OnClick()
+            ' N4 is 30 m from the end of axis 2: not moved.
+            Assert.Contains(d.Seen, Function(s) s.Contains("anulado por seguridad en el eje: 2"))
+        End Using
+        Assert.Equal("205.0,3.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N3'"))
+        Assert.Contains("205 3", CStr(h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc='A2'")))
+        Assert.StartsWith("MULTILINESTRING ZM ((205 3", CStr(h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc='A4'")))
+        Assert.Equal("100.0,50.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N4'"))
     End Sub
 
 End Class

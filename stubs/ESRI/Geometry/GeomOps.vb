@@ -247,6 +247,10 @@ Namespace ESRI.ArcGIS.Geometry
                 Dim n = NearestPoint(g, p, esriSegmentExtension.esriNoExtension)
                 Return Dist(p.X, p.Y, n.X, n.Y)
             End If
+            If TypeOf g Is Point AndAlso TypeOf other Is IPoint Then
+                Dim p = CType(other, IPoint)
+                Return Dist(CType(g, Point).m_X, CType(g, Point).m_Y, p.X, p.Y)
+            End If
             If TypeOf g Is Point AndAlso TypeOf other Is HighLevelGeometry Then
                 Return Distance(CType(other, HighLevelGeometry), g)
             End If
