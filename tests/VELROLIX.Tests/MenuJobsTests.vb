@@ -203,4 +203,38 @@ Public Class MenuJobsTests
         Assert.Equal("100.0,50.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N4'"))
     End Sub
 
+    <Fact>
+    Public Sub J18_layout_elements_go_back_onto_their_arcs_and_near_equipment_onto_its_station()
+        Dim h = Host()
+        h.Execute("INSERT INTO Ventosas (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (50 4 0 0)', 1, 'R1', 1, 50, 4), ('POINT ZM (300 9 0 0)', 2, 'R1', NULL, 300, 9);" &
+                  "INSERT INTO Desagues (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (103 20 0 0)', 1, 'R1', 2, 103, 20);" &
+                  "INSERT INTO Estaciones (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (50 1 0 0)', 5, 'R1', 1, 50, 1)")
+        Using d As New Dialogs(DialogResult.OK, "3")
+            h.Command("VELROLIX.cmdSnapToArcos").OnClick()
+        End Using
+        ' Onto A1 at PK 50, with the station (also put back on A1) and onto it; the drain onto A3 at PK 20; the one without branch stays.
+        Assert.Equal("A1:1:50.0:50.0,0.0:5", h.Scalar("SELECT IDArc || ':' || IDRamal || ':' || pk || ':' || X || ',' || Y || ':' || IDEstacion FROM Ventosas WHERE ID=1"))
+        Assert.Equal("A3:2:20.0", h.Scalar("SELECT IDArc || ':' || IDRamal || ':' || pk FROM Desagues"))
+        Assert.Equal("300.0,9.0:", h.Scalar("SELECT X || ',' || Y || ':' || ifnull(IDArc, '') FROM Ventosas WHERE ID=2"))
+    End Sub
+
+    <Fact>
+    Public Sub J21_typical_trench_sections_are_added_drawn_and_saved()
+        Dim h = Host()
+        h.Execute("INSERT INTO Tab_SeccionesTipo (ID, Nom, DExtmm, HTotal, BaseCama, SobreAnchoBase, Alfa, Recobrimento, HCambioTalude, HTVegetal, SobreAnchoTV, PendTalud1, PendTalud2, LTotalMax, H1Extra, H3Corte, Mat1, Mat2, Mat3, Mat4, H2Fija, ComputaV0, ComputaV1, ComputaV2, ComputaV3) VALUES " &
+                  "(1, 'Tierra', 200, 1.5, 0.1, 0.2, 60, 0.3, 1, 0.2, 0.5, 1, 1, 10, 0.1, 0.5, '0', '1', '2', '3', 0, 1, 1, 1, 1), (2, 'Roca', 300, 1.2, 0.1, 0.2, 80, 0.3, 1, 0.2, 0.5, 5, 5, 8, 0.1, 0.5, NULL, NULL, NULL, NULL, 0, 1, 0, 0, 0)")
+        Using d As New Dialogs()
+            h.Command("VELROLIX.cmdTab_SeccionTipo").OnClick()
+            Dim f = theSeccionesTipoForm
+            Try
+                CType(f.Controls.Find("cmdAdd", True)(0), Button).PerformClick()
+                CType(f.Controls.Find("cmdDibujar", True)(0), Button).PerformClick()
+                CType(f.Controls.Find("cmdGuardar", True)(0), Button).PerformClick()
+            Finally
+                f.Close()
+            End Try
+        End Using
+        Assert.Equal("1:Tierra;2:Roca;3:", h.Scalar("SELECT group_concat(ID || ':' || ifnull(Nom, ''), ';') FROM (SELECT * FROM Tab_SeccionesTipo ORDER BY ID)"))
+    End Sub
+
 End Class
