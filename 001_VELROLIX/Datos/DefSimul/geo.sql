@@ -123,8 +123,8 @@ CREATE TABLE Nodos (
     IDArc TEXT COLLATE NOCASE,
     IDNode TEXT COLLATE NOCASE,
     IdNodeRES TEXT COLLATE NOCASE,
-    IDRamal INTEGER,
     idRamalGen INTEGER,
+    IDRamal INTEGER,
     label TEXT COLLATE NOCASE,
     Layer TEXT COLLATE NOCASE,
     Length_3D DOUBLE,
@@ -266,7 +266,7 @@ CREATE TABLE Ventosas (
     OBJECTID INTEGER PRIMARY KEY,
     SHAPE POINT,
     BH DOUBLE,
-    DN DOUBLE,
+    DN TEXT COLLATE NOCASE,
     F DOUBLE,
     ID INTEGER,
     ID_PerfilPT INTEGER,
@@ -445,7 +445,17 @@ CREATE TABLE Hidrantes (
     RED TEXT COLLATE NOCASE,
     sguid TEXT COLLATE NOCASE,
     TAG TEXT COLLATE NOCASE,
-    TIPUS TEXT COLLATE NOCASE
+    TIPUS TEXT COLLATE NOCASE,
+    -- read by cHidrantes (the hydrant list of the SDO build)
+    contratista TEXT COLLATE NOCASE,
+    executat TEXT COLLATE NOCASE,
+    IDRamal INTEGER,
+    NTomas INTEGER,
+    obra TEXT COLLATE NOCASE,
+    obs TEXT COLLATE NOCASE,
+    pk DOUBLE,
+    projecte TEXT COLLATE NOCASE,
+    Ramal TEXT COLLATE NOCASE
 );
 
 CREATE TABLE Parcelas (
@@ -942,8 +952,49 @@ CREATE TABLE Patrones_Reg (
     PerdFiltro DOUBLE,
     ErrTopo DOUBLE,
     QCoberturaTotal DOUBLE,
+    CFC DOUBLE,
+    HRiego DOUBLE,
+    DRiego DOUBLE,
+    Mes INTEGER,
     nomred TEXT COLLATE NOCASE,
     RED TEXT COLLATE NOCASE
+);
+
+-- columns named after the readers of cDotaciones, cTab_VariacionP, cTab_Emisores, cPiezasEspeciales
+CREATE TABLE TAB_Dotaciones (
+    OBJECTID INTEGER PRIMARY KEY,
+    ID_HID TEXT COLLATE NOCASE,
+    M1 DOUBLE, M2 DOUBLE, M3 DOUBLE, M4 DOUBLE, M5 DOUBLE, M6 DOUBLE,
+    M7 DOUBLE, M8 DOUBLE, M9 DOUBLE, M10 DOUBLE, M11 DOUBLE, M12 DOUBLE
+);
+
+CREATE TABLE TAB_VariacionP (
+    OBJECTID INTEGER PRIMARY KEY,
+    RED TEXT COLLATE NOCASE,
+    NTomasMin INTEGER,
+    NTomasMax INTEGER,
+    Factor DOUBLE
+);
+
+CREATE TABLE TAB_Emisores (
+    OBJECTID INTEGER PRIMARY KEY,
+    ID TEXT COLLATE NOCASE,
+    Modelo TEXT COLLATE NOCASE,
+    QnLH DOUBLE,
+    C DOUBLE,
+    Exp DOUBLE
+);
+
+CREATE TABLE PiezasEspeciales (
+    OBJECTID INTEGER PRIMARY KEY,
+    RED TEXT COLLATE NOCASE,
+    IDRamal INTEGER,
+    IDArc TEXT COLLATE NOCASE,
+    IDNode TEXT COLLATE NOCASE,
+    Tipo TEXT COLLATE NOCASE,
+    PK DOUBLE,
+    X DOUBLE,
+    Y DOUBLE
 );
 
 -- columns named after cNodosRed members
