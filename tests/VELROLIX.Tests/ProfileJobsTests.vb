@@ -49,6 +49,12 @@ Public Class ProfileJobsTests
         ' The host window owns the form (TestHost makes none).
         h.App.MainWindow = New Form()
         h.App.MainWindow.CreateControl()
+        ' The form parses its boxes ("2,3") with a comma culture it gives Application.CurrentCulture, whose setter
+        ' Mono ignores: the thread takes that culture here, as on the Spanish desktop the add-in is made for.
+        Dim oCultura = CType(CultureInfo.InvariantCulture.Clone(), CultureInfo)
+        oCultura.NumberFormat.NumberDecimalSeparator = ","
+        oCultura.NumberFormat.NumberGroupSeparator = "."
+        Threading.Thread.CurrentThread.CurrentCulture = oCultura
         theRedesListCtrl.RefreshRedes()
         theRedesListCtrl.cbxSimuls.SelectedItem = "R1"
         h.Command("VELROLIX.cmdPerfilesVentosasDesagues").OnClick()
@@ -60,6 +66,12 @@ Public Class ProfileJobsTests
         Next
         Return f
     End Function
+
+    ''' <summary>Closes the form and gives the thread back its culture.</summary>
+    Private Shared Sub Cierra(f As frmVentosasDesagues)
+        f.Close()
+        Threading.Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
+    End Sub
 
     ''' <summary>Shows the button's tab page (a hidden button takes no click) and clicks it.</summary>
     Private Shared Sub Pulsa(f As frmVentosasDesagues, oPagina As TabPage, oBoton As Button)
@@ -78,7 +90,7 @@ Public Class ProfileJobsTests
                 Pulsa(f, f.TabPage7, f.cmdOK)
                 Assert.Empty(d.Seen)
             Finally
-                f.Close()
+                Cierra(f)
             End Try
         End Using
         For Each iRamal In {1, 2}
@@ -102,7 +114,7 @@ Public Class ProfileJobsTests
                 Pulsa(f, f.TabPage7, f.cmdOK)
                 Assert.Empty(d.Seen)
             Finally
-                f.Close()
+                Cierra(f)
             End Try
         End Using
         ' Branch 1: the hill top (x 150) gets a valve, the hollow (x 50) the only drain; both shown on the profile.
@@ -131,10 +143,9 @@ Public Class ProfileJobsTests
             Try
                 DibujaYUbica(f)
                 Pulsa(f, f.TabPage3, f.cmdDimensionaVentosasDesagues)
-                IO.File.WriteAllText("/tmp/prof-dbg.txt", String.Join(vbLf, d.Seen) & vbLf & h.GeoPath)
                 Assert.Equal({"SIGOPRAM: Dimensionamiento de ventosas concluido"}, d.Seen)
             Finally
-                f.Close()
+                Cierra(f)
             End Try
         End Using
         Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Ventosas WHERE NOT Qm3h > 0"))
@@ -153,11 +164,190 @@ Public Class ProfileJobsTests
                 Pulsa(f, f.TabPage3, f.Button2)
                 Assert.Equal({"SIGOPRAM: Dimensionamiento de desagües concluido"}, d.Seen)
             Finally
-                f.Close()
+                Cierra(f)
             End Try
         End Using
         ' The 176 mm bore of PE200 lies in the 150..300 mm row: a DN 80 drain.
         Assert.Equal(80.0, h.Scalar("SELECT DN FROM Desagues"))
+    End Sub
+
+    <Fact>
+    Public Sub J08_sizes_the_vertical_thrust_block_from_the_thrust_at_the_bend()
+        Dim h As New TestHost(Sample & "UPDATE Arcos SET TUB_PEstatica = 60;" &
+            "INSERT INTO MacizosV (SHAPE, IDRamal, pk, IDArc, X, Y, Z, RED) VALUES ('POINT (150 0)', 1, 150, '2', 150, 0, 104.5, 'R1');" &
+            "INSERT INTO Tab_Macizos (Tipo, VolMin, VolMax) VALUES ('M1', 0, 0.1), ('M2', 0.1, 1), ('M3', 1, 100);", Terreno())
+        Using d As New Dialogs()
+            Dim f = AbreFormulario(h)
+            Try
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                Pulsa(f, f.TabPage3, f.Button3)
+                Assert.Equal({"SIGOPRAM: Dimensionamiento de macizos verticales concluido"}, d.Seen)
+            Finally
+                Cierra(f)
+            End Try
+        End Using
+        ' Volume = thrust 2·P·A·sin(θ/2) (θ the steeper grade's angle) over the density, and the type of its catalogue row.
+        Dim dVol = CDbl(h.Scalar("SELECT Vol FROM MacizosV"))
+        Dim dMax = CDbl(h.Scalar("SELECT mMax FROM MacizosV"))
+        Assert.True(dMax > 0.01)
+        Assert.Equal(2 * 60 * Math.PI * 0.176 ^ 2 / 4 * Math.Sin(Math.Atan(dMax) / 2) / 2.3, dVol, 6)
+        Assert.Equal(h.Scalar("SELECT Tipo FROM Tab_Macizos WHERE VolMin <= " & dVol.ToString(CultureInfo.InvariantCulture) & " AND VolMax >= " & dVol.ToString(CultureInfo.InvariantCulture)),
+                     h.Scalar("SELECT TipoMacizo FROM MacizosV"))
+    End Sub
+
+    ''' <summary>Chooses a file in the host's catalog dialog (its folder and name boxes), then OK.</summary>
+    Private Class EligeEnCatalogo
+        Implements IDisposable
+        Private WithEvents m_timer As New Timer With {.Interval = 50}
+        Private ReadOnly m_sCarpeta As String, m_sNombre As String
+        Public Sub New(sCarpeta As String, sNombre As String)
+            m_sCarpeta = sCarpeta
+            m_sNombre = sNombre
+            m_timer.Start()
+        End Sub
+        Private Sub Responde(sender As Object, e As EventArgs) Handles m_timer.Tick
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                If Not f.Modal OrElse Not f.Controls.OfType(Of ListBox)().Any() Then Continue For
+                Dim lBoxes = f.Controls.OfType(Of TextBox)().ToList()
+                lBoxes(0).Text = m_sCarpeta
+                lBoxes(1).Text = m_sNombre
+                f.Controls.OfType(Of Button)().First(Function(b) b.DialogResult = DialogResult.OK).PerformClick()
+            Next
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            m_timer.Dispose()
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub J09_chooses_and_drops_the_profile_terrain_adds_the_profile_layer_file_and_shows_the_import_format()
+        Dim h As New TestHost(Sample, Terreno())
+        Dim sCarpeta = IO.Path.GetDirectoryName(h.GeoPath)
+        Dim f = AbreFormulario(h)
+        Try
+            Using New EligeEnCatalogo(sCarpeta, "MDT.asc")
+                Pulsa(f, f.TabPage2, f.cmdMDT)
+            End Using
+            Dim oMapa = h.App.MxDocument.FocusMap
+            Dim lNombres = Enumerable.Range(0, oMapa.LayerCount).Select(Function(i) oMapa.Layer(i).Name).ToList()
+            Assert.Contains("MDT_Perfiles", lNombres)
+            Using d As New Dialogs()
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                Assert.Equal(IO.Path.Combine(sCarpeta, "MDT.asc"), h.Scalar("SELECT MDT FROM Tab_PerfilesConfig"))
+                Pulsa(f, f.TabPage2, f.cmdEliminaMDT)
+                Assert.Equal("", f.txtMDT.Text)
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                Assert.Equal("", h.Scalar("SELECT ifnull(MDT, '') FROM Tab_PerfilesConfig"))
+                ' "Ver Lyr": the layer file Perfiles.lyr, its layers on the project's Perfiles_Lin and Perfiles_PT.
+                Pulsa(f, f.TabPage7, f.cmdVerLyr)
+                Dim oGrupo = CType(Enumerable.Range(0, oMapa.LayerCount).Select(Function(i) oMapa.Layer(i)).Single(Function(l) l.Name = "Perfiles Longitudinales"), ESRI.ArcGIS.Carto.ICompositeLayer)
+                Assert.Equal(2, oGrupo.Count)
+                Assert.True(CType(oGrupo.Layer(0), ESRI.ArcGIS.Carto.IFeatureLayer).FeatureClass.FeatureCount(Nothing) > 0)
+                Pulsa(f, f.TabPage7, f.Button1)
+                Assert.Single(d.Seen)
+                Assert.StartsWith("SIGOPRAM: Estructura de campos del fichero de importación", d.Seen(0))
+            End Using
+        Finally
+            Cierra(f)
+        End Try
+    End Sub
+
+    ' ---- The rules the jobs rest on ----
+
+    <Fact>
+    Public Sub Slope_breaks_give_a_valve_at_a_summit_and_where_a_climb_flattens_past_the_angle_and_a_drain_at_a_sag()
+        Dim h As New TestHost(Sample)
+        Dim oPerfil As New cPerfilesL(New cProjecte(g_oGlobals.sConnString, "R1", g_oGlobals)) With {.dAngVentosas = 5}
+        ' Grades 0.3, 0.05, 0.05, -0.1, -0.05, 0.05: 16.7° to 2.9° at pk 10 (a break), equal at 20, summit at 30,
+        ' steeper to gentler fall at 40 (none), sag at 50.
+        Dim aZ() As Double = {100, 103, 103.5, 104, 103, 102.5, 103}
+        oPerfil.lTuberiaAV = Enumerable.Range(0, aZ.Length).Select(Function(i) New cArcosVertices With {.pkIn = i * 10, .Z = aZ(i), .iRamal = 1, .IDArc = "1"}).ToList()
+        oPerfil.oBaseTuberiaPolylineNormalizada = oPerfil.GetPolylinePerfilFromPoints(oPerfil.lTuberiaAV, cPerfilesL.AVProperty.Z)
+        Dim lVentosas As New List(Of cVentosas), lDesagues As New List(Of cDesagues)
+        oPerfil.UbicaDesaguesVentosas2(1, lVentosas, lDesagues)
+        Assert.Equal({10.0, 30.0}, lVentosas.Select(Function(v) v.pK))
+        Assert.Equal({50.0}, lDesagues.Select(Function(v) v.pK))
+    End Sub
+
+    <Fact>
+    Public Sub Profile_vertices_read_back_are_classified_local_maximum_and_minimum()
+        Dim h As New TestHost(Sample, Terreno())
+        Dim f = AbreFormulario(h)
+        Try
+            Using New Dialogs()
+                Pulsa(f, f.TabPage7, f.cmdOK)
+            End Using
+            Dim oPerfil As New cPerfilesL(f.m_oProjecte)
+            oPerfil.GetPerfilTuberiaFromFeature("1", "R1", True)
+            Dim lAV = oPerfil.lTuberiaAV
+            Assert.Equal(cArcosVertices.TipoVertice.Máximo_Local, lAV.OrderByDescending(Function(a) a.Z).First().Tipo)
+            Assert.Equal(cArcosVertices.TipoVertice.Minimo_Local, lAV.OrderBy(Function(a) a.Z).First().Tipo)
+            Assert.Equal(cArcosVertices.TipoVertice.SinClasificar, lAV(0).Tipo)
+        Finally
+            Cierra(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub A_valve_flow_no_catalogue_valve_holds_takes_an_air_valve_plus_the_first_valve_that_covers_the_rest()
+        Dim oArco As New cArcos With {.IDArc = "1", .TUB_Material = "PE200", .TUB_DInt = 176}
+        Dim oVentosa As New cVentosas With {.IDArc = "1", .m1 = 0.1, .m2 = -0.2}
+        Dim lCatalogo As New List(Of cTab_ventosas) From {
+            New cTab_ventosas With {.DVentosa = "V50", .Qmin = 0, .QMax = 100, .Tipo = "V"},
+            New cTab_ventosas With {.DVentosa = "V80", .Qmin = 100, .QMax = 200, .Tipo = "V"},
+            New cTab_ventosas With {.DVentosa = "A1", .Qmin = 0, .QMax = 500, .Tipo = "A"}}
+        oVentosa.CalculaQAduccion(New List(Of cArcos) From {oArco}, New List(Of cTuberias) From {New cTuberias With {.Referencia = "PE200", .C_HW = 140}},
+                                  lCatalogo, 200, 0.5)
+        ' Steeper grade 0.2, bore 176 mm (6.93"), C 140: 0.133576·√(0.2·6.93⁵)·1.4·60 = 634 m³/h (bore under 200 mm: no reduction);
+        ' no V valve holds it, A1 (500) + V50 (100) falls short, A1 + V80 (200) covers it.
+        Assert.Equal(0.133576 * Math.Sqrt(0.2 * (176 / 25.4) ^ 5) * 1.4 * 60, oVentosa.Qm3h, 6)
+        Assert.Equal({"V80", "A1"}, oVentosa.lSelVentosas.Select(Function(v) v.DVentosa))
+    End Sub
+
+    ''' <summary>A workbook (Office Open XML) with one sheet Hoja1 of the import format and these rows.</summary>
+    Private Shared Sub EscribeLibro(sPath As String, ParamArray aFilas()() As Object)
+        Dim Celda = Function(v As Object) If(TypeOf v Is String, "<c t=""inlineStr""><is><t>" & CStr(v) & "</t></is></c>",
+                                               "<c><v>" & Convert.ToString(v, CultureInfo.InvariantCulture) & "</v></c>")
+        Dim sFilas = String.Concat({New Object() {"IDRamal", "Ramal", "Red", "pk", "Tipo", "Obs", "DN", "PN", "PROP2", "PROP3", "PROP4"}}.Concat(aFilas).
+            Select(Function(r) "<row>" & String.Concat(r.Select(Celda)) & "</row>"))
+        Const M = "http://schemas.openxmlformats.org/spreadsheetml/2006/main"
+        Using z = IO.Compression.ZipFile.Open(sPath, IO.Compression.ZipArchiveMode.Create)
+            Dim Parte = Sub(sNombre As String, sXml As String)
+                            Using w As New IO.StreamWriter(z.CreateEntry(sNombre).Open())
+                                w.Write(sXml)
+                            End Using
+                        End Sub
+            Parte("xl/workbook.xml", "<workbook xmlns=""" & M & """ xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><sheets><sheet name=""Hoja1"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>")
+            Parte("xl/_rels/workbook.xml.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Target=""worksheets/sheet1.xml""/></Relationships>")
+            Parte("xl/worksheets/sheet1.xml", "<worksheet xmlns=""" & M & """><sheetData>" & sFilas & "</sheetData></worksheet>")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J04_with_the_Excel_import_places_the_listed_valve_and_drain_on_the_branch()
+        Dim h As New TestHost(Sample, Terreno())
+        Dim sLibro = IO.Path.Combine(IO.Path.GetDirectoryName(h.GeoPath), "Elementos.xlsx")
+        EscribeLibro(sLibro, New Object() {1, "Principal", "R1", 120, "V", "", "DN80", "10", "", "", ""},
+                             New Object() {1, "Principal", "R1", 50, "D", "", "100", "10", "", "", ""})
+        Dim f = AbreFormulario(h)
+        Try
+            f.TabControl1.SelectedTab = f.TabPage7
+            f.optUbicaVDSi.Checked = True
+            f.chkImportarExcel.Checked = True
+            Using New EligeEnCatalogo(sLibro, "Hoja1")
+                f.cmdSelectXls.PerformClick()
+            End Using
+            Using d As New Dialogs(DialogResult.OK)
+                f.cmdOK.PerformClick()
+                Assert.Single(d.Seen)
+            End Using
+        Finally
+            Cierra(f)
+        End Try
+        ' Each element on the branch at its PK: plan position from the axis, height from the pipe.
+        Assert.Equal(120.0, h.Scalar("SELECT X FROM Ventosas WHERE pk = 120 AND IDRamal = 1 AND DN = 'DN80'"))
+        Assert.Equal(50.0, h.Scalar("SELECT X FROM Desagues WHERE pk = 50 AND IDRamal = 1"))
+        Assert.InRange(CDbl(h.Scalar("SELECT Z FROM Desagues")), 92.0, 94.0)
     End Sub
 
 End Class
