@@ -11,9 +11,7 @@ Imports ESRI.ArcGIS.Geodatabase
 ''' Command that opens the cross-section profiles window for the network chosen in the networks
 ''' combo.
 ''' </summary>
-<Guid("4e489407-f4f9-47a4-b5ac-dccc2630649c"), _
- ClassInterface(ClassInterfaceType.None), _
- ComClass(cmdPerfilesTrans.ClassId, cmdPerfilesTrans.InterfaceId, cmdPerfilesTrans.EventsId), _
+<ComClass(cmdPerfilesTrans.ClassId, cmdPerfilesTrans.InterfaceId, cmdPerfilesTrans.EventsId), _
  ProgId("VELROLIX.cmdPerfilesTrans")> Public NotInheritable Class cmdPerfilesTrans
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand
 
