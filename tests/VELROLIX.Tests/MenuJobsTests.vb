@@ -255,4 +255,20 @@ Public Class MenuJobsTests
         Assert.Equal(57.144, CDbl(h.Scalar("SELECT TUB_Coste FROM Arcos WHERE IDArc='A5'")), 3)
     End Sub
 
+    <Fact>
+    Public Sub J17_tertiaries_follow_their_axis_from_the_grouping_plot_to_the_farm_plot()
+        Dim h = Host()
+        h.Execute("INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, FlagNode, Explotacio) VALUES ('POINT ZM (160 25 91 0)', 'N6', 'HID', 'R1', 160, 25, 91, 1, 'P01H001:000'), ('POINT ZM (155 65 91 0)', 'N8', 'TOM', 'R1', 155, 65, 91, 1, 'P01H001:001');" &
+                  "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED) VALUES ('MULTILINESTRING ZM ((160 25 91 0, 155 65 91 0))', 'A6', 'N6', 'N8', 'T', 'R1');" &
+                  "INSERT INTO Parcelas (SHAPE, AGRUPACIO, EXPLOTACIO, ExplotacioColgant, NPARCELA, RED) VALUES ('MULTIPOLYGON ZM (((140 20 0 0, 140 40 0 0, 160 40 0 0, 160 20 0 0, 140 20 0 0)))', 'P01H001', 'P01H001:000', '', 'N6', 'R1')," &
+                  "('MULTIPOLYGON ZM (((140 60 0 0, 140 80 0 0, 160 80 0 0, 160 60 0 0, 140 60 0 0)))', 'P01H001', 'P01H001:001', 'P01H001:000', 'N8', 'R1');" &
+                  "INSERT INTO Ejes_3rias (SHAPE, Explotacio, Red, Rega) VALUES ('MULTILINESTRING ZM ((150 35 91 0, 150 70 91 0))', 'P01H001:001', 'R1', 'SI'), ('MULTILINESTRING ZM ((0 0 0 0, 1 1 0 0))', 'mal', 'R1', 'NO')")
+        Using d As New Dialogs(DialogResult.OK, DialogResult.Yes)
+            h.Command("VELROLIX.cmdAjustar3rias").OnClick()
+            Assert.Contains(d.Seen, Function(s) s.Contains("Proceso de ajuste de terciarias completado"))
+        End Using
+        Assert.Equal("150.0,35.0;150.0,70.0", h.Scalar("SELECT group_concat(X || ',' || Y, ';') FROM (SELECT * FROM Nodos WHERE IDNode IN ('N6', 'N8') ORDER BY IDNode)"))
+        Assert.Contains("150 35", CStr(h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc='A6'")))
+    End Sub
+
 End Class
