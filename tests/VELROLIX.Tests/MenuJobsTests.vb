@@ -161,7 +161,7 @@ Public Class MenuJobsTests
 
     Private Const EjesZM As String =
         "INSERT INTO Ejes_ZM (SHAPE, RED, IDRamal) VALUES ('MULTILINESTRING ZM ((0 0 100 0, 50 0.3 97.5 0, 100 0 95 0, 205 3 90 0))', 'R1', 1)," &
-        "('MULTILINESTRING ZM ((100 0 95 0, 110 25 93 0, 100 80 92 0))', 'R1', 2)"
+        "('MULTILINESTRING ZM ((100 0 95 0, 130 25 93 0, 100 80 92 0))', 'R1', 2)"
 
     <Fact>
     Public Sub J13_generalizing_Ejes_ZM_drops_the_vertices_within_the_tolerance_and_checks_the_starts()
@@ -269,6 +269,32 @@ Public Class MenuJobsTests
         End Using
         Assert.Equal("150.0,35.0;150.0,70.0", h.Scalar("SELECT group_concat(X || ',' || Y, ';') FROM (SELECT * FROM Nodos WHERE IDNode IN ('N6', 'N8') ORDER BY IDNode)"))
         Assert.Contains("150 35", CStr(h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc='A6'")))
+    End Sub
+
+    <Fact>
+    Public Sub J15_branches_are_fitted_to_their_plan_axis()
+        Dim h = Host()
+        h.Execute(EjesZM & ";UPDATE Nodos SET idRamalGen=IDRamal WHERE IDNode IN ('N3', 'N4')")
+        Using d As New Dialogs()
+            h.Command("VELROLIX.cmdAjustaRamal").OnClick()
+            Dim f = theAjustaTrazadoForm
+            Try
+                Dim lst = CType(f.Controls.Find("lstEjesM", True)(0), ListBox)
+                lst.SetSelected(0, True)
+                lst.SetSelected(1, True)
+                f.Controls.Find("TextBox1", True)(0).Text = "10"
+                CType(f.Controls.Find("cmdAjustar", True)(0), Button).PerformClick()
+            Finally
+                f.Close()
+            End Try
+            ' N4 is 14 m from axis 2, beyond the tolerance: branch 2 is left as it was.
+            Assert.Contains(d.Seen, Function(s) s.Contains("Proceso de ajuste de ramales concluido") AndAlso s.Contains("Error en ramal:   (2)"))
+        End Using
+        ' Branch 1 takes the shape of its axis; its end node goes to the nearest point of the axis, the arc after it follows.
+        Assert.Equal("MULTILINESTRING ZM ((0 0 100 0, 50 0.3 97.5 0, 100 0 95 0))", h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc='A1'"))
+        Assert.Equal(2.855, CDbl(h.Scalar("SELECT Y FROM Nodos WHERE IDNode='N3'")), 3)
+        Assert.StartsWith("MULTILINESTRING ZM ((199.918", CStr(h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc='A4'")))
+        Assert.Equal("100.0,50.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N4'"))
     End Sub
 
 End Class
