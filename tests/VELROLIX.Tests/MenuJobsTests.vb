@@ -297,4 +297,93 @@ Public Class MenuJobsTests
         Assert.Equal("100.0,50.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N4'"))
     End Sub
 
+    ''' <summary>The profile sample of the long-profile jobs with its profiles drawn (J04) and a trench section type for its pipes.</summary>
+    Private Function ConPerfiles() As TestHost
+        Dim h = Host(ProfileJobsTests.Sample & "INSERT INTO Tab_SeccionesTipo (ID, Nom, DExtmm, HTotal, BaseCama, SobreAnchoBase, Alfa, Recobrimento, HCambioTalude, HTVegetal, SobreAnchoTV, PendTalud1, PendTalud2, LTotalMax, H1Extra, H3Corte, Mat1, Mat2, Mat3, Mat4, H2Fija, ComputaV0, ComputaV1, ComputaV2, ComputaV3) VALUES " &
+                     "(1, 'Tierra', 200, 1.5, 0.1, 0.2, 60, 0.3, 1, 0.2, 0.5, 1, 1, 10, 0.1, 0.5, '0', '1', '2', '3', 0, 1, 1, 1, 1);UPDATE Arcos SET ID_Seccion=1", ProfileJobsTests.Terreno())
+        Dim oCultura = CType(Globalization.CultureInfo.InvariantCulture.Clone(), Globalization.CultureInfo)
+        oCultura.NumberFormat.NumberDecimalSeparator = ","
+        oCultura.NumberFormat.NumberGroupSeparator = "."
+        Threading.Thread.CurrentThread.CurrentCulture = oCultura
+        Using d As New Dialogs()
+            h.Command("VELROLIX.cmdPerfilesVentosasDesagues").OnClick()
+            Dim f = theVentosasDesaguesForm
+            Application.DoEvents()
+            For i = 0 To f.lstRamales.Items.Count - 1
+                f.lstRamales.SetSelected(i, True)
+            Next
+            f.TabControl1.SelectedTab = f.TabPage7
+            Application.DoEvents()
+            f.cmdOK.PerformClick()
+            f.Close()
+        End Using
+        Return h
+    End Function
+
+    <Fact>
+    Public Sub J19_cross_sections_every_interval_along_the_selected_branch()
+        Dim h = ConPerfiles()
+        Try
+            Using d As New Dialogs()
+                h.Command("VELROLIX.cmdPerfilesTrans").OnClick()
+                Dim f = thePerfilesTransForm
+                Try
+                    Dim lst = CType(f.Controls.Find("lstPerfilesL", True)(0), ListBox)
+                    lst.ClearSelected()
+                    lst.SetSelected(0, True)
+                    f.Controls.Find("txtDeltaPK", True)(0).Text = "25"
+                    CType(f.Controls.Find("cmdPerfilesTrans", True)(0), Button).PerformClick()
+                Finally
+                    f.Close()
+                End Try
+                Assert.Empty(d.Seen)
+            End Using
+            ' Branch 2 (first by name, 100 m): a section every 25 m, with its points.
+            Assert.Equal("0.0;25.0;50.0;75.0;100.0", h.Scalar("SELECT group_concat(pk, ';') FROM (SELECT DISTINCT pk FROM PerfilesTrans WHERE IDRamal=2 ORDER BY pk)"))
+            Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM PerfilesTrans WHERE IDRamal<>2"))
+            Assert.True(CLng(h.Scalar("SELECT COUNT(*) FROM PerfilesTrans_pt WHERE IDRamal=2")) > 0)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+        End Try
+    End Sub
+
+    ''' <summary>Shows the tab page of the button (a hidden button takes no click) and clicks it.</summary>
+    Private Shared Sub PulsaEnPagina(f As Form, sBoton As String)
+        Dim b = CType(f.Controls.Find(sBoton, True)(0), Button)
+        Dim p = CType(b.Parent, TabPage)
+        CType(p.Parent, TabControl).SelectedTab = p
+        Application.DoEvents()
+        b.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub J20_singular_cross_section_PKs_are_kept_drawn_and_cleared()
+        Dim h = ConPerfiles()
+        Try
+            Using d As New Dialogs()
+                h.Command("VELROLIX.cmdPerfilesTrans").OnClick()
+                Dim f = thePerfilesTransForm
+                Try
+                    Dim lst = CType(f.Controls.Find("lstPerfilesL", True)(0), ListBox)
+                    lst.ClearSelected()
+                    lst.SetSelected(0, True)
+                    f.Controls.Find("txtInsertPK", True)(0).Text = "60"
+                    PulsaEnPagina(f, "Button1")
+                    Assert.Equal("2:60.0", h.Scalar("SELECT group_concat(IDRamal || ':' || PK) FROM TAB_PerfilesTrans_pks"))
+                    PulsaEnPagina(f, "Button2")
+                    Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM TAB_PerfilesTrans_pks"))
+                    f.Controls.Find("cbxPK", True)(0).Text = "40"
+                    PulsaEnPagina(f, "cmdDibujarPerfilPK")
+                Finally
+                    f.Close()
+                End Try
+            End Using
+            ' The singular PK 40 is kept and its section written.
+            Assert.Equal("2:40.0", h.Scalar("SELECT group_concat(IDRamal || ':' || PK) FROM TAB_PerfilesTrans_pks"))
+            Assert.Equal("40.0", h.Scalar("SELECT group_concat(DISTINCT pk) FROM PerfilesTrans"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+        End Try
+    End Sub
+
 End Class
