@@ -386,4 +386,17 @@ Public Class MenuJobsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PK_along_a_branch_counts_from_its_start_PK_across_its_arcs()
+        Dim h = Host(Muestra & "UPDATE TAB_Ramals SET pkini=500 WHERE IDRamal=1")
+        Dim oProj As New cProjecte(g_oGlobals.sConnString, "R1", g_oGlobals)
+        ' 500 + 150 m: on A2, 50 m past N2; branch 2 starts at 0 at the fork.
+        Dim oV = oProj.GetPointFromRamalPK(1, 650)
+        Assert.Equal("A2", oV.IDArc)
+        Assert.Equal(150.0, oV.X, 6)
+        Assert.Equal(92.5, oV.Z, 6)
+        Assert.Equal(100.0, oProj.GetPointFromRamalPK(2, 20).X, 6)
+        Assert.Null(oProj.GetPointFromRamalPK(1, 701))
+    End Sub
+
 End Class
