@@ -126,9 +126,7 @@ Partial Public Class cGlobalsArcMap
                     End If
 
                 ElseIf t = tipoAgregaEstacion.Distancia Then
-                    'Atención: El agrupamiento por distancia en CrearCapa() el aCrearCapa sabe que s'ha calculat amb un radi x
-                    'per tant, les estacions ja estaran agrupades en funció del radi que hi havia en el moment del càlcul, i segons la manera
-                    'de triar cada estació quan hi havia més d'una.
+                    ' The equipment not yet in a station that lies within radioBusqueda of this one joins it.
                     lEstacioID = lEstacionesRaw.FindAll(Function(w) w.idEstacion <= 0 AndAlso Math.Sqrt((w.X - currEstacio.X) ^ 2 + (w.Y - currEstacio.Y) ^ 2) <= radioBusqueda)
                     lEstacioID.ForEach(Sub(w) w.idestacion = MaxEstacionID)
                     lEstacioID.Add(currEstacio)
