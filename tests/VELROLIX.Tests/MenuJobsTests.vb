@@ -23,11 +23,9 @@ Public Class MenuJobsTests
         "('MULTILINESTRING ZM ((200 0 90 0, 250 0 88 0))', 'A4', 'N3', 'N5', 'R', 'R1', NULL);" &
         "INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini, contratista) VALUES ('R1', 1, 'Principal', 0, 'C1'), ('R1', 2, NULL, 0, NULL);"
 
-    ''' <summary>The sample project opened as the host does, with its window (the owner of the add-in's forms).</summary>
+    ''' <summary>The sample project opened as the host does.</summary>
     Friend Shared Function Host(Optional sql As String = Muestra, Optional mdt As String = Nothing) As TestHost
-        Dim h As New TestHost(sql, mdt)
-        h.App.MainWindow = New Form
-        Return h
+        Return New TestHost(sql, mdt)
     End Function
 
     ''' <summary>The grid of the branch table form opened by its command.</summary>
