@@ -1,4 +1,4 @@
-Imports ESRI.ArcGIS.Carto
+﻿Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
@@ -43,6 +43,11 @@ Public NotInheritable Class Tool_RI_MallaPuntoSlope
     Dim m_application As IApplication
     
     Dim m_MouseOverParcela As Long
+    ' Edit phase: 1 pick a parcel, 2 start and direction points, 4 manual angle.
+    Dim m_DynEditPhase As Integer = 1
+    Dim m_dynSlopepoint1 As PointClass
+    Dim m_dynSlopepoint2 As IPoint
+    Dim m_DynSlope As Double
     
 #Region "COM Registration Function(s)"
     <ComRegisterFunction(), ComVisibleAttribute(False)> _

@@ -11,7 +11,7 @@ Namespace ADODB
         Private m_bOpen As Boolean
 
         ''' <summary>A closed recordset: what a statement that returns no rows gives.</summary>
-        Friend Sub New()
+        Public Sub New()
         End Sub
 
         ''' <summary>Reads every row of the reader. Values come as the file's declared column types give
