@@ -1,0 +1,125 @@
+Imports System.Linq
+Imports System.Windows.Forms
+Imports ESRI.ArcGIS.ADF.BaseClasses
+Imports ESRI.ArcGIS.Geometry
+Imports VELROLIX
+Imports Xunit
+
+''' <summary>
+''' The commands and tools no toolbar holds (J46-J62), taken from the host's list of registered commands and
+''' run on a sample network R1: N1 (RES, 0 0) -A1- N2 (100 0) -A2- N3 (200 0), with plots P1 (0..100 x 10..60,
+''' grouping G1) and P2 (100..200 x 10..60, grouping G2, hydrant H2).
+''' </summary>
+Public Class RegisteredJobsTests
+
+    Private Const RED As String = "INSERT INTO Meta (nomRed) VALUES ('R1');
+INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, IDRamal) VALUES
+ ('POINT ZM (0 0 100 NaN)', '1', 'RES', 'R1', 0, 0, 100, 30, 1),
+ ('POINT ZM (100 0 99 NaN)', '2', 'NUS', 'R1', 100, 0, 99, 30, 1),
+ ('POINT ZM (200 0 98 NaN)', '3', 'NUS', 'R1', 200, 0, 98, 30, 1);
+INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN) VALUES
+ ('LINESTRING Z (0 0 100, 100 0 99)', '1', '1', '2', 'R', 'R1', 1, 'PE200', 200),
+ ('LINESTRING Z (100 0 99, 200 0 98)', '2', '2', '3', 'R', 'R1', 1, 'PE200', 200);
+INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal', 0);
+INSERT INTO Parcelas (SHAPE, ID_PAR, AGRUPACIO, RED) VALUES
+ ('POLYGON ((0 10, 0 60, 100 60, 100 10, 0 10))', 'P1', 'G1', 'R1'),
+ ('POLYGON ((100 10, 100 60, 200 60, 200 10, 100 10))', 'P2', 'G2', 'R1');
+INSERT INTO Puntos_Z (SHAPE, ID_PAR) VALUES ('POINT (150 30)', 'P2'), ('POINT (50 30)', 'P1');
+INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', '3');"
+
+    ''' <summary>The sample project, started, with the host window and the map window showing it.</summary>
+    Private Function Muestra(Optional sql As String = "") As TestHost
+        Dim h As New TestHost(RED & sql)
+        h.App.MainWindow = New Form
+        h.App.MainWindow.Show()
+        Dim e As IEnvelope = New Envelope
+        e.PutCoords(-50, -100, 250, 150)
+        h.App.Display.DisplayTransformation.VisibleBounds = e
+        Return h
+    End Function
+
+    ''' <summary>The command as the host gives it from its list of registered commands (Customize).</summary>
+    Private Function Registrado(h As TestHost, sProgId As String) As BaseCommand
+        Assert.Contains(sProgId, h.AddIn.RegisteredCommands(), StringComparer.OrdinalIgnoreCase)
+        Return h.Command(sProgId)
+    End Function
+
+    ''' <summary>The tool made current and given OnClick, as the host does when it is picked.</summary>
+    Private Function Activa(h As TestHost, sProgId As String) As BaseTool
+        Dim t As BaseTool = CType(Registrado(h, sProgId), BaseTool)
+        h.App.CurrentTool = t
+        t.OnClick()
+        Return t
+    End Function
+
+    ''' <summary>The mouse moved to map point x y, pressed and released there, in the pixels the host passes.</summary>
+    Private Sub Clic(h As TestHost, t As BaseTool, x As Double, y As Double, Optional iShift As Integer = 0)
+        Dim p As IPoint = New Point
+        p.PutCoords(x, y)
+        Dim px, py As Integer
+        h.App.Display.DisplayTransformation.FromMapPoint(p, px, py)
+        t.OnMouseMove(0, iShift, px, py)
+        t.OnMouseDown(1, iShift, px, py)
+        t.OnMouseUp(1, iShift, px, py)
+    End Sub
+
+    <Fact>
+    Public Sub J62_cmdCopyRight_shows_the_copyright_and_licences()
+        Dim h = Muestra()
+        Using d As New Dialogs()
+            Registrado(h, "VELROLIX.cmdCopyRight").OnClick()
+            Assert.Contains("LPSolve", String.Join(" ", d.Seen))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J59_Tool_ParcelaBorrra_deletes_the_clicked_plot_its_points_and_its_emptied_grouping()
+        Dim h = Muestra()
+        Using d As New Dialogs(DialogResult.No, DialogResult.Yes)
+            Dim t = Activa(h, "VELROLIX.Tool_ParcelaBorrra")
+            Clic(h, t, 150, 30)
+            Assert.Equal(2L, h.Scalar("SELECT COUNT(*) FROM Parcelas"))
+            Clic(h, t, 150, 30)
+        End Using
+        Assert.Equal("P1", h.Scalar("SELECT group_concat(ID_PAR) FROM Parcelas"))
+        Assert.Equal("P1", h.Scalar("SELECT group_concat(ID_PAR) FROM Puntos_Z"))
+        Assert.Equal(DBNull.Value, h.Scalar("SELECT AGRUPACIO FROM Hidrantes"))
+    End Sub
+
+    <Fact>
+    Public Sub J60_Tool_ParcelasCortar_cuts_a_plot_in_two_with_a_drawn_line()
+        Dim h = Muestra()
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.Tool_ParcelasCortar")
+            Clic(h, t, 30, 0)
+            Clic(h, t, 30, 70, 1)
+        End Using
+        Assert.Equal(3L, h.Scalar("SELECT COUNT(*) FROM Parcelas WHERE ID_PAR IN ('P1', 'P2')"))
+        Assert.Equal(2L, h.Scalar("SELECT COUNT(*) FROM Parcelas WHERE ID_PAR = 'P1' AND AGRUPACIO = 'G1'"))
+    End Sub
+
+    <Fact>
+    Public Sub J57_ToolVSP_puts_a_sustaining_valve_node_on_an_arc_and_not_on_a_junction()
+        Dim h = Muestra()
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.ToolVSP")
+            Clic(h, t, 50, 0)
+            Clic(h, t, 100, 0)
+            Assert.Contains("ya es un nodo", String.Join(" ", d.Seen))
+        End Using
+        Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM Nodos WHERE TIPUS = 'VSP' AND X = 50"))
+        Assert.Equal(3L, h.Scalar("SELECT COUNT(*) FROM Arcos"))
+    End Sub
+
+    <Fact>
+    Public Sub J58_ToolVSector_makes_a_closed_sector_valve_on_an_arc()
+        Dim h = Muestra()
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.ToolVSector")
+            Clic(h, t, 150, 0)
+        End Using
+        Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM Nodos WHERE TIPUS = 'VSC' AND EN_STATUS = 1 AND X = 150"))
+        Assert.Equal(3L, h.Scalar("SELECT COUNT(*) FROM Arcos"))
+    End Sub
+
+End Class
