@@ -15,7 +15,7 @@ Public Class RegisteredJobsTests
     Private Const RED As String = "INSERT INTO Meta (nomRed) VALUES ('R1');
 INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, IDRamal) VALUES
  ('POINT ZM (0 0 100 NaN)', '1', 'RES', 'R1', 0, 0, 100, 30, 1),
- ('POINT ZM (100 0 99 NaN)', '2', 'NUS', 'R1', 100, 0, 99, 30, 1),
+ ('POINT ZM (100 0 99 NaN)', '2', 'NOD', 'R1', 100, 0, 99, 30, 1),
  ('POINT ZM (200 0 98 NaN)', '3', 'NUS', 'R1', 200, 0, 98, 30, 1);
 INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN) VALUES
  ('LINESTRING Z (0 0 100, 100 0 99)', '1', '1', '2', 'R', 'R1', 1, 'PE200', 200),
@@ -120,6 +120,23 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', 
         End Using
         Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM Nodos WHERE TIPUS = 'VSC' AND EN_STATUS = 1 AND X = 150"))
         Assert.Equal(3L, h.Scalar("SELECT COUNT(*) FROM Arcos"))
+    End Sub
+
+    <Fact>
+    Public Sub J56_ToolEditPmin_shows_the_clicked_nodes_and_arcs_information()
+        Dim h = Muestra()
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.ToolEditPmin")
+            Clic(h, t, 100, 0)
+            Clic(h, t, 150, 0)
+        End Using
+        Dim lForms = Application.OpenForms.Cast(Of Form)().ToList()
+        Dim fNodo = lForms.Single(Function(f) f.Name = "frmNodeInfo2")
+        Assert.Contains("NOD 2", String.Join(" ", fNodo.Controls.Find("lblID", True).Select(Function(c) c.Text)))
+        Assert.Contains(lForms, Function(f) f.Name = "frmTuberiasInfo")
+        For Each f In lForms.Where(Function(x) x.Name.StartsWith("frmNodeInfo") OrElse x.Name = "frmTuberiasInfo")
+            f.Close()
+        Next
     End Sub
 
 End Class
