@@ -25,7 +25,7 @@ Public Class cPVGis
         aspect = Replace(aspect, ",", ".")
 
 
-        Dim url As String = $"https://re.jrc.ec.europa.eu/api/v5_2/PVcalc?lat={lat}&lon={lon}&peakpower={peakpower}&loss={loss}&angle={angle}&aspect={aspect}&outputformat=json"
+        Dim url As String = $"{My.Settings.sPVGISUrl}PVcalc?lat={lat}&lon={lon}&peakpower={peakpower}&loss={loss}&angle={angle}&aspect={aspect}&outputformat=json"
 
 
         ' With this flag the service chooses the tilt and orientation itself. The angle and aspect

@@ -137,6 +137,18 @@ Namespace My
                 Me("sEpanetPath") = value
             End Set
         End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:18732/api/v5_2/")>  _
+        Public Property sPVGISUrl() As String
+            Get
+                Return CType(Me("sPVGISUrl"),String)
+            End Get
+            Set
+                Me("sPVGISUrl") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
