@@ -139,4 +139,59 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', 
         Next
     End Sub
 
+    ''' <summary>The PVGIS stand-in (stubs/PVGIS) on a free port, the add-in's setting sPVGISUrl pointed at it.</summary>
+    Private Function PVGIS() As Diagnostics.Process
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim iPort As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Dim sDir As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until IO.Directory.Exists(IO.Path.Combine(sDir, "stubs", "PVGIS"))
+            sDir = IO.Path.GetDirectoryName(sDir.TrimEnd(IO.Path.DirectorySeparatorChar))
+        Loop
+        Dim p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono",
+            IO.Path.Combine(sDir, "stubs", "PVGIS", "bin", "Release", "net48", "PVGISStandIn.exe") & " " & iPort & " 120") With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
+        Assert.StartsWith("listening", p.StandardOutput.ReadLine())
+        Dim oSettings = CType(GetType(cmdCopyRight).Assembly.GetType("VELROLIX.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        oSettings("sPVGISUrl") = "http://127.0.0.1:" & iPort & "/api/v5_2/"
+        Return p
+    End Function
+
+    ''' <summary>Lets the form's work go on (the PVGIS answer comes back asynchronously) until bHecho or 20 s.</summary>
+    Private Sub Espera(bHecho As Func(Of Boolean))
+        Dim t = Date.Now
+        Do Until bHecho() OrElse (Date.Now - t).TotalSeconds > 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    <Fact>
+    Public Sub J55_ToolParqueSolar_sizes_a_solar_park_with_PVGIS_and_consolidates_it()
+        Dim h = Muestra()
+        Dim pSrv = PVGIS()
+        Try
+            Using d As New Dialogs()
+                Dim t = Activa(h, "VELROLIX.ToolParqueSolar")
+                Dim p As IPoint = New Point
+                p.PutCoords(50, 80)
+                CType(h.App.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).SetCurrentLocation(p)
+                t.OnMouseUp(1, 0, 0, 0)
+                Dim f = Application.OpenForms.Cast(Of Form)().Single(Function(x) x.Name = "frmParqueSolar")
+                Dim txt = f.Controls.Find("TextBox1", True).Single()
+                Espera(Function() txt.Text <> "")
+                Assert.NotEqual("", txt.Text)
+                Dim cbx = CType(f.Controls.Find("cbxNode", True).Single(), ComboBox)
+                Assert.Equal(1, cbx.Items.Count)
+                CType(f.Controls.Find("Button2", True).Single(), Button).PerformClick()
+                f.Close()
+                Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM ParqueSolar WHERE NumPlacas > 0 AND peakpowerTotal > 0"))
+            End Using
+        Finally
+            pSrv.StandardInput.Close()
+            pSrv.WaitForExit(5000)
+        End Try
+    End Sub
+
 End Class
