@@ -82,6 +82,11 @@ Namespace ADODB
         ''' <summary>A Windows path as the add-in builds it, for this machine.</summary>
         Friend Function LocalPath(ByVal sPath As String) As String
             If IO.Path.DirectorySeparatorChar = "/"c Then sPath = sPath.Replace("\"c, "/"c)
+            ' Windows names files without regard to case (Geo.mdb is geo.mdb).
+            Dim sDir As String = IO.Path.GetDirectoryName(sPath)
+            If Not IO.File.Exists(sPath) AndAlso sDir <> "" AndAlso IO.Directory.Exists(sDir) Then
+                sPath = If(IO.Directory.GetFiles(sDir).FirstOrDefault(Function(x) String.Equals(IO.Path.GetFileName(x), IO.Path.GetFileName(sPath), StringComparison.OrdinalIgnoreCase)), sPath)
+            End If
             Return sPath
         End Function
 

@@ -194,4 +194,18 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', 
         End Try
     End Sub
 
+    <Fact>
+    Public Sub J47_cmdReport_builds_the_report_database_and_its_PDFs()
+        Dim h = Muestra()
+        Using d As New Dialogs(DialogResult.OK, DialogResult.Yes)
+            Registrado(h, "VELROLIX.cmdReport").OnClick()
+            Assert.Contains("Informe creada", String.Join(" ", d.Seen))
+            Assert.Contains("Informe creada", String.Join(" ", d.Seen))
+            Assert.Contains("PDF en la carpeta", String.Join(" ", d.Seen))
+        End Using
+        Dim sSimul As String = IO.Path.GetDirectoryName(h.GeoPath)
+        Assert.True(IO.File.Exists(IO.Path.Combine(sSimul, "Reports.mdb")))
+        Assert.NotEmpty(IO.Directory.GetFiles(IO.Path.Combine(sSimul, "Report"), "*.pdf"))
+    End Sub
+
 End Class
