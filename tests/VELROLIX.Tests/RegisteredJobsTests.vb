@@ -200,7 +200,6 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', 
         Using d As New Dialogs(DialogResult.OK, DialogResult.Yes)
             Registrado(h, "VELROLIX.cmdReport").OnClick()
             Assert.Contains("Informe creada", String.Join(" ", d.Seen))
-            Assert.Contains("Informe creada", String.Join(" ", d.Seen))
             Assert.Contains("PDF en la carpeta", String.Join(" ", d.Seen))
         End Using
         Dim sSimul As String = IO.Path.GetDirectoryName(h.GeoPath)
