@@ -207,4 +207,22 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', 
         Assert.NotEmpty(IO.Directory.GetFiles(IO.Path.Combine(sSimul, "Report"), "*.pdf"))
     End Sub
 
+    <Fact>
+    Public Sub J46_cmdExportKMZ_writes_the_filtered_network_as_a_KMZ()
+        Dim h = Muestra("INSERT INTO Meta (nomRed) VALUES ('R2');
+INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z) VALUES ('POINT ZM (300 300 90 NaN)', '9', 'NOD', 'R2', 300, 300, 90);")
+        Using d As New Dialogs()
+            Registrado(h, "VELROLIX.cmdExportKMZ").OnClick()
+        End Using
+        Dim sKMZ As String = IO.Path.Combine(IO.Path.GetDirectoryName(h.GeoPath), "SIGOPRAM.kmz")
+        Using z = IO.Compression.ZipFile.OpenRead(sKMZ), r As New IO.StreamReader(z.GetEntry("doc.kml").Open())
+            Dim kml = Xml.Linq.XDocument.Load(r)
+            Dim lNombres = kml.Descendants().Where(Function(e) e.Name.LocalName = "Placemark").Select(Function(e) e.Elements().First().Value).ToList()
+            Assert.Contains("2", lNombres)
+            Assert.Contains("P1", lNombres)
+            Assert.DoesNotContain("9", lNombres)
+            Assert.Contains(kml.Descendants(), Function(e) e.Name.LocalName = "coordinates" AndAlso e.Value = "0,0 100,0")
+        End Using
+    End Sub
+
 End Class
