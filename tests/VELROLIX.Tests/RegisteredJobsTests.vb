@@ -225,4 +225,62 @@ INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z) VALUES ('POINT ZM (300 30
         End Using
     End Sub
 
+    ''' <summary>A bent branch 2 of network R3: N11 (0 -200) -A11- N12 (100 -200) -A12- N13 (150 -150) -A13- N14 (250 -150).</summary>
+    Private Const QUEBRADO As String = "INSERT INTO Meta (nomRed) VALUES ('R3');
+INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, IDRamal) VALUES
+ ('POINT ZM (0 -200 100 NaN)', '11', 'RES', 'R3', 0, -200, 100, 30, 2), ('POINT ZM (100 -200 99 NaN)', '12', 'NOD', 'R3', 100, -200, 99, 30, 2),
+ ('POINT ZM (150 -150 98 NaN)', '13', 'NOD', 'R3', 150, -150, 98, 30, 2), ('POINT ZM (250 -150 97 NaN)', '14', 'NOD', 'R3', 250, -150, 97, 30, 2);
+INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN) VALUES
+ ('LINESTRING Z (0 -200 100, 100 -200 99)', '11', '11', '12', 'R', 'R3', 2, 'PE200', 200),
+ ('LINESTRING Z (100 -200 99, 150 -150 98)', '12', '12', '13', 'R', 'R3', 2, 'PE200', 200),
+ ('LINESTRING Z (150 -150 98, 250 -150 97)', '13', '13', '14', 'R', 'R3', 2, 'PE200', 200);
+INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R3', 2, 'Quebrado', 0);"
+
+    <Fact>
+    Public Sub J54_ToolRectifyArc_joins_two_points_of_a_branch_in_a_straight_line()
+        Dim h = Muestra(QUEBRADO)
+        Using d As New Dialogs(DialogResult.OK)
+            Dim t = Activa(h, "VELROLIX.ToolRectifyArc")
+            Clic(h, t, 50, -200)
+            Clic(h, t, 200, -150, 1)
+            Assert.Contains("Rectificar trazado?", String.Join(" ", d.Seen))
+        End Using
+        ' The nodes between the two points move onto the straight line y = -200 + (x - 50) / 3; the ends stay.
+        For Each sNodo In {"12", "13"}
+            Dim x = CDbl(h.Scalar("SELECT X FROM Nodos WHERE IDNode = '" & sNodo & "'"))
+            Assert.Equal(-200 + (x - 50) / 3, CDbl(h.Scalar("SELECT Y FROM Nodos WHERE IDNode = '" & sNodo & "'")), 6)
+        Next
+        Assert.Equal(95.0, CDbl(h.Scalar("SELECT X FROM Nodos WHERE IDNode = '12'")), 6)
+        Assert.Equal(-150.0, CDbl(h.Scalar("SELECT Y FROM Nodos WHERE IDNode = '14'")), 6)
+    End Sub
+
+    <Fact>
+    Public Sub J53_ToolFilletArc_fits_a_curve_of_a_radius_within_range_between_two_axes()
+        Dim h = Muestra(QUEBRADO)
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.ToolFilletArc")
+            Clic(h, t, 50, -200)
+            Clic(h, t, 125, -175)
+            Dim f = Application.OpenForms.Cast(Of Form)().Single(Function(x) x.Name = "frmSetRadioCurvatura")
+            Dim txt = CType(f.Controls.Find("TextBox1", True).Single(), TextBox)
+            Dim Intro = Sub(s As String)
+                            txt.Text = s
+                            GetType(TextBox).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(txt, {New KeyEventArgs(Keys.Enter)})
+                        End Sub
+            ' Range: tangents from the axes' meeting point (100 -200) up to 70.7 m (A12's end), 45 degrees of turn.
+            Assert.Equal("RMax = 170.7", f.Controls.Find("lblRMax", True).Single().Text)
+            Intro("100000")
+            Assert.Equal(170.71, CDbl(txt.Text), 2)
+            CType(f.Controls.Find("cmdOK", True).Single(), Button).PerformClick()
+            Assert.Contains("no es tangente en punto 2", String.Join(" ", d.Seen))
+            Intro("50")
+            CType(f.Controls.Find("cmdOK", True).Single(), Button).PerformClick()
+            f.Close()
+        End Using
+        ' The curve of radius 50 (centre 79.29 -150) starts 20.71 m before the meeting point; N12 lies on it.
+        Assert.StartsWith("MULTILINESTRING Z ((0 -200 100, 79.289321", CStr(h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc = '11'")))
+        Dim xN = CDbl(h.Scalar("SELECT X FROM Nodos WHERE IDNode = '12'")), yN = CDbl(h.Scalar("SELECT Y FROM Nodos WHERE IDNode = '12'"))
+        Assert.Equal(50, Math.Sqrt((xN - 79.2893) ^ 2 + (yN + 150) ^ 2), 0)
+    End Sub
+
 End Class
