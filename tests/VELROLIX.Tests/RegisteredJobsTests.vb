@@ -52,12 +52,13 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', 
         Return t
     End Function
 
-    ''' <summary>The mouse moved to map point x y, pressed and released there, in the pixels the host passes.</summary>
+    ''' <summary>The mouse moved to map point x y (the host keeps it as the document's current location), pressed and released there, in the pixels the host passes.</summary>
     Private Sub Clic(h As TestHost, t As BaseTool, x As Double, y As Double, Optional iShift As Integer = 0)
         Dim p As IPoint = New Point
         p.PutCoords(x, y)
         Dim px, py As Integer
         h.App.Display.DisplayTransformation.FromMapPoint(p, px, py)
+        CType(h.App.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).SetCurrentLocation(p)
         t.OnMouseMove(0, iShift, px, py)
         t.OnMouseDown(1, iShift, px, py)
         t.OnMouseUp(1, iShift, px, py)
@@ -281,6 +282,22 @@ INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R3', 2, 'Quebrado',
         Assert.StartsWith("MULTILINESTRING Z ((0 -200 100, 79.289321", CStr(h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc = '11'")))
         Dim xN = CDbl(h.Scalar("SELECT X FROM Nodos WHERE IDNode = '12'")), yN = CDbl(h.Scalar("SELECT Y FROM Nodos WHERE IDNode = '12'"))
         Assert.Equal(50, Math.Sqrt((xN - 79.2893) ^ 2 + (yN + 150) ^ 2), 0)
+    End Sub
+
+    <Fact>
+    Public Sub J52_ToolDesaguesDirigidos_draws_a_drain_pipe_ending_in_a_drain_node()
+        Dim h = Muestra("UPDATE Nodos SET CONECT = 'SI', SUB_RED = 'R1', pk = X; UPDATE Arcos SET CONECT = 'SI', SUB_RED = 'R1', pk_ini = IDArc * 100 - 100, pk_fin = IDArc * 100;")
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.ToolDesaguesDirigidos")
+            Clic(h, t, 150, 0)
+            Clic(h, t, 150, -60, 1)
+            Clic(h, t, 50, 0)
+            Clic(h, t, 100, 0, 1)
+            Assert.Contains("Use InsertArc Tool instead", String.Join(" ", d.Seen))
+        End Using
+        ' The drain pipe (type D) goes from the new node on A2 to the new drain node; ending on node 2 made nothing.
+        Assert.Equal("4", h.Scalar("SELECT NINI FROM Arcos WHERE TIPUS = 'D' AND NFIN = (SELECT IDNode FROM Nodos WHERE TIPUS = 'DES' AND X = 150 AND Y = -60)"))
+        Assert.Equal(4L, h.Scalar("SELECT COUNT(*) FROM Arcos"))
     End Sub
 
 End Class
