@@ -96,7 +96,13 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', 
             Clic(h, t, 30, 70, 1)
         End Using
         Assert.Equal(3L, h.Scalar("SELECT COUNT(*) FROM Parcelas WHERE ID_PAR IN ('P1', 'P2')"))
-        Assert.Equal(2L, h.Scalar("SELECT COUNT(*) FROM Parcelas WHERE ID_PAR = 'P1' AND AGRUPACIO = 'G1'"))
+        ' P1 (100 x 50) cut at x = 30: 30 x 50 and 70 x 50, each piece keeping P1's data.
+        Dim lAreas As New List(Of Double)
+        For Each sId In {"1", "3"}
+            lAreas.Add(CType(GeometryWkt.FromWkt(CStr(h.Scalar("SELECT SHAPE FROM Parcelas WHERE ID_PAR = 'P1' AND AGRUPACIO = 'G1' AND OBJECTID = " & sId))), IArea).Area)
+        Next
+        Assert.Equal(1500, lAreas(0), 0)
+        Assert.Equal(3500, lAreas(1), 0)
     End Sub
 
     <Fact>
