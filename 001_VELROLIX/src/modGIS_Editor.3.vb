@@ -83,6 +83,8 @@ Partial Module modGIS_Editor
         If sAgrupacio <> "" Then SetValue(oNewNode, "AGRUPACIO", sAgrupacio)
         oNewNode.Store()
         dicRes("NewIDNode") = lIDNode
+        ' The network in memory knows the new node too (its callers look it up there: GetNodo).
+        If Not oProj Is Nothing Then oProj.lNodes.Add(New cNodos With {.IDNode = CStr(lIDNode), .TIPUS = sTipus, .RED = sRed, .X = oNodPoint.X, .Y = oNodPoint.Y, .Z = dZ})
 
         If bCortarArco AndAlso Not oArc Is Nothing Then
             oArcFeatNew = CutArcoInPoint(oArc, oNodPoint)
