@@ -26,7 +26,7 @@ Partial Public Class cArcos
     Public Property dCaudalDisseny As Double
     Public Property EN_Status As String
     Public Property R As Double
-    Public Property SysTag As Integer
+    Public Property SysTag As Object = 0 ' a mark of the network walks (0, -99) or the tag of inserted arcs ("MALLA")
     Public Property lNodesAmunt As List(Of cNodos) = New List(Of cNodos)
     Public Property lParamClementMensuals As List(Of DatosClementMensualesArcos) = New List(Of DatosClementMensualesArcos)
     Public Property lArcsAvall As List(Of cArcos) = New List(Of cArcos)

@@ -31,7 +31,7 @@ Partial Public Class cNodos
     Public Property dH As Double
     Public Property lArcsAmunt As List(Of cArcos) = New List(Of cArcos)
     Public Property lArcsAvall As List(Of cArcos) = New List(Of cArcos)
-    Public Property SYSTAG As Integer
+    Public Property SYSTAG As Object = 0 ' a mark of the network walks (0, 1, -99) or the tag of inserted nodes ("MALLA")
     Public Property C As Integer
     Public Property EN_Setting As Double
     Public Property PL_PMin As Double
