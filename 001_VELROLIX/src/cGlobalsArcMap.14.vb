@@ -44,6 +44,7 @@ Partial Public Class cGlobalsArcMap
             If dicArcos.TryGetValue(CStr(oFeature.Value(iIDArc)), oArc) Then
                 oArc.shape = oFeature.ShapeCopy
                 oArc.SetVerticesFromShape()
+                oArc.pkf = oArc.pki + IIf(oProj.bUse3DLength, oArc.dLongitud3D, oArc.dLongitud)
                 If Not oMDT Is Nothing Then
                     For Each oV As cArcosVertices In oArc.lVertices
                         Dim oPt As IPoint = New Point

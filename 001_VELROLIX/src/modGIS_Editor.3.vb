@@ -6,7 +6,8 @@ Imports ESRI.ArcGIS.Geometry
 ''' <summary>
 ''' Network edits: whether a point joins several arcs, creating a node and splitting the arc under
 ''' it in two, the side of an arc a node is on, common trenches, groupings of exploitations, the
-''' network filter of the map, storing the classified topology.
+''' network filter of the map, cutting plots and updating groupings, checking a drawn line, storing
+''' the classified topology.
 ''' </summary>
 Partial Module modGIS_Editor
 
@@ -314,6 +315,122 @@ Partial Module modGIS_Editor
             oDef.DefinitionExpression = sDef
         Next
         g_oGlobalsArcGis.oMxDoc.ActiveView.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Cuts the plots (Parcelas) the drawn line crosses: each becomes one plot per piece left on either
+    ''' side of the line. The first piece keeps the plot's feature; the others are new plots with its
+    ''' attributes and the next ID_PAR. The pieces are separated by a cut 1 mm wide.
+    ''' </summary>
+    Public Sub CortarParcela(ByVal oLine As IGeometry)
+        If oLine Is Nothing OrElse oLine.IsEmpty Then Exit Sub
+        Dim oGAM As cGlobalsArcMap = g_oGlobalsArcGis
+        If Not oGAM.GetProjectFClasses(False) OrElse oGAM.oParFClass Is Nothing Then Exit Sub
+        Dim oCut As IGeometry = CType(oLine, ITopologicalOperator).Buffer(0.0005)
+        Dim oCursor As IFeatureCursor = MODGIS_F.SearchUpdateFeature(oGAM.oParFClass, oLine)
+        Dim lNuevas As New List(Of KeyValuePair(Of IFeature, IGeometry))
+        Dim oFeature As IFeature = oCursor.NextFeature
+        Do While Not oFeature Is Nothing
+            Dim oRest As IGeometry = CType(oFeature.ShapeCopy, ITopologicalOperator).Difference(oCut)
+            Dim oBag As IGeometryCollection = TryCast(CType(oRest, IPolygon4).ExteriorRingBag, IGeometryCollection)
+            If Not oBag Is Nothing AndAlso oBag.GeometryCount > 1 Then
+                For i As Integer = 0 To oBag.GeometryCount - 1
+                    Dim oPiece As IPointCollection = New Polygon
+                    oPiece.AddPointCollection(CType(oBag.Geometry(i), IPointCollection))
+                    CType(oPiece, IPolygon).Close()
+                    If i = 0 Then
+                        oFeature.Shape = oPiece
+                        oCursor.UpdateFeature(oFeature)
+                    Else
+                        lNuevas.Add(New KeyValuePair(Of IFeature, IGeometry)(oFeature, oPiece))
+                    End If
+                Next
+            End If
+            oFeature = oCursor.NextFeature
+        Loop
+        Dim lIDPar As Long = MODGIS_F.GetMaxValue(oGAM.oParFClass, "ID_PAR", "")
+        For Each kv As KeyValuePair(Of IFeature, IGeometry) In lNuevas
+            Dim oNew As IFeature = oGAM.oParFClass.CreateFeature
+            For i As Integer = 0 To kv.Key.Fields.FieldCount - 1
+                Dim oField As IField = kv.Key.Fields.Field(i)
+                If oField.Type = esriFieldType.esriFieldTypeOID Or oField.Type = esriFieldType.esriFieldTypeGeometry Then Continue For
+                Dim j As Integer = oNew.Fields.FindField(oField.Name)
+                If j >= 0 Then oNew.Value(j) = kv.Key.Value(i)
+            Next
+            oNew.Shape = kv.Value
+            lIDPar += 1
+            SetValue(oNew, "ID_PAR", CStr(lIDPar))
+            oNew.Store()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Checks a drawn line before it is inserted in the network: the project node at each end
+    ''' (oStartNode, oEndNode: an empty node, IDNode Nothing, when there is none) and the arc each end
+    ''' lies on (oFirstArc, oLastArc). A line that touches the network only at its end was drawn
+    ''' against the flow: bEsReves is True and the ends are swapped. Returns the new arc (its network
+    ''' and its type from the types of its end nodes, GetArcTipus), or Nothing when the line touches
+    ''' no node or arc of the project.
+    ''' </summary>
+    Public Function GetInsertTramoArcTipus(ByVal oLine As IPolyline, ByVal oProj As cProjecte, ByRef bEsReves As Boolean, ByRef oStartNode As cNodos,
+                                           ByRef oEndNode As cNodos, ByRef oFirstArc As cArcos, ByRef oLastArc As cArcos) As cArcos
+        Dim dTol As Double = MODGIS_F.SearchTolerance()
+        Dim oPC As IPointCollection = oLine
+        Dim oP0 As IPoint = oPC.Point(0), oP1 As IPoint = oPC.Point(oPC.PointCount - 1)
+        oStartNode = NodoEn(oProj, oP0, dTol)
+        oEndNode = NodoEn(oProj, oP1, dTol)
+        oFirstArc = ArcoEn(oProj, oP0, dTol)
+        oLastArc = ArcoEn(oProj, oP1, dTol)
+        Dim bIni As Boolean = oStartNode.IDNode IsNot Nothing OrElse oFirstArc IsNot Nothing
+        Dim bFin As Boolean = oEndNode.IDNode IsNot Nothing OrElse oLastArc IsNot Nothing
+        If Not bIni And Not bFin Then Return Nothing
+        bEsReves = Not bIni And bFin
+        If bEsReves Then
+            Dim oNodTmp As cNodos = oStartNode : oStartNode = oEndNode : oEndNode = oNodTmp
+            Dim oArcTmp As cArcos = oFirstArc : oFirstArc = oLastArc : oLastArc = oArcTmp
+        End If
+        Dim oArc As New cArcos
+        oArc.RED = IIf(oStartNode.IDNode IsNot Nothing, oStartNode.RED, IIf(oFirstArc IsNot Nothing, oFirstArc?.RED, oProj.sRED))
+        Dim sStd As String = ""
+        Dim sTipoIni As String = IIf(oStartNode.IDNode IsNot Nothing, oStartNode.TIPUS, "NOD")
+        Dim sTipoFin As String = IIf(oEndNode.IDNode IsNot Nothing, oEndNode.TIPUS, "NOD")
+        oArc.TIPUS = g_oGlobalsArcGis.GetArcTipus(sTipoIni, sTipoFin, sStd, True, False)
+        oArc.shape = oLine
+        Return oArc
+    End Function
+
+    Private Function NodoEn(ByVal oProj As cProjecte, ByVal oP As IPoint, ByVal dTol As Double) As cNodos
+        Dim oNod As cNodos = oProj.lNodes.Find(Function(w) Math.Sqrt((w.X - oP.X) ^ 2 + (w.Y - oP.Y) ^ 2) <= dTol)
+        If oNod Is Nothing Then oNod = New cNodos
+        Return oNod
+    End Function
+
+    Private Function ArcoEn(ByVal oProj As cProjecte, ByVal oP As IPoint, ByVal dTol As Double) As cArcos
+        Return oProj.lArcos.Find(Function(w) Not w.shape Is Nothing AndAlso CType(w.shape, IProximityOperator).ReturnDistance(oP) <= dTol)
+    End Function
+
+    ''' <summary>
+    ''' After plots were deleted or moved: the hydrants of each grouping of the list take again the
+    ''' exploitations of the plots left in it (EXPLOTACIO, joined with ",") and their number (NTomas);
+    ''' lParcelas are the project's plots as they are now.
+    ''' </summary>
+    Public Sub ActualizaAgrupacioesn2(ByVal lsAgrupaciones As List(Of String), ByVal lParcelas As List(Of cParcelas))
+        Dim oHid As IFeatureClass = g_oGlobalsArcGis.oHidFClass
+        If oHid Is Nothing OrElse lsAgrupaciones Is Nothing Then Exit Sub
+        For Each sAgr As String In lsAgrupaciones.Distinct
+            Dim lExplot As List(Of String) = lParcelas.Where(Function(w) String.Equals(w.AGRUPACIO, sAgr, StringComparison.OrdinalIgnoreCase) AndAlso w.EXPLOTACIO <> "") _
+                                                      .Select(Function(w) w.EXPLOTACIO).Distinct(StringComparer.OrdinalIgnoreCase).OrderBy(Function(w) w).ToList
+            Dim oQF As IQueryFilter = New QueryFilter
+            oQF.WhereClause = "AGRUPACIO='" & Replace(sAgr, "'", "''") & "'"
+            Dim oCursor As IFeatureCursor = oHid.Update(oQF, False)
+            Dim oFeature As IFeature = oCursor.NextFeature
+            Do While Not oFeature Is Nothing
+                SetValue(oFeature, "EXPLOTACIO", String.Join(",", lExplot))
+                SetValue(oFeature, "NTomas", lExplot.Count)
+                oCursor.UpdateFeature(oFeature)
+                oFeature = oCursor.NextFeature
+            Loop
+        Next
     End Sub
 
     Private Sub SetLengths(ByVal oFeature As IFeature, ByVal oPart As IPointCollection)

@@ -8,25 +8,24 @@ Imports Xunit
 
 ''' <summary>
 ''' The map tools of the branches toolbar (J22-J32), activated and clicked on the map panel as the host does, on a
-''' sample network R1: N1 (RES, 0 0) -A1- N2 (100 0) -A2- N3 (200 0), and N2 -A3- N4 (HID, 100 100). The main
-''' branch 1 (flag N3) holds A1, A2; A3 has no branch yet.
+''' sample network R1: N1 (RES, 0 0) -A1- N2 (100 0) -A2- N3 (REP, 200 0), N2 -A3- N4 (HID, 100 100) and its service
+''' line N4 -A4 (T)- N5 (TOM, 150 100). The main
+''' branch 1 (flag N3) holds A1, A2 (A2's end PK not stored yet); A3 has no branch yet.
 ''' </summary>
-Partial Public Class MapToolsTests
+Public Class MapToolsTests
 
     Private Const RED As String = "INSERT INTO Meta (nomRed) VALUES ('R1');
-ALTER TABLE Nodos ADD COLUMN TIPUS_RED TEXT; ALTER TABLE Nodos ADD COLUMN idRamalGen INTEGER; ALTER TABLE Nodos ADD COLUMN FlagNode INTEGER;
-ALTER TABLE Nodos ADD COLUMN L INTEGER; ALTER TABLE Nodos ADD COLUMN R INTEGER;
-ALTER TABLE Arcos ADD COLUMN L INTEGER; ALTER TABLE Arcos ADD COLUMN R INTEGER;
-ALTER TABLE Arcos ADD COLUMN pki DOUBLE; ALTER TABLE Arcos ADD COLUMN pkf DOUBLE;
 INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, TIPUS_RED, X, Y, Z, PMin, IDRamal, idRamalGen, FlagNode) VALUES
  ('POINT ZM (0 0 100 NaN)', 'N1', 'RES', 'R1', 'R1', 0, 0, 100, 30, 1, -1, 0),
  ('POINT ZM (100 0 99 NaN)', 'N2', 'NUS', 'R1', '', 100, 0, 99, 30, 1, -1, 0),
- ('POINT ZM (200 0 98 NaN)', 'N3', 'NUS', 'R1', '', 200, 0, 98, 30, 1, 1, 1),
- ('POINT ZM (100 100 97 NaN)', 'N4', 'HID', 'R1', '', 100, 100, 97, 30, -1, -1, 0);
-INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN, pki, pkf) VALUES
+ ('POINT ZM (200 0 98 NaN)', 'N3', 'REP', 'R1', '', 200, 0, 98, 30, 1, 1, 1),
+ ('POINT ZM (100 100 97 NaN)', 'N4', 'HID', 'R1', '', 100, 100, 97, 30, -1, -1, 0),
+ ('POINT ZM (150 100 97 NaN)', 'N5', 'TOM', 'R1', '', 150, 100, 97, 30, -1, -1, 0);
+INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN, pk_ini, pk_fin) VALUES
  ('LINESTRING Z (0 0 100, 100 0 99)', 'A1', 'N1', 'N2', 'R', 'R1', 1, 'PE200', 200, 0, 100),
- ('LINESTRING Z (100 0 99, 200 0 98)', 'A2', 'N2', 'N3', 'R', 'R1', 1, 'PE200', 200, 100, 200),
- ('LINESTRING Z (100 0 99, 100 100 97)', 'A3', 'N2', 'N4', 'R', 'R1', -1, 'PE110', 110, 0, 100);
+ ('LINESTRING Z (100 0 99, 200 0 98)', 'A2', 'N2', 'N3', 'R', 'R1', 1, 'PE200', 200, 100, 0),
+ ('LINESTRING Z (100 0 99, 100 100 97)', 'A3', 'N2', 'N4', 'R', 'R1', -1, 'PE110', 110, 0, 100),
+ ('LINESTRING Z (100 100 97, 150 100 97)', 'A4', 'N4', 'N5', 'T', 'R1', -1, 'PE32', 32, 0, 50);
 INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal', 0);"
 
     ''' <summary>The drawn profile of branch 1 (as J04 draws it) below the plan: x = PK, y = Z - 300; pipe 1 m deep.</summary>
@@ -83,17 +82,32 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
     End Function
 
     <Fact>
-    Public Sub J22_Tool_Ramal_flags_a_node_and_its_arcs_get_the_branch()
+    Public Sub J22_Tool_Ramal_flags_a_node_and_its_arcs_get_the_branch_Shift_clears_it()
         Dim h = Muestra()
         Using d As New Dialogs("2")
             Dim t = Activa(h, "VELROLIX.Tool_Ramal")
             Clic(h, t, 100, 100)
             Clic(h, t, 50, 60)
+            Assert.Equal(2L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N4'"))
+            Assert.Equal(2L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A3'"))
+            Assert.Equal(1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A1'"))
+            Assert.Equal(200.0, h.Scalar("SELECT pk_fin FROM Arcos WHERE IDArc='A2'"))
+            Clic(h, t, 100, 100, 1)
         End Using
-        Assert.Equal(2L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N4'"))
-        Assert.Equal(2L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A3'"))
+        Assert.Equal(-1L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N4'"))
+        Assert.Equal(-1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A3'"))
         Assert.Equal(1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A2'"))
-        Assert.Equal(1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A1'"))
+    End Sub
+
+    <Fact>
+    Public Sub A_tertiary_branch_Ctrl_Shift_stays_on_the_outlet_and_takes_its_service_line()
+        Dim h = Muestra()
+        Using d As New Dialogs("3")
+            Clic(h, Activa(h, "VELROLIX.Tool_Ramal"), 150, 100, 3)
+        End Using
+        Assert.Equal(3L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N5'"))
+        Assert.Equal(3L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A4'"))
+        Assert.Equal(-1L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N4'"))
     End Sub
 
     <Fact>
@@ -265,24 +279,33 @@ UPDATE Ventosas SET IDEstacion = 7;", MDT)
         Assert.Equal(80.0, CDbl(h.Scalar("SELECT pk FROM Desagues")), 3)
     End Sub
 
-End Class
-Partial Public Class MapToolsTests
-    Friend Shared Function Dump(h As TestHost) As String
-        Dim s As String = ""
-        For Each t In {"Arcos", "Nodos"}
-            Using c As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & h.GeoPath), cmd = c.CreateCommand()
-                c.Open()
-                cmd.CommandText = "SELECT * FROM " & t
-                Using r = cmd.ExecuteReader()
-                    While r.Read()
-                        For i = 0 To r.FieldCount - 1
-                            If Not IsDBNull(r(i)) Then s &= r.GetName(i) & "=" & CStr(r(i)) & " "
-                        Next
-                        s &= vbLf
-                    End While
-                End Using
-            End Using
-        Next
-        Return s
-    End Function
+    <Fact>
+    Public Sub PK_of_a_point_beside_an_arc_is_its_projection_along_the_branch()
+        Dim h = Muestra()
+        Dim oProj As New cProjecte(g_oGlobals.sConnString, "R1", g_oGlobals)
+        g_oGlobalsArcGis.GetArcosVerticesSegments(oProj, Nothing, "A2", "1", True)
+        Assert.Equal(150.0, oProj.GetArco2("A2").GetPk(150, 3), 3)
+    End Sub
+
+    <Fact>
+    Public Sub An_element_between_profile_vertices_lands_on_the_profile_pipe_line()
+        Dim h = Muestra(PERFIL)
+        Dim oProj As New cProjecte(g_oGlobals.sConnString, "R1", g_oGlobals)
+        g_oGlobalsArcGis.AddElementoPerfilPlanta(oProj, oProj.lTab_Ramals(0), 50, cGlobalsArcMap.tipoElementPerfilPlanta.Ventosa)
+        Dim sShape As String = CStr(h.Scalar("SELECT CAST(SHAPE AS TEXT) FROM Perfiles_PT"))
+        Dim lXY = Text.RegularExpressions.Regex.Matches(sShape, "-?[0-9.]+").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) Double.Parse(m.Value, CultureInfo.InvariantCulture)).ToList()
+        Assert.Equal(50.0, lXY(0), 3)
+        Assert.Equal(-201.5, lXY(1), 3)
+    End Sub
+
+    <Fact>
+    Public Sub Deleting_an_element_without_a_profile_point_leaves_the_profile_points()
+        Dim h = Muestra(ELEMENTOS & "UPDATE Desagues SET ID_PerfilPT = NULL;")
+        Using d As New Dialogs()
+            Clic(h, Activa(h, "VELROLIX.Tool_DeleteVentosaDesague"), 80, 0.5)
+        End Using
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Desagues"))
+        Assert.Equal(2L, h.Scalar("SELECT COUNT(*) FROM Perfiles_PT"))
+    End Sub
+
 End Class
