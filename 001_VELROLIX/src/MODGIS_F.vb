@@ -364,7 +364,8 @@ Module MODGIS_F
     End Sub
 
     ''' <summary>
-    ''' Writes the features of the layers inside the group layer KML (the group that sLyrFile loads) to
+    ''' Writes the features of the layers inside the group layer KML (the group that sLyrFile loads; the
+    ''' map's layers when it has no such group, as when the host cannot read that layer file) to
     ''' the Google Earth file sKmzFile (a zip holding doc.kml): one folder per layer, one placemark per
     ''' feature, named by its first text field, in WGS 84 longitude/latitude.
     ''' </summary>
@@ -374,7 +375,9 @@ Module MODGIS_F
         Dim sb As New System.Text.StringBuilder
         sb.AppendLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         sb.AppendLine("<kml xmlns=""http://www.opengis.net/kml/2.2""><Document><name>" & Security.SecurityElement.Escape(g_oGlobals.sSimulName) & "</name>")
-        For Each oLayer As ILayer In GetMapLayers(g_oGlobalsArcGis.oMxDoc.FocusMap, "KML")
+        Dim lLayers As List(Of ILayer) = GetMapLayers(g_oGlobalsArcGis.oMxDoc.FocusMap, "KML")
+        If lLayers.Count = 0 Then lLayers = GetMapLayers(g_oGlobalsArcGis.oMxDoc.FocusMap)
+        For Each oLayer As ILayer In lLayers
             Dim oFLayer As IFeatureLayer = TryCast(oLayer, IFeatureLayer)
             If oFLayer Is Nothing OrElse oFLayer.FeatureClass Is Nothing OrElse Not oFLayer.Visible Then Continue For
             sb.AppendLine("<Folder><name>" & Security.SecurityElement.Escape(oLayer.Name) & "</name>")

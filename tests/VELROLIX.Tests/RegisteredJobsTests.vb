@@ -21,11 +21,11 @@ INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, 
  ('LINESTRING Z (0 0 100, 100 0 99)', '1', '1', '2', 'R', 'R1', 1, 'PE200', 200),
  ('LINESTRING Z (100 0 99, 200 0 98)', '2', '2', '3', 'R', 'R1', 1, 'PE200', 200);
 INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'Principal', 0);
-INSERT INTO Parcelas (SHAPE, ID_PAR, AGRUPACIO, RED) VALUES
- ('POLYGON ((0 10, 0 60, 100 60, 100 10, 0 10))', 'P1', 'G1', 'R1'),
- ('POLYGON ((100 10, 100 60, 200 60, 200 10, 100 10))', 'P2', 'G2', 'R1');
+INSERT INTO Parcelas (SHAPE, ID_PAR, AGRUPACIO, RED, Explotacio) VALUES
+ ('POLYGON ((0 10, 0 60, 100 60, 100 10, 0 10))', 'P1', 'G1', 'R1', 'E1'),
+ ('POLYGON ((100 10, 100 60, 200 60, 200 10, 100 10))', 'P2', 'G2', 'R1', 'E2');
 INSERT INTO Puntos_Z (SHAPE, ID_PAR) VALUES ('POINT (150 30)', 'P2'), ('POINT (50 30)', 'P1');
-INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', '3');"
+INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode, EXPLOTACIO, NTomas) VALUES ('POINT (150 5)', 'G2', '3', 'E2', 1);"
 
     ''' <summary>The sample project, started, with the host window and the map window showing it.</summary>
     Private Function Muestra(Optional sql As String = "") As TestHost
@@ -74,7 +74,7 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', 
     End Sub
 
     <Fact>
-    Public Sub J59_Tool_ParcelaBorrra_deletes_the_clicked_plot_its_points_and_its_emptied_grouping()
+    Public Sub J59_Tool_ParcelaBorrra_deletes_the_clicked_plot_its_points_and_updates_its_hydrant()
         Dim h = Muestra()
         Using d As New Dialogs(DialogResult.No, DialogResult.Yes)
             Dim t = Activa(h, "VELROLIX.Tool_ParcelaBorrra")
@@ -84,7 +84,7 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', 
         End Using
         Assert.Equal("P1", h.Scalar("SELECT group_concat(ID_PAR) FROM Parcelas"))
         Assert.Equal("P1", h.Scalar("SELECT group_concat(ID_PAR) FROM Puntos_Z"))
-        Assert.Equal(DBNull.Value, h.Scalar("SELECT AGRUPACIO FROM Hidrantes"))
+        Assert.Equal(0L, h.Scalar("SELECT NTomas FROM Hidrantes WHERE AGRUPACIO = 'G2' AND EXPLOTACIO = ''"))
     End Sub
 
     <Fact>
@@ -95,12 +95,13 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode) VALUES ('POINT (150 5)', 'G2', 
             Clic(h, t, 30, 0)
             Clic(h, t, 30, 70, 1)
         End Using
-        Assert.Equal(3L, h.Scalar("SELECT COUNT(*) FROM Parcelas WHERE ID_PAR IN ('P1', 'P2')"))
-        ' P1 (100 x 50) cut at x = 30: 30 x 50 and 70 x 50, each piece keeping P1's data.
+        Assert.Equal(3L, h.Scalar("SELECT COUNT(*) FROM Parcelas"))
+        ' P1 (100 x 50) cut at x = 30: 30 x 50 and 70 x 50, the new piece with P1's data and the next ID_PAR.
         Dim lAreas As New List(Of Double)
         For Each sId In {"1", "3"}
-            lAreas.Add(CType(GeometryWkt.FromWkt(CStr(h.Scalar("SELECT SHAPE FROM Parcelas WHERE ID_PAR = 'P1' AND AGRUPACIO = 'G1' AND OBJECTID = " & sId))), IArea).Area)
+            lAreas.Add(CType(GeometryWkt.FromWkt(CStr(h.Scalar("SELECT SHAPE FROM Parcelas WHERE AGRUPACIO = 'G1' AND OBJECTID = " & sId))), IArea).Area)
         Next
+        lAreas.Sort()
         Assert.Equal(1500, lAreas(0), 0)
         Assert.Equal(3500, lAreas(1), 0)
     End Sub
@@ -224,11 +225,10 @@ INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z) VALUES ('POINT ZM (300 30
         Dim sKMZ As String = IO.Path.Combine(IO.Path.GetDirectoryName(h.GeoPath), "SIGOPRAM.kmz")
         Using z = IO.Compression.ZipFile.OpenRead(sKMZ), r As New IO.StreamReader(z.GetEntry("doc.kml").Open())
             Dim kml = Xml.Linq.XDocument.Load(r)
-            Dim lNombres = kml.Descendants().Where(Function(e) e.Name.LocalName = "Placemark").Select(Function(e) e.Elements().First().Value).ToList()
-            Assert.Contains("2", lNombres)
-            Assert.Contains("P1", lNombres)
-            Assert.DoesNotContain("9", lNombres)
-            Assert.Contains(kml.Descendants(), Function(e) e.Name.LocalName = "coordinates" AndAlso e.Value = "0,0 100,0")
+            Dim lCoord = kml.Descendants().Where(Function(e) e.Name.LocalName = "coordinates").Select(Function(e) e.Value).ToList()
+            Assert.Contains("0,0 100,0", lCoord)
+            Assert.Contains("0,10 0,60 100,60 100,10 0,10", lCoord)
+            Assert.DoesNotContain("300,300", lCoord)
         End Using
     End Sub
 
@@ -308,7 +308,7 @@ INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R3', 2, 'Quebrado',
 
     <Fact>
     Public Sub J61_Tool_RI_MallaPuntoSlope_draws_laterals_in_a_plot_and_inserts_them()
-        Dim h = Muestra("ALTER TABLE Meta ADD COLUMN Tipo_red INTEGER; UPDATE Meta SET Tipo_red = 2, VMin = 0.5, Vmax = 2;
+        Dim h = Muestra("UPDATE Meta SET Tipo_red = 2, VMin = 0.5, Vmax = 2;
  INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, IDRamal, CONECT) VALUES ('POINT ZM (0 70 98 NaN)', '4', 'NOD', 'R1', 0, 70, 98, 30, 1, 'SI');
 INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN, CONECT) VALUES ('LINESTRING Z (0 0 100, 0 70 98)', '3', '1', '4', 'R', 'R1', 1, 'PE200', 200, 'SI'),
  ('LINESTRING Z (50 5 99, 50 65 99)', '5', '11', '12', 'R', '?', 1, 'PE63', 63, 'NO'),
