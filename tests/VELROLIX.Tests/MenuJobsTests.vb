@@ -23,11 +23,9 @@ Public Class MenuJobsTests
         "('MULTILINESTRING ZM ((200 0 90 0, 250 0 88 0))', 'A4', 'N3', 'N5', 'R', 'R1', NULL);" &
         "INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini, contratista) VALUES ('R1', 1, 'Principal', 0, 'C1'), ('R1', 2, NULL, 0, NULL);"
 
-    ''' <summary>The sample project opened as the host does, with its window (the owner of the add-in's forms).</summary>
+    ''' <summary>The sample project opened as the host does.</summary>
     Friend Shared Function Host(Optional sql As String = Muestra, Optional mdt As String = Nothing) As TestHost
-        Dim h As New TestHost(sql, mdt)
-        h.App.MainWindow = New Form
-        Return h
+        Return New TestHost(sql, mdt)
     End Function
 
     ''' <summary>The grid of the branch table form opened by its command.</summary>
@@ -143,7 +141,7 @@ Public Class MenuJobsTests
             oCmd.OnClick()
             Assert.Contains(d.Seen, Function(s) s.Contains("Topología guardada"))
         End Using
-        Assert.Equal("N3=1;N4=2", h.Scalar("SELECT group_concat(IDNode || '=' || idRamalGen, ';') FROM (SELECT * FROM Nodos WHERE idRamalGen <> -1 ORDER BY IDNode)"))
+        Assert.Equal("N3=1;N4=2", h.Scalar("SELECT group_concat(IDNode || '=' || idRamalGen, ';') FROM (SELECT * FROM Nodos WHERE FlagNode = 1 AND idRamalGen <> -1 ORDER BY IDNode)"))
     End Sub
 
     <Fact>
@@ -157,6 +155,246 @@ Public Class MenuJobsTests
         ' The air valve and the drain 10 m apart make one station at their mean PK; the other air valve its own.
         Assert.Equal("1:2:55.0:55.0;2:1:45.0:100.0", h.Scalar("SELECT group_concat(IDRamal || ':' || NEquips || ':' || pk || ':' || X, ';') FROM (SELECT * FROM Estaciones ORDER BY IDRamal)"))
         Assert.Equal(h.Scalar("SELECT tag_obra FROM Estaciones WHERE IDRamal=1"), h.Scalar("SELECT Tag_Obra FROM Desagues"))
+    End Sub
+
+    Private Const EjesZM As String =
+        "INSERT INTO Ejes_ZM (SHAPE, RED, IDRamal) VALUES ('MULTILINESTRING ZM ((0 0 100 0, 50 0.3 97.5 0, 100 0 95 0, 205 3 90 0))', 'R1', 1)," &
+        "('MULTILINESTRING ZM ((100 0 95 0, 130 25 93 0, 100 80 92 0))', 'R1', 2)"
+
+    <Fact>
+    Public Sub J13_generalizing_Ejes_ZM_drops_the_vertices_within_the_tolerance_and_checks_the_starts()
+        Dim h = Host()
+        h.Execute(EjesZM)
+        Using d As New Dialogs("1")
+            h.Command("VELROLIX.cmdGeneralizaEjesZM").OnClick()
+            Assert.Contains(d.Seen, Function(s) s.Contains("Vértices eliminados de Ejes_ZM: 1"))
+            ' The main axis starts on no other axis: the check names it.
+            Assert.Contains(d.Seen, Function(s) s.Contains("Verifique inicio de polilínea FID: 1"))
+        End Using
+        Assert.Equal("MULTILINESTRING ZM ((0 0 100 0, 100 0 95 0, 205 3 90 0))", h.Scalar("SELECT SHAPE FROM Ejes_ZM WHERE IDRamal=1"))
+    End Sub
+
+    <Fact>
+    Public Sub Generalization_keeps_a_vertex_farther_than_the_tolerance()
+        Dim h = Host()
+        h.Execute(EjesZM)
+        Using d As New Dialogs()
+            g_oGlobalsArcGis.GeneralizaEjesM(0.2)
+        End Using
+        Assert.Equal(4L, h.Scalar("SELECT length(SHAPE) - length(replace(SHAPE, ',', '')) + 1 FROM Ejes_ZM WHERE IDRamal=1"))
+    End Sub
+
+    <Fact>
+    Public Sub J14_flag_nodes_move_to_the_end_of_their_axis_within_the_safety_limit()
+        Dim h = Host()
+        h.Execute(EjesZM & ";UPDATE Nodos SET FlagNode=1, idRamalGen=IDRamal WHERE IDNode IN ('N3', 'N4')")
+        Using d As New Dialogs("30")
+            Dim oCmd = h.Command("VELROLIX.cmd_MoverBanderolas")
+            Assert.IsType(Of cmdAjustarBanderolas)(oCmd)
+            oCmd.OnClick()
+            ' N4 is 30 m from the end of axis 2: not moved.
+            Assert.Contains(d.Seen, Function(s) s.Contains("anulado por seguridad en el eje: 2"))
+        End Using
+        Assert.Equal("205.0,3.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N3'"))
+        Assert.Contains("205 3", CStr(h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc='A2'")))
+        Assert.StartsWith("MULTILINESTRING ZM ((205 3", CStr(h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc='A4'")))
+        Assert.Equal("100.0,50.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N4'"))
+    End Sub
+
+    <Fact>
+    Public Sub J18_layout_elements_go_back_onto_their_arcs_and_near_equipment_onto_its_station()
+        Dim h = Host()
+        h.Execute("INSERT INTO Ventosas (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (50 4 0 0)', 1, 'R1', 1, 50, 4), ('POINT ZM (300 9 0 0)', 2, 'R1', NULL, 300, 9);" &
+                  "INSERT INTO Desagues (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (103 20 0 0)', 1, 'R1', 2, 103, 20);" &
+                  "INSERT INTO Estaciones (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (50 1 0 0)', 5, 'R1', 1, 50, 1)")
+        Using d As New Dialogs(DialogResult.OK, "3")
+            h.Command("VELROLIX.cmdSnapToArcos").OnClick()
+        End Using
+        ' Onto A1 at PK 50, with the station (also put back on A1) and onto it; the drain onto A3 at PK 20; the one without branch stays.
+        Assert.Equal("A1:1:50.0:50.0,0.0:5", h.Scalar("SELECT IDArc || ':' || IDRamal || ':' || pk || ':' || X || ',' || Y || ':' || IDEstacion FROM Ventosas WHERE ID=1"))
+        Assert.Equal("A3:2:20.0", h.Scalar("SELECT IDArc || ':' || IDRamal || ':' || pk FROM Desagues"))
+        Assert.Equal("300.0,9.0:", h.Scalar("SELECT X || ',' || Y || ':' || ifnull(IDArc, '') FROM Ventosas WHERE ID=2"))
+    End Sub
+
+    <Fact>
+    Public Sub J21_typical_trench_sections_are_added_drawn_and_saved()
+        Dim h = Host()
+        h.Execute("INSERT INTO Tab_SeccionesTipo (ID, Nom, DExtmm, HTotal, BaseCama, SobreAnchoBase, Alfa, Recobrimento, HCambioTalude, HTVegetal, SobreAnchoTV, PendTalud1, PendTalud2, LTotalMax, H1Extra, H3Corte, Mat1, Mat2, Mat3, Mat4, H2Fija, ComputaV0, ComputaV1, ComputaV2, ComputaV3) VALUES " &
+                  "(1, 'Tierra', 200, 1.5, 0.1, 0.2, 60, 0.3, 1, 0.2, 0.5, 1, 1, 10, 0.1, 0.5, '0', '1', '2', '3', 0, 1, 1, 1, 1), (2, 'Roca', 300, 1.2, 0.1, 0.2, 80, 0.3, 1, 0.2, 0.5, 5, 5, 8, 0.1, 0.5, NULL, NULL, NULL, NULL, 0, 1, 0, 0, 0)")
+        Using d As New Dialogs()
+            h.Command("VELROLIX.cmdTab_SeccionTipo").OnClick()
+            Dim f = theSeccionesTipoForm
+            Try
+                CType(f.Controls.Find("cmdAdd", True)(0), Button).PerformClick()
+                CType(f.Controls.Find("cmdDibujar", True)(0), Button).PerformClick()
+                CType(f.Controls.Find("cmdGuardar", True)(0), Button).PerformClick()
+            Finally
+                f.Close()
+            End Try
+        End Using
+        Assert.Equal("1:Tierra;2:Roca;3:", h.Scalar("SELECT group_concat(ID || ':' || ifnull(Nom, ''), ';') FROM (SELECT * FROM Tab_SeccionesTipo ORDER BY ID)"))
+    End Sub
+
+    <Fact>
+    Public Sub J16_service_connections_follow_their_axis_from_the_main_axis_to_the_plot()
+        Dim h = Host()
+        h.Execute(EjesZM & ";INSERT INTO Hidrantes (SHAPE, AGRUPACIO, RED) VALUES ('POINT ZM (150 30 0 0)', 'P01H001', 'R1');" &
+                  "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z) VALUES ('POINT ZM (160 25 91 0)', 'N6', 'TOM', 'R1', 160, 25, 91);" &
+                  "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED, IDRamal, TUB_Coste, Shape_Length) VALUES ('MULTILINESTRING ZM ((200 0 90 0, 160 25 91 0))', 'A5', 'N3', 'N6', 'E', 'R1', 1, 94.34, 47.17);" &
+                  "INSERT INTO Parcelas (SHAPE, AGRUPACIO, IDNode, RED) VALUES ('MULTIPOLYGON ZM (((140 20 0 0, 140 40 0 0, 160 40 0 0, 160 20 0 0, 140 20 0 0)))', 'P01H001', 'N6', 'R1');" &
+                  "INSERT INTO Ejes_Acometidas (SHAPE, AGRUPACIO) VALUES ('MULTILINESTRING ZM ((150 0.5 95 0, 150 30 95 0))', 'P01H001')")
+        Using d As New Dialogs()
+            h.Command("VELROLIX.cmdAjustarAcometidas").OnClick()
+            Assert.Contains(d.Seen, Function(s) s.Contains("Proceso de ajuste de acometidas completado"))
+        End Using
+        Assert.Equal("R1", h.Scalar("SELECT Red FROM Ejes_Acometidas"))
+        Assert.Equal("150.0,30.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N6'"))
+        ' The axis start (0.93 m off Ejes_ZM) is snapped onto it; the arc keeps its cost per metre (2) on its new 28.57 m.
+        Assert.Equal(57.144, CDbl(h.Scalar("SELECT TUB_Coste FROM Arcos WHERE IDArc='A5'")), 3)
+    End Sub
+
+    <Fact>
+    Public Sub J17_tertiaries_follow_their_axis_from_the_grouping_plot_to_the_farm_plot()
+        Dim h = Host()
+        h.Execute("INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, FlagNode, Explotacio) VALUES ('POINT ZM (160 25 91 0)', 'N6', 'HID', 'R1', 160, 25, 91, 1, 'P01H001:000'), ('POINT ZM (155 65 91 0)', 'N8', 'TOM', 'R1', 155, 65, 91, 1, 'P01H001:001');" &
+                  "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED) VALUES ('MULTILINESTRING ZM ((160 25 91 0, 155 65 91 0))', 'A6', 'N6', 'N8', 'T', 'R1');" &
+                  "INSERT INTO Parcelas (SHAPE, AGRUPACIO, EXPLOTACIO, ExplotacioColgant, NPARCELA, RED) VALUES ('MULTIPOLYGON ZM (((140 20 0 0, 140 40 0 0, 160 40 0 0, 160 20 0 0, 140 20 0 0)))', 'P01H001', 'P01H001:000', '', 'N6', 'R1')," &
+                  "('MULTIPOLYGON ZM (((140 60 0 0, 140 80 0 0, 160 80 0 0, 160 60 0 0, 140 60 0 0)))', 'P01H001', 'P01H001:001', 'P01H001:000', 'N8', 'R1');" &
+                  "INSERT INTO Ejes_3rias (SHAPE, Explotacio, Red, Rega) VALUES ('MULTILINESTRING ZM ((150 35 91 0, 150 70 91 0))', 'P01H001:001', 'R1', 'SI'), ('MULTILINESTRING ZM ((0 0 0 0, 1 1 0 0))', 'mal', 'R1', 'NO')")
+        Using d As New Dialogs(DialogResult.OK, DialogResult.Yes)
+            h.Command("VELROLIX.cmdAjustar3rias").OnClick()
+            Assert.Contains(d.Seen, Function(s) s.Contains("Proceso de ajuste de terciarias completado"))
+        End Using
+        Assert.Equal("150.0,35.0;150.0,70.0", h.Scalar("SELECT group_concat(X || ',' || Y, ';') FROM (SELECT * FROM Nodos WHERE IDNode IN ('N6', 'N8') ORDER BY IDNode)"))
+        Assert.Contains("150 35", CStr(h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc='A6'")))
+    End Sub
+
+    <Fact>
+    Public Sub J15_branches_are_fitted_to_their_plan_axis()
+        Dim h = Host()
+        h.Execute(EjesZM & ";UPDATE Nodos SET idRamalGen=IDRamal WHERE IDNode IN ('N3', 'N4')")
+        Using d As New Dialogs()
+            h.Command("VELROLIX.cmdAjustaRamal").OnClick()
+            Dim f = theAjustaTrazadoForm
+            Try
+                Dim lst = CType(f.Controls.Find("lstEjesM", True)(0), ListBox)
+                lst.SetSelected(0, True)
+                lst.SetSelected(1, True)
+                f.Controls.Find("TextBox1", True)(0).Text = "10"
+                CType(f.Controls.Find("cmdAjustar", True)(0), Button).PerformClick()
+            Finally
+                f.Close()
+            End Try
+            ' N4 is 14 m from axis 2, beyond the tolerance: branch 2 is left as it was.
+            Assert.Contains(d.Seen, Function(s) s.Contains("Proceso de ajuste de ramales concluido") AndAlso s.Contains("Error en ramal:   (2)"))
+        End Using
+        ' Branch 1 takes the shape of its axis; its end node goes to the nearest point of the axis, the arc after it follows.
+        Assert.Equal("MULTILINESTRING ZM ((0 0 100 0, 50 0.3 97.5 0, 100 0 95 0))", h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc='A1'"))
+        Assert.Equal(2.855, CDbl(h.Scalar("SELECT Y FROM Nodos WHERE IDNode='N3'")), 3)
+        Assert.StartsWith("MULTILINESTRING ZM ((199.918", CStr(h.Scalar("SELECT SHAPE FROM Arcos WHERE IDArc='A4'")))
+        Assert.Equal("100.0,50.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N4'"))
+    End Sub
+
+    ''' <summary>The profile sample of the long-profile jobs with its profiles drawn (J04) and a trench section type for its pipes.</summary>
+    Private Function ConPerfiles() As TestHost
+        Dim h = Host(ProfileJobsTests.Sample & "INSERT INTO Tab_SeccionesTipo (ID, Nom, DExtmm, HTotal, BaseCama, SobreAnchoBase, Alfa, Recobrimento, HCambioTalude, HTVegetal, SobreAnchoTV, PendTalud1, PendTalud2, LTotalMax, H1Extra, H3Corte, Mat1, Mat2, Mat3, Mat4, H2Fija, ComputaV0, ComputaV1, ComputaV2, ComputaV3) VALUES " &
+                     "(1, 'Tierra', 200, 1.5, 0.1, 0.2, 60, 0.3, 1, 0.2, 0.5, 1, 1, 10, 0.1, 0.5, '0', '1', '2', '3', 0, 1, 1, 1, 1);UPDATE Arcos SET ID_Seccion=1", ProfileJobsTests.Terreno())
+        Dim oCultura = CType(Globalization.CultureInfo.InvariantCulture.Clone(), Globalization.CultureInfo)
+        oCultura.NumberFormat.NumberDecimalSeparator = ","
+        oCultura.NumberFormat.NumberGroupSeparator = "."
+        Threading.Thread.CurrentThread.CurrentCulture = oCultura
+        Using d As New Dialogs()
+            h.Command("VELROLIX.cmdPerfilesVentosasDesagues").OnClick()
+            Dim f = theVentosasDesaguesForm
+            Application.DoEvents()
+            For i = 0 To f.lstRamales.Items.Count - 1
+                f.lstRamales.SetSelected(i, True)
+            Next
+            f.TabControl1.SelectedTab = f.TabPage7
+            Application.DoEvents()
+            f.cmdOK.PerformClick()
+            f.Close()
+        End Using
+        Return h
+    End Function
+
+    <Fact>
+    Public Sub J19_cross_sections_every_interval_along_the_selected_branch()
+        Dim h = ConPerfiles()
+        Try
+            Using d As New Dialogs()
+                h.Command("VELROLIX.cmdPerfilesTrans").OnClick()
+                Dim f = thePerfilesTransForm
+                Try
+                    Dim lst = CType(f.Controls.Find("lstPerfilesL", True)(0), ListBox)
+                    lst.ClearSelected()
+                    lst.SetSelected(0, True)
+                    f.Controls.Find("txtDeltaPK", True)(0).Text = "25"
+                    CType(f.Controls.Find("cmdPerfilesTrans", True)(0), Button).PerformClick()
+                Finally
+                    f.Close()
+                End Try
+                Assert.Empty(d.Seen)
+            End Using
+            ' Branch 2 (first by name, 100 m): a section every 25 m, with its points.
+            Assert.Equal("0.0;25.0;50.0;75.0;100.0", h.Scalar("SELECT group_concat(pk, ';') FROM (SELECT DISTINCT pk FROM PerfilesTrans WHERE IDRamal=2 ORDER BY pk)"))
+            Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM PerfilesTrans WHERE IDRamal<>2"))
+            Assert.True(CLng(h.Scalar("SELECT COUNT(*) FROM PerfilesTrans_pt WHERE IDRamal=2")) > 0)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+        End Try
+    End Sub
+
+    ''' <summary>Shows the tab page of the button (a hidden button takes no click) and clicks it.</summary>
+    Private Shared Sub PulsaEnPagina(f As Form, sBoton As String)
+        Dim b = CType(f.Controls.Find(sBoton, True)(0), Button)
+        Dim p = CType(b.Parent, TabPage)
+        CType(p.Parent, TabControl).SelectedTab = p
+        Application.DoEvents()
+        b.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub J20_singular_cross_section_PKs_are_kept_drawn_and_cleared()
+        Dim h = ConPerfiles()
+        Try
+            Using d As New Dialogs()
+                h.Command("VELROLIX.cmdPerfilesTrans").OnClick()
+                Dim f = thePerfilesTransForm
+                Try
+                    Dim lst = CType(f.Controls.Find("lstPerfilesL", True)(0), ListBox)
+                    lst.ClearSelected()
+                    lst.SetSelected(0, True)
+                    f.Controls.Find("txtInsertPK", True)(0).Text = "60"
+                    PulsaEnPagina(f, "Button1")
+                    Assert.Equal("2:60.0", h.Scalar("SELECT group_concat(IDRamal || ':' || PK) FROM TAB_PerfilesTrans_pks"))
+                    PulsaEnPagina(f, "Button2")
+                    Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM TAB_PerfilesTrans_pks"))
+                    f.Controls.Find("cbxPK", True)(0).Text = "40"
+                    PulsaEnPagina(f, "cmdDibujarPerfilPK")
+                Finally
+                    f.Close()
+                End Try
+            End Using
+            ' The singular PK 40 is kept and its section written.
+            Assert.Equal("2:40.0", h.Scalar("SELECT group_concat(IDRamal || ':' || PK) FROM TAB_PerfilesTrans_pks"))
+            Assert.Equal("40.0", h.Scalar("SELECT group_concat(DISTINCT pk) FROM PerfilesTrans"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PK_along_a_branch_counts_from_its_start_PK_across_its_arcs()
+        Dim h = Host(Muestra & "UPDATE TAB_Ramals SET pkini=500 WHERE IDRamal=1")
+        Dim oProj As New cProjecte(g_oGlobals.sConnString, "R1", g_oGlobals)
+        ' 500 + 150 m: on A2, 50 m past N2; branch 2 starts at 0 at the fork.
+        Dim oV = oProj.GetPointFromRamalPK(1, 650)
+        Assert.Equal("A2", oV.IDArc)
+        Assert.Equal(150.0, oV.X, 6)
+        Assert.Equal(92.5, oV.Z, 6)
+        Assert.Equal(100.0, oProj.GetPointFromRamalPK(2, 20).X, 6)
+        Assert.Null(oProj.GetPointFromRamalPK(1, 701))
     End Sub
 
 End Class
