@@ -194,7 +194,9 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode, EXPLOTACIO, NTomas) VALUES ('PO
                 Assert.Equal(1, cbx.Items.Count)
                 CType(f.Controls.Find("Button2", True).Single(), Button).PerformClick()
                 f.Close()
-                Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM ParqueSolar WHERE NumPlacas > 0 AND peakpowerTotal > 0"))
+                ' Sizing: 3 matrices x 3 strings x 20 panels of 450 W = 180 panels, 81 kWp.
+                Assert.Equal(180L, h.Scalar("SELECT NumPlacas FROM ParqueSolar"))
+                Assert.Equal(81.0, CDbl(h.Scalar("SELECT peakpowerTotal FROM ParqueSolar")), 6)
             End Using
         Finally
             pSrv.StandardInput.Close()
