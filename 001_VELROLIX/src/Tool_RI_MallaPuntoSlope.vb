@@ -1,4 +1,4 @@
-﻿Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
