@@ -19,71 +19,9 @@ Module Program
     ''' <summary>Functions of the service the add-in calls.</summary>
     Private ReadOnly KnownFunctions As String() = {"GetEnetPart1"}
 
-    Private m_Listener As HttpListener
-
     Function Main(args As String()) As Integer
-        Dim port As Integer
-        If args.Length < 1 OrElse Not Integer.TryParse(args(0), port) Then
-            Console.Error.WriteLine("usage: WebServiceStandIn.exe <port> [seconds]")
-            Return 2
-        End If
-        Dim seconds As Integer = 0
-        If args.Length > 1 Then Integer.TryParse(args(1), seconds)
-
-        m_Listener = New HttpListener()
-        m_Listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
-        m_Listener.Start()
-        StartStopWatchers(seconds)
-        Console.WriteLine("listening on http://127.0.0.1:" & port & "/")
-        Console.Out.Flush()
-
-        Do
-            Dim ctx As HttpListenerContext
-            Try
-                ctx = m_Listener.GetContext()
-            Catch ex As Exception
-                Exit Do ' the listener was stopped
-            End Try
-            Try
-                Handle(ctx)
-            Catch ex As Exception
-                Console.Error.WriteLine(ex.Message)
-                Try
-                    ctx.Response.Abort()
-                Catch
-                End Try
-            End Try
-        Loop
-        Return 0
+        Return LocalServer.Run(args, "WebServiceStandIn.exe", AddressOf Handle)
     End Function
-
-    ''' <summary>Stops the listener when stdin reaches its end, or after the given seconds.</summary>
-    Private Sub StartStopWatchers(seconds As Integer)
-        Dim stdinWatcher As New Thread(Sub()
-                                           Try
-                                               Do While Console.In.ReadLine() IsNot Nothing
-                                               Loop
-                                           Catch
-                                           End Try
-                                           StopListener()
-                                       End Sub)
-        stdinWatcher.IsBackground = True
-        stdinWatcher.Start()
-        If seconds > 0 Then
-            Dim timer As New Thread(Sub()
-                                        Thread.Sleep(seconds * 1000)
-                                        StopListener()
-                                    End Sub)
-            timer.IsBackground = True
-            timer.Start()
-        End If
-    End Sub
-
-    Private Sub StopListener()
-        SyncLock m_Listener
-            If m_Listener.IsListening Then m_Listener.Stop()
-        End SyncLock
-    End Sub
 
     Private Sub Handle(ctx As HttpListenerContext)
         Dim req = ctx.Request

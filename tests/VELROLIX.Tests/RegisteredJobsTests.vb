@@ -148,22 +148,11 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode, EXPLOTACIO, NTomas) VALUES ('PO
     End Sub
 
     ''' <summary>The PVGIS stand-in (stubs/PVGIS) on a free port, the add-in's setting sPVGISUrl pointed at it.</summary>
-    Private Function PVGIS() As Diagnostics.Process
-        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        l.Start()
-        Dim iPort As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-        l.Stop()
-        Dim sDir As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until IO.Directory.Exists(IO.Path.Combine(sDir, "stubs", "PVGIS"))
-            sDir = IO.Path.GetDirectoryName(sDir.TrimEnd(IO.Path.DirectorySeparatorChar))
-        Loop
-        Dim p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono",
-            IO.Path.Combine(sDir, "stubs", "PVGIS", "bin", "Release", "net48", "PVGISStandIn.exe") & " " & iPort & " 120") With {
-            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
-        Assert.StartsWith("listening", p.StandardOutput.ReadLine())
+    Private Function PVGIS() As StandInServer
+        Dim oSrv As New StandInServer("PVGISStandIn.exe")
         Dim oSettings = CType(GetType(cmdCopyRight).Assembly.GetType("VELROLIX.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
-        oSettings("sPVGISUrl") = "http://127.0.0.1:" & iPort & "/api/v5_2/"
-        Return p
+        oSettings("sPVGISUrl") = "http://127.0.0.1:" & oSrv.Port & "/api/v5_2/"
+        Return oSrv
     End Function
 
     ''' <summary>Lets the form's work go on (the PVGIS answer comes back asynchronously) until bHecho or 20 s.</summary>
@@ -199,8 +188,7 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode, EXPLOTACIO, NTomas) VALUES ('PO
                 Assert.Equal(81.0, CDbl(h.Scalar("SELECT peakpowerTotal FROM ParqueSolar")), 6)
             End Using
         Finally
-            pSrv.StandardInput.Close()
-            pSrv.WaitForExit(5000)
+            pSrv.Dispose()
         End Try
     End Sub
 
