@@ -6,7 +6,8 @@ Imports ESRI.ArcGIS.Geometry
 ''' <summary>
 ''' Network edits: whether a point joins several arcs, creating a node and splitting the arc under
 ''' it in two, the side of an arc a node is on, common trenches, groupings of exploitations, the
-''' network filter of the map, cutting plots, storing the classified topology.
+''' network filter of the map, cutting plots and updating groupings, checking a drawn line, storing
+''' the classified topology.
 ''' </summary>
 Partial Module modGIS_Editor
 
@@ -83,6 +84,8 @@ Partial Module modGIS_Editor
         If sAgrupacio <> "" Then SetValue(oNewNode, "AGRUPACIO", sAgrupacio)
         oNewNode.Store()
         dicRes("NewIDNode") = lIDNode
+        ' The network in memory knows the new node too (its callers look it up there: GetNodo).
+        If Not oProj Is Nothing Then oProj.lNodes.Add(New cNodos With {.IDNode = CStr(lIDNode), .TIPUS = sTipus, .RED = sRed, .X = oNodPoint.X, .Y = oNodPoint.Y, .Z = dZ})
 
         If bCortarArco AndAlso Not oArc Is Nothing Then
             oArcFeatNew = CutArcoInPoint(oArc, oNodPoint)
@@ -358,6 +361,75 @@ Partial Module modGIS_Editor
             lIDPar += 1
             SetValue(oNew, "ID_PAR", CStr(lIDPar))
             oNew.Store()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Checks a drawn line before it is inserted in the network: the project node at each end
+    ''' (oStartNode, oEndNode: an empty node, IDNode Nothing, when there is none) and the arc each end
+    ''' lies on (oFirstArc, oLastArc). A line that touches the network only at its end was drawn
+    ''' against the flow: bEsReves is True and the ends are swapped. Returns the new arc (its network
+    ''' and its type from the types of its end nodes, GetArcTipus), or Nothing when the line touches
+    ''' no node or arc of the project.
+    ''' </summary>
+    Public Function GetInsertTramoArcTipus(ByVal oLine As IPolyline, ByVal oProj As cProjecte, ByRef bEsReves As Boolean, ByRef oStartNode As cNodos,
+                                           ByRef oEndNode As cNodos, ByRef oFirstArc As cArcos, ByRef oLastArc As cArcos) As cArcos
+        Dim dTol As Double = MODGIS_F.SearchTolerance()
+        Dim oPC As IPointCollection = oLine
+        Dim oP0 As IPoint = oPC.Point(0), oP1 As IPoint = oPC.Point(oPC.PointCount - 1)
+        oStartNode = NodoEn(oProj, oP0, dTol)
+        oEndNode = NodoEn(oProj, oP1, dTol)
+        oFirstArc = ArcoEn(oProj, oP0, dTol)
+        oLastArc = ArcoEn(oProj, oP1, dTol)
+        Dim bIni As Boolean = oStartNode.IDNode IsNot Nothing OrElse oFirstArc IsNot Nothing
+        Dim bFin As Boolean = oEndNode.IDNode IsNot Nothing OrElse oLastArc IsNot Nothing
+        If Not bIni And Not bFin Then Return Nothing
+        bEsReves = Not bIni And bFin
+        If bEsReves Then
+            Dim oNodTmp As cNodos = oStartNode : oStartNode = oEndNode : oEndNode = oNodTmp
+            Dim oArcTmp As cArcos = oFirstArc : oFirstArc = oLastArc : oLastArc = oArcTmp
+        End If
+        Dim oArc As New cArcos
+        oArc.RED = IIf(oStartNode.IDNode IsNot Nothing, oStartNode.RED, IIf(oFirstArc IsNot Nothing, oFirstArc?.RED, oProj.sRED))
+        Dim sStd As String = ""
+        Dim sTipoIni As String = IIf(oStartNode.IDNode IsNot Nothing, oStartNode.TIPUS, "NOD")
+        Dim sTipoFin As String = IIf(oEndNode.IDNode IsNot Nothing, oEndNode.TIPUS, "NOD")
+        oArc.TIPUS = g_oGlobalsArcGis.GetArcTipus(sTipoIni, sTipoFin, sStd, True, False)
+        oArc.shape = oLine
+        Return oArc
+    End Function
+
+    Private Function NodoEn(ByVal oProj As cProjecte, ByVal oP As IPoint, ByVal dTol As Double) As cNodos
+        Dim oNod As cNodos = oProj.lNodes.Find(Function(w) Math.Sqrt((w.X - oP.X) ^ 2 + (w.Y - oP.Y) ^ 2) <= dTol)
+        If oNod Is Nothing Then oNod = New cNodos
+        Return oNod
+    End Function
+
+    Private Function ArcoEn(ByVal oProj As cProjecte, ByVal oP As IPoint, ByVal dTol As Double) As cArcos
+        Return oProj.lArcos.Find(Function(w) Not w.shape Is Nothing AndAlso CType(w.shape, IProximityOperator).ReturnDistance(oP) <= dTol)
+    End Function
+
+    ''' <summary>
+    ''' After plots were deleted or moved: the hydrants of each grouping of the list take again the
+    ''' exploitations of the plots left in it (EXPLOTACIO, joined with ",") and their number (NTomas);
+    ''' lParcelas are the project's plots as they are now.
+    ''' </summary>
+    Public Sub ActualizaAgrupacioesn2(ByVal lsAgrupaciones As List(Of String), ByVal lParcelas As List(Of cParcelas))
+        Dim oHid As IFeatureClass = g_oGlobalsArcGis.oHidFClass
+        If oHid Is Nothing OrElse lsAgrupaciones Is Nothing Then Exit Sub
+        For Each sAgr As String In lsAgrupaciones.Distinct
+            Dim lExplot As List(Of String) = lParcelas.Where(Function(w) String.Equals(w.AGRUPACIO, sAgr, StringComparison.OrdinalIgnoreCase) AndAlso w.EXPLOTACIO <> "") _
+                                                      .Select(Function(w) w.EXPLOTACIO).Distinct(StringComparer.OrdinalIgnoreCase).OrderBy(Function(w) w).ToList
+            Dim oQF As IQueryFilter = New QueryFilter
+            oQF.WhereClause = "AGRUPACIO='" & Replace(sAgr, "'", "''") & "'"
+            Dim oCursor As IFeatureCursor = oHid.Update(oQF, False)
+            Dim oFeature As IFeature = oCursor.NextFeature
+            Do While Not oFeature Is Nothing
+                SetValue(oFeature, "EXPLOTACIO", String.Join(",", lExplot))
+                SetValue(oFeature, "NTomas", lExplot.Count)
+                oCursor.UpdateFeature(oFeature)
+                oFeature = oCursor.NextFeature
+            Loop
         Next
     End Sub
 

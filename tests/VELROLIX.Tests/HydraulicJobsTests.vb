@@ -13,32 +13,10 @@ Imports Xunit
 ''' </summary>
 Public Class HydraulicJobsTests
 
-    ''' <summary>The columns (upper case) of a table of the project template geo.mdb.</summary>
-    Private Function ColumnasPlantilla(ByVal sTabla As String) As HashSet(Of String)
-        Dim h As New HashSet(Of String)
-        Using c As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Datos", "DefSimul", "geo.mdb")), cmd = c.CreateCommand()
-            c.Open()
-            cmd.CommandText = "PRAGMA table_info(" & sTabla & ")"
-            Using r = cmd.ExecuteReader()
-                While r.Read()
-                    h.Add(CStr(r("name")).ToUpperInvariant)
-                End While
-            End Using
-        End Using
-        Return h
-    End Function
-
     ''' <summary>SQL of the sample rows (R1 and R2); with bPMin only R1, with its design flows and the plot under N3.</summary>
     Private Function MuestraSql(ByVal bPMin As Boolean) As String
         Dim ci = Globalization.CultureInfo.InvariantCulture
         Dim sb As New Text.StringBuilder
-        ' Columns the sample uses that the template may lack.
-        For Each sCol In {"Nodos.TIPUS_RED TEXT", "Nodos.Q_user DOUBLE", "Nodos.Sector INTEGER", "Arcos.TUB_DINT DOUBLE",
-                          "Arcos.TUB_Rugosidad DOUBLE", "Arcos.Q_User DOUBLE", "Parcelas.ID_ARQUETA TEXT", "Parcelas.AREA_NETA DOUBLE",
-                          "Meta.Tipo_red INTEGER", "Patrones_Reg.HRiego DOUBLE", "Patrones_Reg.DRiego DOUBLE", "Patrones_Reg.Mes INTEGER"}
-            Dim sTabla As String = sCol.Split("."c)(0), sNombre As String = sCol.Split("."c)(1).Split(" "c)(0)
-            If Not ColumnasPlantilla(sTabla).Contains(sNombre.ToUpperInvariant) Then sb.AppendLine("ALTER TABLE " & sTabla & " ADD COLUMN " & sCol.Split("."c)(1) & ";")
-        Next
         sb.AppendLine("INSERT INTO TAB_TUBERIAS (Referencia, DN, Dint, Coste, Rugosidad, PMaxima, Utilisar) VALUES ('PE200', 200, 200, 30, 140, 0, 1), ('PE150', 150, 150, 20, 140, 0, 1);")
         Dim Nodo = Sub(id As String, red As String, t As String, x As Double, z As Double, pmin As Double, hmax As Double, turno As Integer, q As Double)
                        sb.AppendLine(String.Format(ci,
@@ -107,7 +85,7 @@ Public Class HydraulicJobsTests
     ''' <summary>Closes the forms a job left open (the next test starts them anew).</summary>
     Private Sub CerrarFormularios()
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Close()
+            If f.Text = "Host" Then f.Hide() Else f.Close()
         Next
     End Sub
 
@@ -142,7 +120,7 @@ Public Class HydraulicJobsTests
     End Function
 
     <Fact>
-    Public Sub J41_J44_scenario_pressures_of_the_chosen_program_and_of_the_stored_scenario()
+    Public Sub J41_scenario_pressures_of_the_chosen_program()
         Dim oHost = Arranca(False)
         Using oDlg As New Dialogs()
             Try
@@ -159,17 +137,48 @@ Public Class HydraulicJobsTests
                 Assert.Equal(38.279, CDbl(oHost.Scalar("SELECT Nod_PDinamica FROM Nodos WHERE IDNode='N3'")), 2)
                 ' 10 l/s stored in m3/s.
                 Assert.Equal(0.01, CDbl(oHost.Scalar("SELECT TUB_Q FROM Arcos WHERE IDArc='A2'")), 4)
+            Finally
+                CerrarFormularios()
+            End Try
+        End Using
+    End Sub
 
-                ' J44: with sector 1 unticked every outlet is closed; the stored scenario (EN_Status)
+    <Fact>
+    Public Sub J44_stored_scenario_is_written_to_the_nodes_and_its_pressures_recomputed()
+        Dim oHost = Arranca(False)
+        Using oDlg As New Dialogs()
+            Try
+                Dim oForm = AbreCombinaTurnos(oHost)
+                ' With sector 1 unticked every outlet is closed; the stored scenario (EN_Status)
                 ' gives the static pressures 130 - 95 = 35 and 130 - 90 = 40.
                 oForm.DataGridView1.Rows(0).Cells("S1").Value = False
                 oForm.DataGridView1.Rows(0).Selected = True
                 Pulsa(oForm, "cmdCalcularPresiones")
+                oHost.Execute("UPDATE Nodos SET Nod_PDinamica = -1")
                 Pulsa(oForm, "Button1")
                 Assert.Equal(0L, CLng(oHost.Scalar("SELECT EN_Status FROM Nodos WHERE IDNode='N3'")))
                 Assert.Equal(35.0, CDbl(oHost.Scalar("SELECT Nod_PDinamica FROM Nodos WHERE IDNode='N2'")), 3)
                 Assert.Equal(40.0, CDbl(oHost.Scalar("SELECT Nod_PDinamica FROM Nodos WHERE IDNode='N3'")), 3)
             Finally
+                CerrarFormularios()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J43_EPANET_export_asks_the_web_service_and_stops_at_its_licence_refusal()
+        Dim oHost = Arranca(False)
+        Using oServer As New StandInServer("WebServiceStandIn.exe"), oDlg As New Dialogs()
+            VELROLIX.My.MySettings.Default.sWebServiceUrl = "http://127.0.0.1:" & oServer.Port & "/SigopramWS/"
+            Try
+                Dim oForm = AbreCombinaTurnos(oHost)
+                oForm.DataGridView1.Rows(0).Selected = True
+                Pulsa(oForm, "cmdExportEPANET")
+                ' The service refuses the licence: its message is shown and the .inp stays empty.
+                Assert.Contains(oDlg.Seen, Function(s) s.Contains("Licencia no válida"))
+                Assert.Equal(0L, New IO.FileInfo(g_oGlobals.sENNetFile).Length)
+            Finally
+                VELROLIX.My.MySettings.Default.Reload()
                 CerrarFormularios()
             End Try
         End Using
