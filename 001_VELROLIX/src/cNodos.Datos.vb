@@ -39,6 +39,8 @@ Partial Public Class cNodos
             .idRamal = DRVal(oRow, "IDRamal", -1)
             .idRamalGen = DRVal(oRow, "idRamalGen", -1)
             .FlagNode = DRVal(oRow, "FlagNode", 0)
+            .iNodeId = DRVal(oRow, "iNodeId", 0)
+            .TipusNodeId = DRVal(oRow, "TipusNodeId", 0)
             .NODETYPE = If(.FlagNode > 0, enumEndNodeType.Node_Vertice_Final_rama, -1)
             .TURNO = DRVal(oRow, "TURNO", -1)
             .Sector = DRVal(oRow, "Sector", 0)

@@ -138,6 +138,10 @@ Public Class cTab_Ramals
                         oRama.Obra = cdts.Tables(0).Rows(i)("Obra")
                     End If
 
+                    If cdts.Tables(0).Columns.Contains("rootNodeId") AndAlso Not cdts.Tables(0).Rows(i)("rootNodeId").GetType.ToString = "System.DBNull" Then
+                        oRama.rootNodeId = cdts.Tables(0).Rows(i)("rootNodeId")
+                    End If
+
                     lRamals.Add(oRama)
 
                 Next

@@ -25,18 +25,18 @@ Partial Public Class SdoTests
 
     Private Const Sample As String =
         "INSERT INTO Meta (nomRed, RED, IDNode, IdNodeRES, TIPUS) VALUES ('R1', 'R1', 'N1', 'N1', 'RED');" &
-        "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, TIPUS_RED, RED, X, Y, Z, PMin, IDRamal, TAG, turno, FlagNode, idRamalGen) VALUES " &
-        "('POINT ZM (0 0 100 NaN)', 'N1', 'RES', 'R1', 'R1', 0, 0, 100, 30, 1, NULL, -1, 0, -1)," &
-        "('POINT ZM (100 0 100 NaN)', 'N2', 'NUS', NULL, 'R1', 100, 0, 100, 30, 1, NULL, -1, 0, -1)," &
-        "('POINT ZM (200 0 100 NaN)', 'N3', 'REP', NULL, 'R1', 200, 0, 100, 30, 1, 'H1', -1, 1, 1)," &
-        "('POINT ZM (100 50 100 NaN)', 'N4', 'REP', NULL, 'R1', 100, 50, 100, 30, 2, 'H2', -1, 1, 2);" &
+        "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, TIPUS_RED, RED, X, Y, Z, PMin, IDRamal, TAG, turno, FlagNode, idRamalGen, iNodeId, TipusNodeId) VALUES " &
+        "('POINT ZM (0 0 100 NaN)', 'N1', 'RES', 'R1', 'R1', 0, 0, 100, 30, 1, NULL, -1, 0, -1, 1, 0)," &
+        "('POINT ZM (100 0 100 NaN)', 'N2', 'NUS', NULL, 'R1', 100, 0, 100, 30, 1, NULL, -1, 0, -1, 2, 0)," &
+        "('POINT ZM (200 0 100 NaN)', 'N3', 'REP', NULL, 'R1', 200, 0, 100, 30, 1, 'H1', -1, 1, 1, 3, 17)," &
+        "('POINT ZM (100 50 100 NaN)', 'N4', 'REP', NULL, 'R1', 100, 50, 100, 30, 2, 'H2', -1, 1, 2, 4, 0);" &
         "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED, IDRamal, clave_obra, DN, TUB_MATERIAL) VALUES " &
         "('LINESTRING ZM (0 0 100 0, 100 0 100 100)', 'A1', 'N1', 'N2', 'R', 'R1', 1, 'OB01', 200, '200_PE(PE-10)')," &
         "('LINESTRING ZM (100 0 100 100, 200 0 100 200)', 'A2', 'N2', 'N3', 'R', 'R1', 1, 'OB01', 200, '200_PE(PE-10)')," &
         "('LINESTRING ZM (100 0 100 0, 100 50 100 50)', 'A3', 'N2', 'N4', 'R', 'R1', 2, NULL, 200, '200_PE(PE-10)');" &
-        "INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, clave_obra, pkini, contratista, Ramal_Obra, Ramal_Explota, Projecte, Obra) VALUES " &
-        "('R1', 1, 'Ramal 1', 'OB01', 0, 'CONTR1', 'R1-OB', 'R1-EX', 'SI', 'SI')," &
-        "('R1', 2, 'Ramal 2', NULL, 0, 'CONTR1', 'R2-OB', 'R2-EX', 'SI', 'SI');" &
+        "INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, clave_obra, pkini, contratista, Ramal_Obra, Ramal_Explota, Projecte, Obra, rootNodeId) VALUES " &
+        "('R1', 1, 'Ramal 1', 'OB01', 0, 'CONTR1', 'R1-OB', 'R1-EX', 'SI', 'SI', 3)," &
+        "('R1', 2, 'Ramal 2', NULL, 0, 'CONTR1', 'R2-OB', 'R2-EX', 'SI', 'SI', 4);" &
         "INSERT INTO Ejes_ZM (SHAPE, IDRamal, clave_obra, RED, contratista, projecte, obra, Ramal, Shape_Length) VALUES " &
         "('LINESTRING ZM (0 0 100 0, 200 0 100 200)', 1, 'OB01', 'R1', 'CONTR1', 'SI', 'SI', 'Ramal 1', 200)," &
         "('LINESTRING ZM (100 0 100 0, 100 50 100 50)', 2, NULL, 'R1', 'CONTR1', 'SI', 'SI', 'Ramal 2', 50);" &
@@ -145,36 +145,26 @@ Partial Public Class SdoTests
         Assert.NotEmpty(SdoRows(oHost, "SELECT OBJECTID FROM TramosTuberiasLin_SDO WHERE red = 'R1'"))
     End Sub
 
-    <Fact(Skip:="Under Xvfb the run hangs now and then while the wizard form is shown or closed (not yet found why)")>
+    <Fact>
     Public Sub J35_cmdGridPublica_wizard_marks_a_branch_for_publishing_within_its_PK_range()
         Dim oHost As New TestHost(Sample)
         CreaBD(oHost)
-        ' The wizard is shown owned by the host's main window, as in stubs/ArcMap.
-        Dim oWindow As New Form
-        oHost.App.MainWindow = oWindow
-        oWindow.CreateControl()
         Click(oHost, "VELROLIX.cmdGridPublica")
         Dim oForm = theSDOPublicarForm
         Assert.NotNull(oForm)
         Try
-            ' The grid lists the branches with a works key whose root node is a flag node (TipusNodeId 17). This
-            ' model fills neither cNodos.TipusNodeId nor cTab_Ramals.rootNodeId, so no branch passes: the grid is empty.
-            Assert.Equal(0, oForm.dgridSDOPublicar.Rows.Count)
-            ' Branch 1 is the only one the wizard keeps (4-character works key, nodes in the network); its PK range
-            ' is 0 to the ceiling of its highest node PK.
+            ' The wizard lists the branches with a 4-character works key whose root node (TAB_Ramals.rootNodeId) is a
+            ' flag node (TipusNodeId 17): branch 1 only, PK range 0 to the ceiling of its highest node PK.
+            Assert.Equal(1, oForm.dgridSDOPublicar.Rows.Count)
             Dim oSDO As cSDO = GetType(frmSDOPublicar).GetField("m_oSDO", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oForm)
-            Dim oPub = oSDO.lSDO_publica.Single()
+            Dim oPub = oSDO.lSDO_publica.Single(Function(p) p.hasFlagNode)
             Assert.Equal({1.0, 0.0, 200.0}, {CDbl(oPub.idRamal), oPub.minPK, oPub.maxPK})
-            ' With the flag-node check passed, the form lists it; the user then ticks "publicar" with a PK range
-            ' wider than the branch: the range is cut to 0..200 and the branch's classes are marked.
-            oPub.hasFlagNode = True
-            oForm.FillForm()
+            ' The user ticks "publicar" with a PK range wider than the branch: the range is cut to 0..200 and the
+            ' branch's classes are marked (what the grid's cell handler does after the edit).
             Dim oRow = oForm.dgridSDOPublicar.Rows(0)
             oRow.Cells("pki").Value = -50
             oRow.Cells("pkf").Value = 500
             oRow.Cells("publicar").Value = True
-            ' What the grid's cell handler does after an edit: take the row into the branch's entry, then mark the
-            ' SDO classes of the branch (refrescaMapa, without the map refresh).
             Using New Dialogs()
                 oForm.SyncSDOPublica()
                 GetType(frmSDOPublicar).GetMethod("refrescaMapa", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance,

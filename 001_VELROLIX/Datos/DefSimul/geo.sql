@@ -102,6 +102,8 @@ CREATE TABLE Arcos (
 -- nodes of the network; see Arcos
 CREATE TABLE Nodos (
     OBJECTID INTEGER PRIMARY KEY,
+    iNodeId INTEGER,
+    TipusNodeId INTEGER,
     Q_user DOUBLE,
     Sector INTEGER,
     SHAPE POINT,
@@ -1099,6 +1101,7 @@ CREATE TABLE TAB_NOD_EQUIPS (
 
 CREATE TABLE TAB_Ramals (
     OBJECTID INTEGER PRIMARY KEY,
+    rootNodeId INTEGER,
     Red TEXT COLLATE NOCASE,
     IDRamal INTEGER,
     Ramal TEXT COLLATE NOCASE,
