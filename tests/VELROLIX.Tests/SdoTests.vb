@@ -6,11 +6,9 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Mono.Data.Sqlite
 Imports Xunit
 
-#If SDO_COMPILA Then
 ''' <summary>
 ''' The jobs of the SDO toolbar (J33-J39), each through its command or tool as the host runs it (created by ProgId,
-''' OnCreate with the application, OnClick), on a sample project made from the template geo.mdb. Needs cSDO, cProjecte
-''' and cGlobalsArcMap in the build (define SDO_COMPILA).
+''' OnCreate with the application, OnClick), on a sample project made from the template geo.mdb.
 '''
 '''   N1 RES (0,0) --A1--> N2 (100,0) --A2--> N3 H1 (200,0)            branch 1, works key "OB01"
 '''                          |
@@ -254,4 +252,3 @@ Partial Public Class SdoTests
     End Sub
 
 End Class
-#End If
