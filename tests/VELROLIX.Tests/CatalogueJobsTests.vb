@@ -8,28 +8,6 @@ Imports Xunit
 ''' </summary>
 Public Class CatalogueJobsTests
 
-    ''' <summary>The sample project started by the host, with its main window (the owner of the forms).</summary>
-    Private Function Arranca(ByVal sql As String) As TestHost
-        Dim oHost As New TestHost(sql)
-        oHost.App.MainWindow = New Form With {.StartPosition = FormStartPosition.Manual, .Text = "Host"}
-        oHost.App.MainWindow.Show()
-        Return oHost
-    End Function
-
-    ''' <summary>Clicks a button of a form by its field name.</summary>
-    Private Sub Pulsa(oForm As Form, sBoton As String)
-        Dim oBtn As Button = CType(oForm.GetType.GetProperty(sBoton, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(oForm), Button)
-        oBtn.PerformClick()
-        Application.DoEvents()
-    End Sub
-
-    ''' <summary>Closes the forms a job left open (the next test starts them anew).</summary>
-    Private Sub CerrarFormularios()
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If f.Text = "Host" Then f.Hide() Else f.Close()
-        Next
-    End Sub
-
     ''' <summary>Adds a row to a grid (unbound: a new grid row; bound: a new row of its DataTable) with the given cells.</summary>
     Private Sub AddRow(g As DataGridView, ParamArray cells() As Object)
         If TypeOf g.DataSource Is DataTable Then
@@ -44,7 +22,7 @@ Public Class CatalogueJobsTests
 
     <Fact>
     Public Sub J48_drains_catalogue_is_saved_as_chained_ranges_and_cancel_reloads_it()
-        Dim oHost = Arranca("INSERT INTO Tab_Desagues (ID, DN, Tub_DintMax, Tub_DintMin) VALUES (1, 80, 200, 0);")
+        Dim oHost = New TestHost("INSERT INTO Tab_Desagues (ID, DN, Tub_DintMax, Tub_DintMin) VALUES (1, 80, 200, 0);")
         Using oDlg As New Dialogs()
             Try
                 oHost.Command("VELROLIX.cmdTab_Desagues").OnClick()
@@ -52,29 +30,29 @@ Public Class CatalogueJobsTests
                 Assert.Equal(80.0, CDbl(g.Rows(0).Cells("DN").Value))
                 AddRow(g, "DN", "100", "Tub_DintMax", "3OO")
                 ' A diameter typed with letters stops the save: the message is shown and the table stays as it was.
-                Pulsa(theTab_DesaguesForm, "cmdGuardar")
+                TestHost.Pulsa(theTab_DesaguesForm, "cmdGuardar")
                 Assert.NotEmpty(oDlg.Seen)
                 Assert.Equal(1L, CLng(oHost.Scalar("SELECT COUNT(*) FROM Tab_Desagues")))
                 g.Rows(1).Cells("Tub_DintMax").Value = "300"
                 AddRow(g, "DN", "50", "Tub_DintMax", "100")
-                Pulsa(theTab_DesaguesForm, "cmdGuardar")
+                TestHost.Pulsa(theTab_DesaguesForm, "cmdGuardar")
                 ' Ranges 0-100 (DN 50), 100-200 (DN 80), 200-300 (DN 100).
                 Assert.Equal(3L, CLng(oHost.Scalar("SELECT COUNT(*) FROM Tab_Desagues")))
                 Assert.Equal(200.0, CDbl(oHost.Scalar("SELECT Tub_DintMin FROM Tab_Desagues WHERE DN=100")))
                 Assert.Equal(0.0, CDbl(oHost.Scalar("SELECT Tub_DintMin FROM Tab_Desagues WHERE DN=50")))
                 g.Rows(0).Cells("DN").Value = "999"
-                Pulsa(theTab_DesaguesForm, "cmdCancelar")
+                TestHost.Pulsa(theTab_DesaguesForm, "cmdCancelar")
                 Assert.Equal(3, g.RowCount - 1)
                 Assert.Equal(50.0, CDbl(g.Rows(0).Cells("DN").Value))
             Finally
-                CerrarFormularios()
+                TestHost.CerrarFormularios()
             End Try
         End Using
     End Sub
 
     <Fact>
     Public Sub J49_drippers_catalogue_gives_new_rows_the_next_ids_and_stores_metres()
-        Dim oHost = Arranca("INSERT INTO TAB_Goteros (OBJECTID, ID, Fabricante, Modelo, QnLH, Material, Dint, Ks, DN, PN, PMin, PMax, Rugosidad, C_HW) VALUES " &
+        Dim oHost = New TestHost("INSERT INTO TAB_Goteros (OBJECTID, ID, Fabricante, Modelo, QnLH, Material, Dint, Ks, DN, PN, PMin, PMax, Rugosidad, C_HW) VALUES " &
                             "(5, 3, 'F', 'M1', 2, 'PE', 0.016, 1, '16', '10', 5, 40, 0.00001, 140);")
         Using oDlg As New Dialogs()
             Try
@@ -85,24 +63,24 @@ Public Class CatalogueJobsTests
                                           "DN", "20", "PN", "10", "PMin", "5", "PMax", "40", "Rugosidad", "1", "C_HW", "150"}
                 AddRow(g, lCells)
                 ' A row left without its material stops the save before anything is deleted.
-                Pulsa(theTab_GoterosForm, "cmdGuardar")
+                TestHost.Pulsa(theTab_GoterosForm, "cmdGuardar")
                 Assert.NotEmpty(oDlg.Seen)
                 Assert.Equal(1L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_Goteros")))
                 g.Rows(1).Cells("Material").Value = "PE"
-                Pulsa(theTab_GoterosForm, "cmdGuardar")
+                TestHost.Pulsa(theTab_GoterosForm, "cmdGuardar")
                 Assert.Equal(2L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_Goteros")))
                 Assert.Equal(0.016, CDbl(oHost.Scalar("SELECT Dint FROM TAB_Goteros WHERE OBJECTID=5 AND ID=3")), 6)
                 Assert.Equal(4.0, CDbl(oHost.Scalar("SELECT QnLH FROM TAB_Goteros WHERE OBJECTID=6 AND ID=4 AND Modelo='M2'")))
                 Assert.Equal(0.02, CDbl(oHost.Scalar("SELECT Dint FROM TAB_Goteros WHERE OBJECTID=6")), 6)
             Finally
-                CerrarFormularios()
+                TestHost.CerrarFormularios()
             End Try
         End Using
     End Sub
 
     <Fact>
     Public Sub J50_air_valve_catalogue_is_replaced_by_the_grid()
-        Dim oHost = Arranca("INSERT INTO TAB_VENTOSAS (OBJECTID, DVentosa, QinMin_m3h, QinMax_m3h, Tipo) VALUES (7, '1', 0, 10, 'V');")
+        Dim oHost = New TestHost("INSERT INTO TAB_VENTOSAS (OBJECTID, DVentosa, QinMin_m3h, QinMax_m3h, Tipo) VALUES (7, '1', 0, 10, 'V');")
         Using oDlg As New Dialogs()
             Try
                 oHost.Command("VELROLIX.cmdTab_Ventosas").OnClick()
@@ -110,24 +88,24 @@ Public Class CatalogueJobsTests
                 Assert.Equal("1", CStr(g.Rows(0).Cells("DN").Value))
                 AddRow(g, "DN", "2", "QMin", "1O", "QMax", "50", "Tipo", "A")
                 ' A flow typed with a letter stops the save.
-                Pulsa(theTab_VentosasForm, "cmdGuardar")
+                TestHost.Pulsa(theTab_VentosasForm, "cmdGuardar")
                 Assert.NotEmpty(oDlg.Seen)
                 Assert.Equal(7L, CLng(oHost.Scalar("SELECT OBJECTID FROM TAB_VENTOSAS")))
                 g.Rows(1).Cells("QMin").Value = "10"
-                Pulsa(theTab_VentosasForm, "cmdGuardar")
+                TestHost.Pulsa(theTab_VentosasForm, "cmdGuardar")
                 ' Renumbered from 1 in grid order.
                 Assert.Equal(2L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_VENTOSAS")))
                 Assert.Equal("A", CStr(oHost.Scalar("SELECT Tipo FROM TAB_VENTOSAS WHERE OBJECTID=2 AND DVentosa='2' AND QinMin_m3h=10 AND QinMax_m3h=50")))
                 Assert.Equal("V", CStr(oHost.Scalar("SELECT Tipo FROM TAB_VENTOSAS WHERE OBJECTID=1 AND DVentosa='1'")))
             Finally
-                CerrarFormularios()
+                TestHost.CerrarFormularios()
             End Try
         End Using
     End Sub
 
     <Fact>
     Public Sub J51_pipe_catalogue_is_rewritten_in_grid_order_filtered_rows_included()
-        Dim oHost = Arranca("INSERT INTO TAB_TUBERIAS (OBJECTID, Referencia, Material, DN, PN, Dint, Rugosidad, Coste, Espesor, PTrabajo, PMaxima, Peso, Utilisar) VALUES " &
+        Dim oHost = New TestHost("INSERT INTO TAB_TUBERIAS (OBJECTID, Referencia, Material, DN, PN, Dint, Rugosidad, Coste, Espesor, PTrabajo, PMaxima, Peso, Utilisar) VALUES " &
                             "(10, '110_(PVC-10)', 'PVC', 110, 10, 100, 0, 5, 2, 100, 120, 3, 1), (11, '160_(PE-6)', 'PE', 160, 6, 150, 0, 9, 5, 60, 70, 4, 1);")
         Using oDlg As New Dialogs()
             Try
@@ -142,13 +120,13 @@ Public Class CatalogueJobsTests
                 ' A new pipe whose "Utilizar" cell was left empty is stored as not in use.
                 AddRow(g, "Referencia", "125_(PVC-16)", "Material", "PVC", "DN", "125", "PN", "16", "Dint", "110", "Rugosidad", "0",
                        "Coste", "7", "Espesor", "6", "PTrabajo", "160", "PMaxima", "190", "Peso", "5")
-                Pulsa(theTuberiasForm, "Button1")
+                TestHost.Pulsa(theTuberiasForm, "Button1")
                 ' The hidden row is saved too; ORDEN numbers the rows in grid order.
                 Assert.Equal(3L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_TUBERIAS")))
                 Assert.Equal(1L, CLng(oHost.Scalar("SELECT Utilisar FROM TAB_TUBERIAS WHERE Referencia='160_(PE-6)' AND ORDEN=2 AND Dint=150")))
                 Assert.Equal(0L, CLng(oHost.Scalar("SELECT Utilisar FROM TAB_TUBERIAS WHERE Referencia='125_(PVC-16)' AND ORDEN=3 AND PMaxima=190")))
             Finally
-                CerrarFormularios()
+                TestHost.CerrarFormularios()
             End Try
         End Using
     End Sub

@@ -60,14 +60,6 @@ Public Class HydraulicJobsTests
         Return sb.ToString
     End Function
 
-    ''' <summary>The sample project started by the host, with its main window (the owner of the job's forms).</summary>
-    Private Function Arranca(ByVal bPMin As Boolean) As TestHost
-        Dim oHost As New TestHost(MuestraSql(bPMin))
-        oHost.App.MainWindow = New Form With {.StartPosition = FormStartPosition.Manual, .Text = "Host"}
-        oHost.App.MainWindow.Show()
-        Return oHost
-    End Function
-
     ''' <summary>Chooses network sRed in the toolbar's network list.</summary>
     Private Sub EligeRed(sRed As String)
         theRedesListCtrl.RefreshRedes()
@@ -75,23 +67,9 @@ Public Class HydraulicJobsTests
         Assert.Equal(sRed, ModF.getSelectedTextFromCombo(theRedesListCtrl.cbxSimuls, False))
     End Sub
 
-    ''' <summary>Clicks a button of a form by its field name.</summary>
-    Private Sub Pulsa(oForm As Form, sBoton As String)
-        Dim oBtn As Button = CType(oForm.GetType.GetProperty(sBoton, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(oForm), Button)
-        oBtn.PerformClick()
-        Application.DoEvents()
-    End Sub
-
-    ''' <summary>Closes the forms a job left open (the next test starts them anew).</summary>
-    Private Sub CerrarFormularios()
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If f.Text = "Host" Then f.Hide() Else f.Close()
-        Next
-    End Sub
-
     <Fact>
     Public Sub J45_VRP_study_puts_a_valve_where_the_static_pressure_passes_the_pipes_maximum()
-        Dim oHost = Arranca(False)
+        Dim oHost = New TestHost(MuestraSql(False))
         Using oDlg As New Dialogs(DialogResult.Yes)
             Try
                 EligeRed("R2")
@@ -105,7 +83,7 @@ Public Class HydraulicJobsTests
                 Assert.Equal("VRP", CStr(oHost.Scalar("SELECT NOM FROM TAB_NOD_EQUIPS WHERE Node_ID='N13'")))
                 Assert.Contains(oDlg.Seen, Function(s) s.Contains("N13") And s.Contains("70"))
             Finally
-                CerrarFormularios()
+                TestHost.CerrarFormularios()
             End Try
         End Using
     End Sub
@@ -121,7 +99,7 @@ Public Class HydraulicJobsTests
 
     <Fact>
     Public Sub J41_scenario_pressures_of_the_chosen_program()
-        Dim oHost = Arranca(False)
+        Dim oHost = New TestHost(MuestraSql(False))
         Using oDlg As New Dialogs()
             Try
                 Dim oForm = AbreCombinaTurnos(oHost)
@@ -132,20 +110,20 @@ Public Class HydraulicJobsTests
                 ' J41 (the form opens on sectors): program P1 opens sector 1 (N3, 10 l/s). A1: 10.67 * 1000 * 0.01^1.852 /
                 ' (140^1.852 * 0.2^4.871) = 0.5678 m, N2 at 130 - 0.5678 - 95 = 34.432 m;
                 ' A2: 1.1528 m, N3 at 130 - 0.5678 - 1.1528 - 90 = 38.279 m.
-                Pulsa(oForm, "cmdCalcularPresiones")
+                TestHost.Pulsa(oForm, "cmdCalcularPresiones")
                 Assert.Equal(34.432, CDbl(oHost.Scalar("SELECT Nod_PDinamica FROM Nodos WHERE IDNode='N2'")), 2)
                 Assert.Equal(38.279, CDbl(oHost.Scalar("SELECT Nod_PDinamica FROM Nodos WHERE IDNode='N3'")), 2)
                 ' 10 l/s stored in m3/s.
                 Assert.Equal(0.01, CDbl(oHost.Scalar("SELECT TUB_Q FROM Arcos WHERE IDArc='A2'")), 4)
             Finally
-                CerrarFormularios()
+                TestHost.CerrarFormularios()
             End Try
         End Using
     End Sub
 
     <Fact>
     Public Sub J44_stored_scenario_is_written_to_the_nodes_and_its_pressures_recomputed()
-        Dim oHost = Arranca(False)
+        Dim oHost = New TestHost(MuestraSql(False))
         Using oDlg As New Dialogs()
             Try
                 Dim oForm = AbreCombinaTurnos(oHost)
@@ -153,56 +131,56 @@ Public Class HydraulicJobsTests
                 ' gives the static pressures 130 - 95 = 35 and 130 - 90 = 40.
                 oForm.DataGridView1.Rows(0).Cells("S1").Value = False
                 oForm.DataGridView1.Rows(0).Selected = True
-                Pulsa(oForm, "cmdCalcularPresiones")
+                TestHost.Pulsa(oForm, "cmdCalcularPresiones")
                 oHost.Execute("UPDATE Nodos SET Nod_PDinamica = -1")
-                Pulsa(oForm, "Button1")
+                TestHost.Pulsa(oForm, "Button1")
                 Assert.Equal(0L, CLng(oHost.Scalar("SELECT EN_Status FROM Nodos WHERE IDNode='N3'")))
                 Assert.Equal(35.0, CDbl(oHost.Scalar("SELECT Nod_PDinamica FROM Nodos WHERE IDNode='N2'")), 3)
                 Assert.Equal(40.0, CDbl(oHost.Scalar("SELECT Nod_PDinamica FROM Nodos WHERE IDNode='N3'")), 3)
             Finally
-                CerrarFormularios()
+                TestHost.CerrarFormularios()
             End Try
         End Using
     End Sub
 
     <Fact>
     Public Sub J43_EPANET_export_asks_the_web_service_and_stops_at_its_licence_refusal()
-        Dim oHost = Arranca(False)
+        Dim oHost = New TestHost(MuestraSql(False))
         Using oServer As New StandInServer("WebServiceStandIn.exe"), oDlg As New Dialogs()
             VELROLIX.My.MySettings.Default.sWebServiceUrl = "http://127.0.0.1:" & oServer.Port & "/SigopramWS/"
             Try
                 Dim oForm = AbreCombinaTurnos(oHost)
                 oForm.DataGridView1.Rows(0).Selected = True
-                Pulsa(oForm, "cmdExportEPANET")
+                TestHost.Pulsa(oForm, "cmdExportEPANET")
                 ' The service refuses the licence: its message is shown and the .inp stays empty.
                 Assert.Contains(oDlg.Seen, Function(s) s.Contains("Licencia no válida"))
                 Assert.Equal(0L, New IO.FileInfo(g_oGlobals.sENNetFile).Length)
             Finally
                 VELROLIX.My.MySettings.Default.Reload()
-                CerrarFormularios()
+                TestHost.CerrarFormularios()
             End Try
         End Using
     End Sub
 
     <Fact>
     Public Sub J42_programs_are_saved_one_row_per_ticked_sector()
-        Dim oHost = Arranca(False)
+        Dim oHost = New TestHost(MuestraSql(False))
         Using oDlg As New Dialogs()
             Try
                 Dim oForm = AbreCombinaTurnos(oHost)
                 oForm.DataGridView1.Rows(0).Cells("NOM").Value = "Mañana"
-                Pulsa(oForm, "cmdSave")
+                TestHost.Pulsa(oForm, "cmdSave")
                 Assert.Equal(1L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_Programas_RI WHERE Red='R1'")))
                 Assert.Equal("Mañana", CStr(oHost.Scalar("SELECT Nom FROM TAB_Programas_RI WHERE Red='R1' AND Turno=1 AND S_T='S'")))
             Finally
-                CerrarFormularios()
+                TestHost.CerrarFormularios()
             End Try
         End Using
     End Sub
 
     <Fact>
     Public Sub J40_set_point_search_lowers_the_critical_outlet_and_reports_the_LP_saving()
-        Dim oHost = Arranca(True)
+        Dim oHost = New TestHost(MuestraSql(True))
         Using oDlg As New Dialogs()
             Try
                 EligeRed("R1")
@@ -212,7 +190,7 @@ Public Class HydraulicJobsTests
                 Assert.NotNull(oForm)
                 oForm.txtdPMin.Text = "1"
                 oForm.NIter.Text = "1"
-                Pulsa(oForm, "cmdOK")
+                TestHost.Pulsa(oForm, "cmdOK")
                 ' Head 100 + 30 = 130; N3 (Z 90, PMin 20) may lose 20 m over the 1.5 km at 30 l/s:
                 ' j150 = 17.6369 and j200 = 4.3436 m/km, so x150 = (20 - 1.5 * 4.3436) / 13.2934 =
                 ' 1.01439 km and z0 = 20000 * 1.01439 + 30000 * 0.48561 = 34856.1. Lowering N3 to 19 m
@@ -226,7 +204,7 @@ Public Class HydraulicJobsTests
                 Assert.Equal(19.0, CDbl(oForm.DataGridView1.Rows(1).Cells(3).Value), 1)
                 Assert.Equal(-1.0, CDbl(oForm.DataGridView1.Rows(1).Cells(4).Value), 1)
             Finally
-                CerrarFormularios()
+                TestHost.CerrarFormularios()
             End Try
         End Using
     End Sub

@@ -50,6 +50,20 @@ Friend Class TestHost
         Return oCmd
     End Function
 
+    ''' <summary>Clicks a button of a form by its field name, as the user does.</summary>
+    Public Shared Sub Pulsa(oForm As Form, sBoton As String)
+        Dim oBtn As Button = CType(oForm.GetType.GetProperty(sBoton, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(oForm), Button)
+        oBtn.PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Closes the forms a job left open (the next test starts them anew); the host window is only hidden.</summary>
+    Public Shared Sub CerrarFormularios()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If f.Text = "Host" Then f.Hide() Else f.Close()
+        Next
+    End Sub
+
     ''' <summary>Runs SQL (SQLite) on the project's geo.mdb, outside the add-in.</summary>
     Public Sub Execute(ByVal sql As String)
         Using c As New SqliteConnection("Data Source=" & GeoPath), cmd = c.CreateCommand()
