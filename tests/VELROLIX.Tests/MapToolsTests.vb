@@ -49,8 +49,6 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
     ''' <summary>The sample project, started, with the host window and the map window showing the network.</summary>
     Private Function Muestra(Optional sql As String = "", Optional mdt As String = Nothing) As TestHost
         Dim h As New TestHost(RED & sql, mdt)
-        h.App.MainWindow = New Form
-        h.App.MainWindow.Show()
         Dim e As IEnvelope = New Envelope
         e.PutCoords(-50, -250, 250, 150)
         h.App.Display.DisplayTransformation.VisibleBounds = e

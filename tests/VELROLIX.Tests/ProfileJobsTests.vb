@@ -46,9 +46,6 @@ Public Class ProfileJobsTests
 
     ''' <summary>Chooses R1, clicks "Perfiles Longitudinales" and returns its form with both branches selected.</summary>
     Private Shared Function AbreFormulario(h As TestHost) As frmVentosasDesagues
-        ' The host window owns the form (TestHost makes none).
-        h.App.MainWindow = New Form()
-        h.App.MainWindow.CreateControl()
         theRedesListCtrl.RefreshRedes()
         theRedesListCtrl.cbxSimuls.SelectedItem = "R1"
         h.Command("VELROLIX.cmdPerfilesVentosasDesagues").OnClick()

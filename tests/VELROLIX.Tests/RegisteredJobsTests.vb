@@ -30,8 +30,6 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode, EXPLOTACIO, NTomas) VALUES ('PO
     ''' <summary>The sample project, started, with the host window and the map window showing it.</summary>
     Private Function Muestra(Optional sql As String = "") As TestHost
         Dim h As New TestHost(RED & sql)
-        h.App.MainWindow = New Form
-        h.App.MainWindow.Show()
         Dim e As IEnvelope = New Envelope
         e.PutCoords(-50, -100, 250, 150)
         h.App.Display.DisplayTransformation.VisibleBounds = e
