@@ -9,27 +9,17 @@ Public Class lpsolve55
     Private Const LpLib As String = "lpsolve55"
 
     ' Constraint types.
-    Public Const FR As Integer = 0
     Public Const LE As Integer = 1
-    Public Const GE As Integer = 2
     Public Const EQ As Integer = 3
 
     ' Verbosity levels (set_verbose).
-    Public Const NEUTRAL As Integer = 0
     Public Const CRITICAL As Integer = 1
-    Public Const SEVERE As Integer = 2
-    Public Const IMPORTANT As Integer = 3
     Public Const NORMAL As Integer = 4
 
     ' Results of solve.
-    Public Const NOMEMORY As Integer = -2
-    Public Const NOTRUN As Integer = -1
     Public Const OPTIMAL As Integer = 0
     Public Const SUBOPTIMAL As Integer = 1
     Public Const INFEASIBLE As Integer = 2
-    Public Const UNBOUNDED As Integer = 3
-    Public Const DEGENERATE As Integer = 4
-    Public Const NUMFAILURE As Integer = 5
 
     <DllImport(LpLib, CallingConvention:=CallingConvention.Cdecl)>
     Public Shared Function make_lp(rows As Integer, columns As Integer) As IntPtr
@@ -73,26 +63,6 @@ Public Class lpsolve55
     Public Shared Function get_rh(lp As IntPtr, row As Integer) As Double
     End Function
 
-    <DllImport(LpLib, CallingConvention:=CallingConvention.Cdecl)>
-    Public Shared Function set_lowbo(lp As IntPtr, column As Integer, value As Double) As <MarshalAs(UnmanagedType.U1)> Boolean
-    End Function
-
-    <DllImport(LpLib, CallingConvention:=CallingConvention.Cdecl)>
-    Public Shared Function set_upbo(lp As IntPtr, column As Integer, value As Double) As <MarshalAs(UnmanagedType.U1)> Boolean
-    End Function
-
-    <DllImport(LpLib, CallingConvention:=CallingConvention.Cdecl)>
-    Public Shared Function set_bounds(lp As IntPtr, column As Integer, lower As Double, upper As Double) As <MarshalAs(UnmanagedType.U1)> Boolean
-    End Function
-
-    <DllImport(LpLib, CallingConvention:=CallingConvention.Cdecl)>
-    Public Shared Function set_int(lp As IntPtr, column As Integer, <MarshalAs(UnmanagedType.U1)> must_be_int As Boolean) As <MarshalAs(UnmanagedType.U1)> Boolean
-    End Function
-
-    <DllImport(LpLib, CallingConvention:=CallingConvention.Cdecl, CharSet:=CharSet.Ansi, BestFitMapping:=False)>
-    Public Shared Function set_col_name(lp As IntPtr, column As Integer, name As String) As <MarshalAs(UnmanagedType.U1)> Boolean
-    End Function
-
     ''' <summary>OPTIMAL (0), SUBOPTIMAL (1), INFEASIBLE (2), UNBOUNDED (3), ... or a negative error.</summary>
     <DllImport(LpLib, CallingConvention:=CallingConvention.Cdecl)>
     Public Shared Function solve(lp As IntPtr) As Integer
@@ -105,14 +75,6 @@ Public Class lpsolve55
     ''' <summary>Fills var(0 .. Ncolumns - 1) with the values of columns 1 .. Ncolumns.</summary>
     <DllImport(LpLib, CallingConvention:=CallingConvention.Cdecl)>
     Public Shared Function get_variables(lp As IntPtr, <[In], Out> var As Double()) As <MarshalAs(UnmanagedType.U1)> Boolean
-    End Function
-
-    <DllImport(LpLib, CallingConvention:=CallingConvention.Cdecl)>
-    Public Shared Function get_Nrows(lp As IntPtr) As Integer
-    End Function
-
-    <DllImport(LpLib, CallingConvention:=CallingConvention.Cdecl)>
-    Public Shared Function get_Ncolumns(lp As IntPtr) As Integer
     End Function
 
     <DllImport(LpLib, CallingConvention:=CallingConvention.Cdecl, CharSet:=CharSet.Ansi, BestFitMapping:=False)>
