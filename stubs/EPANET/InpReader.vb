@@ -131,17 +131,24 @@ Friend Class InpReader
         Return n
     End Function
 
+    ''' <summary>
+    ''' The time pattern named in token t, if the line has one (0 = none); False, with error 205, when that pattern is
+    ''' not defined.
+    ''' </summary>
+    Private Function OptionalPattern(l As InpLine, t As Integer, ByRef pat As Integer) As Boolean
+        pat = 0
+        If l.Tokens.Length <= t Then Return True
+        pat = m_Net.PatternIndexOf(l.Tokens(t))
+        If pat <> 0 Then Return True
+        Fail(205, l, "undefined time pattern " & l.Tokens(t))
+        Return False
+    End Function
+
     Private Sub ReadJunction(l As InpLine)
-        Dim elev As Double, dem As Double = 0, pat As Integer = 0
+        Dim elev As Double, dem As Double = 0, pat As Integer
         If Not Num(l, 1, elev) Then Return
         If l.Tokens.Length > 2 AndAlso Not Num(l, 2, dem) Then Return
-        If l.Tokens.Length > 3 Then
-            pat = m_Net.PatternIndexOf(l.Tokens(3))
-            If pat = 0 Then
-                Fail(205, l, "undefined time pattern " & l.Tokens(3))
-                Return
-            End If
-        End If
+        If Not OptionalPattern(l, 3, pat) Then Return
         Dim n = AddNode(l, ENNodeKind.Junction)
         If n Is Nothing Then Return
         n.Elevation = elev
@@ -152,14 +159,8 @@ Friend Class InpReader
         Dim elev As Double
         If Not Num(l, 1, elev) Then Return
         If l.Section = "RESERVOIRS" Then
-            Dim pat As Integer = 0
-            If l.Tokens.Length > 2 Then
-                pat = m_Net.PatternIndexOf(l.Tokens(2))
-                If pat = 0 Then
-                    Fail(205, l, "undefined time pattern " & l.Tokens(2))
-                    Return
-                End If
-            End If
+            Dim pat As Integer
+            If Not OptionalPattern(l, 2, pat) Then Return
             Dim n = AddNode(l, ENNodeKind.Reservoir)
             If n Is Nothing Then Return
             n.Elevation = elev
@@ -284,14 +285,8 @@ Friend Class InpReader
         If idx = 0 Then Return
         Dim dem As Double
         If Not Num(l, 1, dem) Then Return
-        Dim pat As Integer = 0
-        If l.Tokens.Length > 2 Then
-            pat = m_Net.PatternIndexOf(l.Tokens(2))
-            If pat = 0 Then
-                Fail(205, l, "undefined time pattern " & l.Tokens(2))
-                Return
-            End If
-        End If
+        Dim pat As Integer
+        If Not OptionalPattern(l, 2, pat) Then Return
         Dim n = m_Net.Nodes(idx - 1)
         If n.Kind <> ENNodeKind.Junction Then Return
         ' The first [DEMANDS] entry of a junction replaces its [JUNCTIONS] demand; later ones add categories.
