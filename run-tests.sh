@@ -2,7 +2,7 @@
 # Builds the solution and runs the tests under Xvfb; ends with the line "N passed, N failed".
 set -uo pipefail
 cd "$(dirname "$0")"
-export MONO_IOMAP=all
+export MONO_IOMAP=all LANG=es_ES.UTF-8 DOTNET_CLI_UI_LANGUAGE=en
 log=$(mktemp)
 xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test VELROLIX.sln -c Release 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}

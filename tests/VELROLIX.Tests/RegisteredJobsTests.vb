@@ -263,7 +263,7 @@ INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R3', 2, 'Quebrado',
                             GetType(TextBox).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(txt, {New KeyEventArgs(Keys.Enter)})
                         End Sub
             ' Range: tangents from the axes' meeting point (100 -200) up to 70.7 m (A12's end), 45 degrees of turn.
-            Assert.Equal("RMax = 170.7", f.Controls.Find("lblRMax", True).Single().Text)
+            Assert.Equal("RMax = " & CStr(170.7), f.Controls.Find("lblRMax", True).Single().Text)
             Intro("100000")
             Assert.Equal(170.71, CDbl(txt.Text), 2)
             CType(f.Controls.Find("cmdOK", True).Single(), Button).PerformClick()
