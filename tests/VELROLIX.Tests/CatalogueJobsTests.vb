@@ -33,12 +33,12 @@ Public Class CatalogueJobsTests
                 TestHost.Pulsa(theTab_DesaguesForm, "cmdGuardar")
                 Assert.NotEmpty(oDlg.Seen)
                 Assert.Equal(1L, CLng(oHost.Scalar("SELECT COUNT(*) FROM Tab_Desagues")))
-                g.Rows(1).Cells("Tub_DintMax").Value = "300"
+                g.Rows(1).Cells("Tub_DintMax").Value = "312.5"
                 AddRow(g, "DN", "50", "Tub_DintMax", "100")
                 TestHost.Pulsa(theTab_DesaguesForm, "cmdGuardar")
-                ' Ranges 0-100 (DN 50), 100-200 (DN 80), 200-300 (DN 100).
+                ' Ranges 0-100 (DN 50), 100-200 (DN 80), 200-312.5 (DN 100): a typed period reads as the decimal comma.
                 Assert.Equal(3L, CLng(oHost.Scalar("SELECT COUNT(*) FROM Tab_Desagues")))
-                Assert.Equal(200.0, CDbl(oHost.Scalar("SELECT Tub_DintMin FROM Tab_Desagues WHERE DN=100")))
+                Assert.Equal("200.0-312.5", CStr(oHost.Scalar("SELECT Tub_DintMin || '-' || Tub_DintMax FROM Tab_Desagues WHERE DN=100")))
                 Assert.Equal(0.0, CDbl(oHost.Scalar("SELECT Tub_DintMin FROM Tab_Desagues WHERE DN=50")))
                 g.Rows(0).Cells("DN").Value = "999"
                 TestHost.Pulsa(theTab_DesaguesForm, "cmdCancelar")
@@ -59,7 +59,7 @@ Public Class CatalogueJobsTests
                 oHost.Command("VELROLIX.cmdTab_Goteros").OnClick()
                 Dim g = theTab_GoterosForm.DataGridView1
                 Assert.Equal("16", CStr(g.Rows(0).Cells("Dinterior").Value))
-                Dim lCells() As Object = {"Modelo", "M2", "Qn", "4", "Dinterior", "20", "Fabricante", "F", "Ks", "1",
+                Dim lCells() As Object = {"Modelo", "M2", "Qn", "2.2", "Dinterior", "20", "Fabricante", "F", "Ks", "1",
                                           "DN", "20", "PN", "10", "PMin", "5", "PMax", "40", "Rugosidad", "1", "C_HW", "150"}
                 AddRow(g, lCells)
                 ' A row left without its material stops the save before anything is deleted.
@@ -70,7 +70,7 @@ Public Class CatalogueJobsTests
                 TestHost.Pulsa(theTab_GoterosForm, "cmdGuardar")
                 Assert.Equal(2L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_Goteros")))
                 Assert.Equal(0.016, CDbl(oHost.Scalar("SELECT Dint FROM TAB_Goteros WHERE OBJECTID=5 AND ID=3")), 6)
-                Assert.Equal(4.0, CDbl(oHost.Scalar("SELECT QnLH FROM TAB_Goteros WHERE OBJECTID=6 AND ID=4 AND Modelo='M2'")))
+                Assert.Equal(2.2, CDbl(oHost.Scalar("SELECT QnLH FROM TAB_Goteros WHERE OBJECTID=6 AND ID=4 AND Modelo='M2'")))
                 Assert.Equal(0.02, CDbl(oHost.Scalar("SELECT Dint FROM TAB_Goteros WHERE OBJECTID=6")), 6)
             Finally
                 TestHost.CerrarFormularios()
@@ -86,7 +86,7 @@ Public Class CatalogueJobsTests
                 oHost.Command("VELROLIX.cmdTab_Ventosas").OnClick()
                 Dim g = theTab_VentosasForm.DataGridView1
                 Assert.Equal("1", CStr(g.Rows(0).Cells("DN").Value))
-                AddRow(g, "DN", "2", "QMin", "1O", "QMax", "50", "Tipo", "A")
+                AddRow(g, "DN", "2", "QMin", "1O", "QMax", "312.5", "Tipo", "A")
                 ' A flow typed with a letter stops the save.
                 TestHost.Pulsa(theTab_VentosasForm, "cmdGuardar")
                 Assert.NotEmpty(oDlg.Seen)
@@ -95,7 +95,7 @@ Public Class CatalogueJobsTests
                 TestHost.Pulsa(theTab_VentosasForm, "cmdGuardar")
                 ' Renumbered from 1 in grid order.
                 Assert.Equal(2L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_VENTOSAS")))
-                Assert.Equal("A", CStr(oHost.Scalar("SELECT Tipo FROM TAB_VENTOSAS WHERE OBJECTID=2 AND DVentosa='2' AND QinMin_m3h=10 AND QinMax_m3h=50")))
+                Assert.Equal("A", CStr(oHost.Scalar("SELECT Tipo FROM TAB_VENTOSAS WHERE OBJECTID=2 AND DVentosa='2' AND QinMin_m3h=10 AND QinMax_m3h=312.5")))
                 Assert.Equal("V", CStr(oHost.Scalar("SELECT Tipo FROM TAB_VENTOSAS WHERE OBJECTID=1 AND DVentosa='1'")))
             Finally
                 TestHost.CerrarFormularios()

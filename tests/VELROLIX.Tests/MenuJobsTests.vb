@@ -165,7 +165,8 @@ Public Class MenuJobsTests
     Public Sub J13_generalizing_Ejes_ZM_drops_the_vertices_within_the_tolerance_and_checks_the_starts()
         Dim h = Host()
         h.Execute(EjesZM)
-        Using d As New Dialogs("1")
+        ' The tolerance typed with a period: 0.5 m under the comma-decimal settings the add-in is written for.
+        Using d As New Dialogs("0.5")
             h.Command("VELROLIX.cmdGeneralizaEjesZM").OnClick()
             Assert.Contains(d.Seen, Function(s) s.Contains("Vértices eliminados de Ejes_ZM: 1"))
             ' The main axis starts on no other axis: the check names it.
