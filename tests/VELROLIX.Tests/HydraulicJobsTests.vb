@@ -30,21 +30,23 @@ Public Class HydraulicJobsTests
                             "('LINESTRING Z ({4} 0 {5}, {6} 0 {7})', '{0}', '{2}', '{3}', 'R', '{1}', 1, '{8}', {9}, 140, {10});",
                             id, red, ini, fin, x0, z0, x1, z1, mat, dint, If(q > 0, q.ToString(ci), "NULL")))
                    End Sub
+        ' With bPMin the outlet N3 is node 3, the hydrant that its plot's ID_HID and pattern name.
+        Dim sN3 As String = If(bPMin, "3", "N3")
         sb.AppendLine("INSERT INTO Meta (nomRed, Tipo_red) VALUES ('R1', 0);")
         sb.AppendLine("INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 1, 'R1', 0);")
         Nodo("N1", "R1", "RES", 0, 100, 30, 0, -1, 0)
         Nodo("N2", "R1", "NUS", 1000, 95, 0, 0, -1, 0)
-        Nodo("N3", "R1", "TOM", 1500, 90, 20, 0, 1, 10)
+        Nodo(sN3, "R1", "TOM", 1500, 90, 20, 0, 1, 10)
         Arco("A1", "R1", "N1", "N2", 0, 100, 1000, 95, "PE200", 200, If(bPMin, 30, 0))
-        Arco("A2", "R1", "N2", "N3", 1000, 95, 1500, 90, "PE150", 150, If(bPMin, 30, 0))
+        Arco("A2", "R1", "N2", sN3, 1000, 95, 1500, 90, "PE150", 150, If(bPMin, 30, 0))
         sb.AppendLine("INSERT INTO TAB_Programas_RI (ID, Nom, Turno, Red, S_T) VALUES ('1', 'P1', 1, 'R1', 'S');")
         If bPMin Then
             ' The plot's pattern (with an allocation, irrigation hours and days: the check wants them).
             sb.AppendLine("CREATE TABLE IF NOT EXISTS TAB_Dotaciones (OBJECTID INTEGER PRIMARY KEY, ID_HID INTEGER, M1 DOUBLE, M2 DOUBLE, M3 DOUBLE, M4 DOUBLE, M5 DOUBLE, M6 DOUBLE, M7 DOUBLE, M8 DOUBLE, M9 DOUBLE, M10 DOUBLE, M11 DOUBLE, M12 DOUBLE);")
             sb.AppendLine("INSERT INTO TAB_Dotaciones (ID_HID, M7) VALUES (1, 1000);")
-            sb.AppendLine("INSERT INTO Patrones_Reg (ID_REG, ID_HID, ID_DOT, HRiego, DRiego, Mes, RED) VALUES ('1', '1', '1', 10, 30, 7, 'R1');")
-            sb.AppendLine("INSERT INTO Parcelas (SHAPE, ID_PAR, ID_HID, ID_ARQUETA, AREA_NETA, RED) VALUES " &
-                          "('POLYGON ((1400 -50, 1600 -50, 1600 50, 1400 50, 1400 -50))', '1', '1', 'N3', 20000, 'R1');")
+            sb.AppendLine("INSERT INTO Patrones_Reg (ID_REG, ID_HID, ID_DOT, HRiego, DRiego, Mes, RED) VALUES ('3', '3', '1', 10, 30, 7, 'R1');")
+            sb.AppendLine("INSERT INTO Parcelas (SHAPE, ID_PAR, AGRUPACIO, ID_HID, ID_ARQUETA, AREA_NETA, RED) VALUES " &
+                          "('POLYGON ((1400 -50, 1600 -50, 1600 50, 1400 50, 1400 -50))', '1', '1', '3', '3', 20000, 'R1');")
         Else
             sb.AppendLine("INSERT INTO Meta (nomRed, Tipo_red) VALUES ('R2', 0);")
             sb.AppendLine("INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R2', 1, 'R2', 0);")
@@ -179,8 +181,11 @@ Public Class HydraulicJobsTests
     End Sub
 
     <Fact>
-    Public Sub J40_set_point_search_lowers_the_critical_outlet_and_reports_the_LP_saving()
-        Dim oHost = New TestHost(MuestraSql(True))
+    Public Sub J40_set_point_search_lowers_the_critical_outlet_and_reports_the_LP_saving_and_deficit_area()
+        ' Terrain 109.5 m west of x 1450, 90 m east of it; an uncultivable corner 1400..1425 x -50..0 of the plot.
+        Dim sMDT = "ncols 4" & vbLf & "nrows 2" & vbLf & "xllcorner 1400" & vbLf & "yllcorner -50" & vbLf & "cellsize 50" & vbLf &
+                   "NODATA_value -9999" & vbLf & "109.5 90 90 90" & vbLf & "109.5 90 90 90" & vbLf
+        Dim oHost = New TestHost(MuestraSql(True) & "INSERT INTO Incultivables (SHAPE) VALUES ('POLYGON ((1400 -50, 1400 0, 1425 0, 1425 -50, 1400 -50))');", sMDT)
         Using oDlg As New Dialogs()
             Try
                 EligeRed("R1")
@@ -200,9 +205,15 @@ Public Class HydraulicJobsTests
                 Assert.Equal("Original", CStr(oForm.DataGridView1.Rows(0).Cells(0).Value))
                 Assert.Equal(1, CInt(oForm.DataGridView1.Rows(1).Cells(0).Value))
                 Assert.Equal(752.0, CDbl(oForm.DataGridView1.Rows(1).Cells(1).Value), 0)
-                Assert.Equal("N3", CStr(oForm.DataGridView1.Rows(1).Cells(2).Value))
+                Assert.Equal("3", CStr(oForm.DataGridView1.Rows(1).Cells(2).Value))
                 Assert.Equal(19.0, CDbl(oForm.DataGridView1.Rows(1).Cells(3).Value), 1)
                 Assert.Equal(-1.0, CDbl(oForm.DataGridView1.Rows(1).Cells(4).Value), 1)
+                ' The plot's 5 m cells (no Temp\IDPar yet: the IDPar grid is made on opening) have head 90 (no loss in the
+                ' plot, no fixed head): at 19 m those on 109.5 m terrain fall short, 10 x 20 cells less the 5 x 10
+                ' uncultivable ones, 150 x 25 m2 = 0.375 ha; saving per hectare 752.25 / 0.375 = 2006.
+                Assert.Empty(oDlg.Seen)
+                Assert.Equal(0.375, CDbl(oForm.DataGridView1.Rows(1).Cells(5).Value), 2)
+                Assert.Equal(2006.0, CDbl(oForm.DataGridView1.Rows(1).Cells(6).Value), 0)
             Finally
                 TestHost.CerrarFormularios()
             End Try

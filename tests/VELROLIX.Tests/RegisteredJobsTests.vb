@@ -204,19 +204,27 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode, EXPLOTACIO, NTomas) VALUES ('PO
     End Sub
 
     <Fact>
-    Public Sub J46_cmdExportKMZ_writes_the_filtered_network_as_a_KMZ()
+    Public Sub J46_cmdExportKMZ_writes_the_filtered_network_as_a_KMZ_in_longitude_latitude()
+        ' The template's classes are in ETRS89 / UTM zone 30N (EPSG 25830); node 8 of R1 lies in Madrid.
         Dim h = Muestra("INSERT INTO Meta (nomRed) VALUES ('R2');
-INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z) VALUES ('POINT ZM (300 300 90 NaN)', '9', 'NOD', 'R2', 300, 300, 90);")
+INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z) VALUES ('POINT ZM (300 300 90 NaN)', '9', 'NOD', 'R2', 300, 300, 90),
+ ('POINT ZM (440000 4474000 650 NaN)', '8', 'NOD', 'R1', 440000, 4474000, 650);")
         Using d As New Dialogs()
             Registrado(h, "VELROLIX.cmdExportKMZ").OnClick()
         End Using
         Dim sKMZ As String = IO.Path.Combine(IO.Path.GetDirectoryName(h.GeoPath), "SIGOPRAM.kmz")
         Using z = IO.Compression.ZipFile.OpenRead(sKMZ), r As New IO.StreamReader(z.GetEntry("doc.kml").Open())
             Dim kml = Xml.Linq.XDocument.Load(r)
-            Dim lCoord = kml.Descendants().Where(Function(e) e.Name.LocalName = "coordinates").Select(Function(e) e.Value).ToList()
-            Assert.Contains("0,0 100,0", lCoord)
-            Assert.Contains("0,10 0,60 100,60 100,10 0,10", lCoord)
-            Assert.DoesNotContain("300,300", lCoord)
+            Dim ci = Globalization.CultureInfo.InvariantCulture
+            Dim lPts = kml.Descendants().Where(Function(e) e.Name.LocalName = "coordinates").SelectMany(Function(e) e.Value.Split(" "c)).
+                Select(Function(s) s.Split(","c).Select(Function(v) Double.Parse(v, ci)).ToArray()).ToList()
+            ' Longitude, latitude by the EPSG transformation 25830 -> 4326: (440000, 4474000), the ends (0, 0) and
+            ' (100, 0) of arc 1; R2's node (300, 300) is filtered out.
+            Dim Hay = Function(lon As Double, lat As Double) lPts.Any(Function(p) Math.Abs(p(0) - lon) < 0.000001 AndAlso Math.Abs(p(1) - lat) < 0.000001)
+            Assert.True(Hay(-3.707199123, 40.414460494))
+            Assert.True(Hay(-7.488743884, 0))
+            Assert.True(Hay(-7.487847984, 0))
+            Assert.False(Hay(-7.486056185, 0.002705823))
         End Using
     End Sub
 

@@ -1344,3 +1344,17 @@ CREATE TABLE TAB_SDO_Defaults (
 );
 
 
+
+-- The spatial reference of each feature class, kept by the geodatabase itself (its GDB_ tables are not
+-- user tables): SRID is the EPSG code of the class's coordinate system. The template records one projected
+-- system for all its classes, 25830 (ETRS89 / UTM zone 30N); a project elsewhere sets its own, e.g.
+-- UPDATE GDB_GeomColumns SET SRID = 25831 (zone 31N). A class without a row has no spatial reference.
+CREATE TABLE GDB_GeomColumns (
+    OBJECTID INTEGER PRIMARY KEY,
+    TableName TEXT COLLATE NOCASE UNIQUE,
+    FieldName TEXT COLLATE NOCASE,
+    SRID INTEGER
+);
+INSERT INTO GDB_GeomColumns (TableName, FieldName, SRID)
+    SELECT m.name, c.name, 25830 FROM sqlite_master m, pragma_table_info(m.name) c
+    WHERE m.type = 'table' AND c.name = 'SHAPE' ORDER BY m.name;

@@ -27,6 +27,8 @@ Namespace ESRI.ArcGIS.Carto
         Sub AddLayer(ByVal layer As ILayer)
         Sub DeleteLayer(ByVal layer As ILayer)
         Sub ClearSelection()
+        ''' <summary>The map's coordinate system: that of the first layer added that has one, unless set.</summary>
+        Property SpatialReference As ISpatialReference
     End Interface
 
     Public Interface IActiveView
@@ -87,6 +89,8 @@ Namespace ESRI.ArcGIS.Carto
 
         Public Property Name As String = "Layers" Implements IMap.Name
 
+        Public Property SpatialReference As ISpatialReference Implements IMap.SpatialReference
+
         Public ReadOnly Property AppDisplay As AppDisplay
             Get
                 Return m_display
@@ -109,6 +113,10 @@ Namespace ESRI.ArcGIS.Carto
         Public Sub AddLayer(ByVal layer As ILayer) Implements IMap.AddLayer
             If layer Is Nothing Then Throw New ArgumentNullException(NameOf(layer))
             m_layers.Insert(0, layer)
+            Dim fl As IFeatureLayer = TryCast(layer, IFeatureLayer)
+            If SpatialReference Is Nothing AndAlso fl IsNot Nothing AndAlso TypeOf fl.FeatureClass Is IGeoDataset Then
+                SpatialReference = CType(fl.FeatureClass, IGeoDataset).SpatialReference
+            End If
             RaiseEvent ItemAdded(layer)
             RaiseEvent ContentsChanged()
             m_display.Invalidate()

@@ -35,7 +35,7 @@ Namespace ESRI.ArcGIS.Catalog
             End Try
         End Function
 
-        ''' <summary>The user tables of the geodatabase, in name order; empty when the path is not one.</summary>
+        ''' <summary>The user tables of the geodatabase (not its own GDB_ tables), in name order; empty when the path is not one.</summary>
         Public Shared Function Names(ByVal geodatabase As String) As List(Of String)
             Return Query(geodatabase, Function(c, n) True)
         End Function
@@ -57,7 +57,7 @@ Namespace ESRI.ArcGIS.Catalog
             Using c As New SqliteConnection("Data Source=" & db & ";Read Only=True")
                 c.Open()
                 Dim all As New List(Of String)
-                Using cmd As New SqliteCommand("SELECT name FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite\_%' ESCAPE '\' ORDER BY name", c)
+                Using cmd As New SqliteCommand("SELECT name FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite\_%' ESCAPE '\' AND name NOT LIKE 'GDB\_%' ESCAPE '\' ORDER BY name", c)
                     Using r As SqliteDataReader = cmd.ExecuteReader()
                         While r.Read()
                             all.Add(r.GetString(0))

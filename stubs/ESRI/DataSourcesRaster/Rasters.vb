@@ -326,9 +326,13 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
             End Get
         End Property
 
-        ''' <summary>The value attribute table of an integer grid: OBJECTID, Value, Count (Nothing for other grids).</summary>
+        ''' <summary>The value attribute table of an integer grid: the one kept beside the grid file ("<grid>.vat", a SQLite
+        ''' file with the table VAT), else OBJECTID, Value, Count (Nothing for other grids).</summary>
         Public ReadOnly Property AttributeTable As ITable Implements IRaster2.AttributeTable
             Get
+                If Grid.FilePath IsNot Nothing AndAlso File.Exists(Grid.FilePath & ".vat") Then
+                    Return GdbWorkspace.OpenPath(Grid.FilePath & ".vat").OpenClass("VAT", False)
+                End If
                 Dim counts As New SortedDictionary(Of Long, Long)
                 For c As Integer = 0 To Grid.Ncols - 1
                     For r As Integer = 0 To Grid.Nrows - 1

@@ -115,9 +115,10 @@ Namespace ESRI.ArcGIS.ArcMapUI
 
         Public ReadOnly Property CurrentLocation As IPoint Implements IMxDocument.CurrentLocation
             Get
-                If m_currentLocation Is Nothing Then Return m_map.AppDisplay.DisplayTransformation.ToMapPoint(0, 0)
                 Dim p As IPoint = New PointClass()
-                p.PutCoords(m_currentLocation.X, m_currentLocation.Y)
+                If m_currentLocation Is Nothing Then p = m_map.AppDisplay.DisplayTransformation.ToMapPoint(0, 0) Else p.PutCoords(m_currentLocation.X, m_currentLocation.Y)
+                ' In the map's coordinate system.
+                p.SpatialReference = m_map.SpatialReference
                 Return p
             End Get
         End Property

@@ -140,6 +140,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Function RowCount(QueryFilter As IQueryFilter) As Integer
     End Interface
 
+    ''' <summary>A dataset with a place on the earth: its spatial reference.</summary>
+    Public Interface IGeoDataset
+        ReadOnly Property SpatialReference As ISpatialReference
+    End Interface
+
     Public Interface IFeatureClass
         Inherits IObjectClass
         Function CreateFeature() As IFeature

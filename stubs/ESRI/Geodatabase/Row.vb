@@ -70,6 +70,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                         Values(i) = DBNull.Value
                     Else
                         Values(i) = GdbStore.FromDb(m_rawShape, FieldSet.Field(i))
+                        If TypeOf Values(i) Is IGeometry Then CType(Values(i), IGeometry).SpatialReference = Owner.SpatialRef
                     End If
                 End If
             End If
@@ -182,7 +183,9 @@ Namespace ESRI.ArcGIS.Geodatabase
             Get
                 Dim g As IGeometry = Shape
                 If g Is Nothing Then Return Nothing
-                Return ShapeText.FromWkt(ShapeText.ToWkt(g))
+                Dim c As IGeometry = ShapeText.FromWkt(ShapeText.ToWkt(g))
+                If c IsNot Nothing Then c.SpatialReference = g.SpatialReference
+                Return c
             End Get
         End Property
 

@@ -254,6 +254,25 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return f
         End Function
 
+        ''' <summary>The EPSG code of the spatial reference the geodatabase records for a class (its row in GDB_GeomColumns),
+        ''' 0 when it records none.</summary>
+        Friend Function SpatialReferenceCode(table As String) As Integer
+            If ResolveTable(GeomColumnsTable) Is Nothing Then Return 0
+            Dim v As Object = Scalar("SELECT SRID FROM " & GeomColumnsTable & " WHERE TableName = @p0", table)
+            If v Is Nothing OrElse TypeOf v Is DBNull Then Return 0
+            Return CInt(Convert.ToInt64(v))
+        End Function
+
+        ''' <summary>Records the spatial reference of a class (where the geodatabase keeps them).</summary>
+        Friend Sub SetSpatialReferenceCode(table As String, code As Integer)
+            If ResolveTable(GeomColumnsTable) Is Nothing OrElse code = 0 Then Return
+            Execute("DELETE FROM " & GeomColumnsTable & " WHERE TableName = @p0", table)
+            Execute("INSERT INTO " & GeomColumnsTable & " (TableName, FieldName, SRID) VALUES (@p0, 'SHAPE', @p1)", table, code)
+        End Sub
+
+        ''' <summary>The geodatabase's own table of its classes' shape columns and their spatial references.</summary>
+        Friend Const GeomColumnsTable As String = "GDB_GeomColumns"
+
         Friend Sub ForgetFields(table As String)
             m_fields.Remove(table)
         End Sub

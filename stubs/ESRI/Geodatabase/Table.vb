@@ -35,6 +35,21 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return New GdbRow(Me, flds, raw)
         End Function
 
+        Private m_srLoaded As Boolean
+        Private m_sr As ISpatialReference
+
+        ''' <summary>The spatial reference the geodatabase records for the class (Nothing when none), which its shapes carry.</summary>
+        Friend ReadOnly Property SpatialRef As ISpatialReference
+            Get
+                If Not m_srLoaded Then
+                    m_srLoaded = True
+                    Dim code As Integer = Store.SpatialReferenceCode(TableName)
+                    If code <> 0 Then m_sr = New SpatialReferenceEnvironment().CreateSpatialReference(code)
+                End If
+                Return m_sr
+            End Get
+        End Property
+
         Friend ReadOnly Property FieldList As Fields
             Get
                 Return Store.GetFields(TableName)
@@ -208,10 +223,12 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim flds As Fields = FieldList
             Dim names As New List(Of String)
             Dim args As New List(Of Object)
+            Dim measures As Dictionary(Of String, Object) = ShapeMeasures(If(ShapeIndex >= 0, buffer.ValueByName(flds.Field(ShapeIndex).Name), Nothing))
             For i As Integer = 0 To flds.FieldCount - 1
                 Dim f As IField = flds.Field(i)
                 If f.Type = esriFieldType.esriFieldTypeOID Then Continue For
                 Dim v As Object = buffer.ValueByName(f.Name)
+                If measures.ContainsKey(f.Name) Then v = measures(f.Name)
                 If v Is Nothing OrElse TypeOf v Is DBNull Then Continue For
                 names.Add(JetSql.QuoteIdent(f.Name))
                 args.Add(GdbStore.ToDb(v, f))
@@ -229,6 +246,14 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         ''' <summary>Writes the changed values of a row back by its OBJECTID.</summary>
         Friend Sub UpdateValues(row As GdbRow)
+            Dim si As Integer = row.FieldSet.FindField("SHAPE")
+            If si >= 0 AndAlso row.Dirty(si) Then
+                For Each kv As KeyValuePair(Of String, Object) In ShapeMeasures(row.Values(si))
+                    Dim k As Integer = row.FieldSet.FindField(kv.Key)
+                    row.Values(k) = kv.Value
+                    row.Dirty(k) = True
+                Next
+            End If
             Dim sets As New List(Of String)
             Dim args As New List(Of Object)
             For i As Integer = 0 To row.FieldSet.FieldCount - 1
@@ -244,6 +269,16 @@ Namespace ESRI.ArcGIS.Geodatabase
             Store.Execute("UPDATE " & QName & " SET " & String.Join(", ", sets) & " WHERE OBJECTID = @p" & (args.Count - 1), args.ToArray())
             row.ClearDirty()
         End Sub
+
+        ''' <summary>The values the geodatabase keeps itself for a shape, for the fields the class has: Shape_Length (the
+        ''' length of a line, the perimeter of a polygon) and Shape_Area (of a polygon).</summary>
+        Private Function ShapeMeasures(shape As Object) As Dictionary(Of String, Object)
+            Dim res As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+            Dim g As IGeometry = If(TypeOf shape Is String, ShapeText.FromWkt(CStr(shape)), TryCast(shape, IGeometry))
+            If TypeOf g Is ICurve AndAlso FindField("Shape_Length") >= 0 Then res("Shape_Length") = CType(g, ICurve).Length
+            If TypeOf g Is IArea AndAlso FindField("Shape_Area") >= 0 Then res("Shape_Area") = Math.Abs(CType(g, IArea).Area)
+            Return res
+        End Function
 
         Friend Sub DeleteOid(oid As Integer)
             Store.Execute("DELETE FROM " & QName & " WHERE OBJECTID = @p0", oid)
@@ -300,7 +335,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     ''' <summary>A feature class (IFeatureClass): a table with a SHAPE column.</summary>
     Friend Class GdbFeatureClass
         Inherits GdbTable
-        Implements IFeatureClass
+        Implements IFeatureClass, IGeoDataset
 
         Friend Sub New(store As GdbStore, workspace As IWorkspace, tableName As String)
             MyBase.New(store, workspace, tableName)
@@ -335,6 +370,12 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function FeatureCount(QueryFilter As IQueryFilter) As Integer Implements IFeatureClass.FeatureCount
             Return Count(QueryFilter)
         End Function
+
+        Public ReadOnly Property SpatialReference As ISpatialReference Implements IGeoDataset.SpatialReference
+            Get
+                Return SpatialRef
+            End Get
+        End Property
 
         Public ReadOnly Property ShapeFieldName As String Implements IFeatureClass.ShapeFieldName
             Get

@@ -237,7 +237,8 @@ Namespace ESRI.ArcGIS.Geometry
                 Return GeomOps.CopyPoint(Verts(Verts.Count - 1), m_SR)
             End Get
             Set(value As IPoint)
-                If Verts.Count = 0 Then AddPoint(value) Else SetVertex(Verts.Count - 1, value)
+                ' A path with only its start gets its end added.
+                If Verts.Count <= 1 Then AddPoint(value) Else SetVertex(Verts.Count - 1, value)
             End Set
         End Property
 

@@ -1,11 +1,18 @@
 ' Stand-in for the host library's geoprocessor (ESRI.ArcGIS.Geoprocessing: GeoProcessor, IGeoProcessor(2),
 ' IGeoProcessorResult). It runs the one system tool the add-in calls by name, FeatureClassToFeatureClass
 ' (in_features, out_path, out_name[, where_clause]): the class's schema and rows are copied into a geodatabase
-' (a feature dataset in out_path, such as "...\SDO.gdb/GEO", is only a name prefix). Other tools, such as the project's
-' own toolbox tools, are not part of the host and fail with a message that GetMessages returns.
+' (a feature dataset in out_path, such as "...\SDO.gdb/GEO", is only a name prefix), with its spatial reference.
+' The project's own toolbox (not in this repository) has one tool the add-in runs by name, 6CreateIDParGrid2: a
+' replacement worked out from its callers is below. Other tools fail with a message that GetMessages returns.
+Imports System.IO
+Imports Path = System.IO.Path
 Imports System.Text.RegularExpressions
+Imports ESRI.ArcGIS.DataSourcesRaster
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports NetTopologySuite.Algorithm.Locate
+Imports NG = NetTopologySuite.Geometries
 
 Namespace ESRI.ArcGIS.Geoprocessing
 
@@ -59,6 +66,8 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 Select Case tool.ToLowerInvariant()
                     Case "featureclasstofeatureclass"
                         ret = FeatureClassToFeatureClass(args)
+                    Case "6createidpargrid2"
+                        ret = CreateIDParGrid2(args)
                     Case Else
                         Throw New Runtime.InteropServices.COMException("ERROR 000816: The tool is not valid: " & Name &
                             " is not a system tool of this host stand-in" &
@@ -109,6 +118,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
             End If
             dst.Store.Execute(ddl)
             dst.Store.ForgetFields(outName)
+            dst.Store.SetSpatialReferenceCode(outName, src.Store.SpatialReferenceCode(src.TableName))
 
             ' The rows, with new OBJECTIDs numbered from 1 in the source's order.
             Dim cols As New List(Of String)
@@ -141,6 +151,92 @@ Namespace ESRI.ArcGIS.Geoprocessing
             End Try
             m_messages.Add(rows.Count & " rows copied to " & outName & ".")
             Return dst.PathName.TrimEnd("/"c) & "/" & If(String.IsNullOrEmpty(dataset), "", dataset & "/") & outName
+        End Function
+
+        ' The project's tool 6CreateIDParGrid2 (plots, uncultivable areas, out_text, out_raster), as its callers read it
+        ' (frmAjustaPMin.CreaConosPiezometricos, cGlobalsArcMap.CreaatePDispRasterV3): the plots rasterised by their
+        ' NHID (a whole number) in 5 m cells on a 5 m grid, a cell taking the first plot (by OBJECTID) that holds its
+        ' centre; cells whose centre lies in an uncultivable area are NoData. out_text is that grid as an ESRI ASCII
+        ' grid; out_raster the raster dataset (an .asc grid here) with its attribute table Value, Count, NHID (kept
+        ' beside it in "<grid>.vat", a SQLite file with the table VAT).
+        Private Function CreateIDParGrid2(args As List(Of String)) As Object
+            If args.Count < 4 Then Throw New ArgumentException("6CreateIDParGrid2 needs the plots, the uncultivable areas, the text grid and the raster.")
+            Const cell As Double = 5
+            Dim plots As GdbTable = GdbWorkspace.OpenClassPath(args(0), True)
+            Dim iNhid As Integer = plots.FindField("NHID")
+            If iNhid < 0 Then Throw New Runtime.InteropServices.COMException("ERROR 000728: Field NHID does not exist within table", &H80004005)
+            Dim lPlots As New List(Of KeyValuePair(Of Integer, NG.Geometry))
+            For Each r As GdbRow In plots.Select_(Nothing)
+                Dim g As IGeometry = CType(r, GdbFeature).Shape
+                If g Is Nothing OrElse g.IsEmpty Then Continue For
+                If Not TypeOf r.Value(iNhid) Is Integer Then
+                    m_messages.Add("Plot " & r.OID & " left out: its NHID (" & r.Value(iNhid).ToString() & ") is not a whole number.")
+                    Continue For
+                End If
+                lPlots.Add(New KeyValuePair(Of Integer, NG.Geometry)(CInt(r.Value(iNhid)), NtsBridge.ToNts(g)))
+            Next
+            Dim env As New NG.Envelope()
+            For Each kv In lPlots
+                env.ExpandToInclude(kv.Value.EnvelopeInternal)
+            Next
+            Dim x0 As Double = 0, y0 As Double = 0, nc As Integer = 0, nr As Integer = 0
+            If Not env.IsNull Then
+                x0 = Math.Floor(env.MinX / cell) * cell
+                y0 = Math.Floor(env.MinY / cell) * cell
+                nc = CInt(Math.Ceiling((env.MaxX - x0) / cell))
+                nr = CInt(Math.Ceiling((env.MaxY - y0) / cell))
+            End If
+            Dim grid As New AsciiGrid(nc, nr, x0, y0, cell)
+            ' Marks the cells whose centre lies inside the geometry with the value (only NoData cells unless bAll).
+            Dim Paint = Sub(geom As NG.Geometry, v As Double, bAll As Boolean)
+                            Dim loc As New IndexedPointInAreaLocator(geom)
+                            Dim e As NG.Envelope = geom.EnvelopeInternal
+                            For c As Integer = Math.Max(0, CInt(Math.Floor((e.MinX - x0) / cell))) To Math.Min(nc - 1, CInt(Math.Floor((e.MaxX - x0) / cell)))
+                                For rr As Integer = Math.Max(0, CInt(Math.Floor((grid.YTop - e.MaxY) / cell))) To Math.Min(nr - 1, CInt(Math.Floor((grid.YTop - e.MinY) / cell)))
+                                    If Not bAll AndAlso Not grid.IsNoData(grid.Data(c, rr)) Then Continue For
+                                    Dim pt As New NG.Coordinate(x0 + (c + 0.5) * cell, grid.YTop - (rr + 0.5) * cell)
+                                    If loc.Locate(pt) = NG.Location.Interior Then grid.Data(c, rr) = v
+                                Next
+                            Next
+                        End Sub
+            For Each kv In lPlots
+                Paint(kv.Value, kv.Key, False)
+            Next
+            For Each r As GdbRow In GdbWorkspace.OpenClassPath(args(1), True).Select_(Nothing)
+                Dim g As IGeometry = CType(r, GdbFeature).Shape
+                If g IsNot Nothing AndAlso Not g.IsEmpty Then Paint(NtsBridge.ToNts(g), grid.NoData, True)
+            Next
+
+            Dim sText As String = GdbPath.Resolve(args(2))
+            Dim sRaster As String = GdbPath.Resolve(args(3))
+            If Not Path.HasExtension(sRaster) Then sRaster &= ".asc"
+            For Each f As String In {sText, sRaster}
+                If File.Exists(f) AndAlso Not OverwriteOutput Then
+                    Throw New Runtime.InteropServices.COMException("ERROR 000258: Output " & f & " already exists", &H80004005)
+                End If
+                Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(f)))
+            Next
+            grid.FilePath = sText
+            grid.Save()
+            grid.FilePath = sRaster
+            grid.Save()
+            ' The attribute table: one row per value, its cell count and the plot's NHID.
+            Dim sVat As String = sRaster & ".vat"
+            File.WriteAllBytes(sVat, New Byte() {})
+            Dim vat As GdbStore = GdbStore.Open(sVat)
+            vat.Execute("CREATE TABLE VAT (OBJECTID INTEGER PRIMARY KEY, Value INTEGER, Count INTEGER, NHID TEXT)")
+            Dim counts As New SortedDictionary(Of Long, Long)
+            For Each v As Double In grid.Data
+                If grid.IsNoData(v) Then Continue For
+                Dim n As Long = 0
+                counts.TryGetValue(CLng(v), n)
+                counts(CLng(v)) = n + 1
+            Next
+            For Each kv As KeyValuePair(Of Long, Long) In counts
+                vat.Execute("INSERT INTO VAT (Value, Count, NHID) VALUES (@p0, @p1, @p2)", kv.Key, kv.Value, kv.Key.ToString(Globalization.CultureInfo.InvariantCulture))
+            Next
+            m_messages.Add(nc & " x " & nr & " cells of " & cell & " m, " & counts.Count & " plots, written to " & sText & " and " & sRaster & ".")
+            Return sRaster
         End Function
     End Class
 
