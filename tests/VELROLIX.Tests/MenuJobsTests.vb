@@ -243,14 +243,17 @@ Public Class MenuJobsTests
                   "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED, IDRamal, TUB_Coste, Shape_Length) VALUES ('MULTILINESTRING ZM ((200 0 90 0, 160 25 91 0))', 'A5', 'N3', 'N6', 'E', 'R1', 1, 94.34, 47.17);" &
                   "INSERT INTO Parcelas (SHAPE, AGRUPACIO, IDNode, RED) VALUES ('MULTIPOLYGON ZM (((140 20 0 0, 140 40 0 0, 160 40 0 0, 160 20 0 0, 140 20 0 0)))', 'P01H001', 'N6', 'R1');" &
                   "INSERT INTO Ejes_Acometidas (SHAPE, AGRUPACIO) VALUES ('MULTILINESTRING ZM ((150 0.5 95 0, 150 30 95 0))', 'P01H001')")
-        Using d As New Dialogs()
-            h.Command("VELROLIX.cmdAjustarAcometidas").OnClick()
-            Assert.Contains(d.Seen, Function(s) s.Contains("Proceso de ajuste de acometidas completado"))
-        End Using
-        Assert.Equal("R1", h.Scalar("SELECT Red FROM Ejes_Acometidas"))
-        Assert.Equal("150.0,30.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N6'"))
-        ' The axis start (0.93 m off Ejes_ZM) is snapped onto it; the arc keeps its cost per metre (2) on its new 28.57 m.
-        Assert.Equal(57.144, CDbl(h.Scalar("SELECT TUB_Coste FROM Arcos WHERE IDArc='A5'")), 3)
+        ' Run twice: the second run finds the arc already on its axis and keeps its cost.
+        For i As Integer = 1 To 2
+            Using d As New Dialogs()
+                h.Command("VELROLIX.cmdAjustarAcometidas").OnClick()
+                Assert.Contains(d.Seen, Function(s) s.Contains("Proceso de ajuste de acometidas completado"))
+            End Using
+            Assert.Equal("R1", h.Scalar("SELECT Red FROM Ejes_Acometidas"))
+            Assert.Equal("150.0,30.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N6'"))
+            ' The axis start (0.93 m off Ejes_ZM) is snapped onto it; the arc keeps its cost per metre (2) on its new 28.57 m.
+            Assert.Equal(57.144, CDbl(h.Scalar("SELECT TUB_Coste FROM Arcos WHERE IDArc='A5'")), 3)
+        Next
     End Sub
 
     <Fact>

@@ -110,6 +110,7 @@ Partial Public Class SdoTests
         Assert.Equal({"E01-VEN|OB01-E1|OB01", "E02-VEN|OB02-E2|"}, SdoRows(oHost, "SELECT tag, tag_obra, clave_obra FROM Estaciones_SDO ORDER BY tag").ToArray())
         ' Outlets of the hydrants taken, drawn from the hydrant to its node.
         Assert.Equal({"OB01-H1-01"}, SdoRows(oHost, "SELECT explotacio FROM Tomas_Lin_SDO").ToArray())
+        Assert.Equal(2, CType(ESRI.ArcGIS.Geometry.GeometryWkt.FromWkt(SdoRows(oHost, "SELECT coalesce(SHAPE, NULL) FROM Tomas_Lin_SDO")(0)), ESRI.ArcGIS.Geometry.IPointCollection).PointCount)
     End Sub
 
     <Fact>
