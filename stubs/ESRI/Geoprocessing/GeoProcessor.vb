@@ -222,6 +222,8 @@ Namespace ESRI.ArcGIS.Geoprocessing
             grid.Save()
             ' The attribute table: one row per value, its cell count and the plot's NHID.
             Dim sVat As String = sRaster & ".vat"
+            ' A new file (not the old one emptied): a connection still open on the old table keeps reading that.
+            File.Delete(sVat)
             File.WriteAllBytes(sVat, New Byte() {})
             Dim vat As GdbStore = GdbStore.Open(sVat)
             vat.Execute("CREATE TABLE VAT (OBJECTID INTEGER PRIMARY KEY, Value INTEGER, Count INTEGER, NHID TEXT)")
