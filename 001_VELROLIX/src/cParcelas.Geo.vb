@@ -14,8 +14,8 @@ Partial Public Class cParcelas
     End Sub
 
     ''' <summary>
-    ''' The plots of network sRed (every plot when sRed is empty), indexed by AGRUPACIO in dic (a
-    ''' new dictionary; the first plot of a grouping wins). The outlet is ID_ARQUETA (IDNode when
+    ''' The plots of network sRed (every plot when sRed is empty), indexed by ID_PAR in dic (a
+    ''' new dictionary; the first plot of an id wins). The outlet is ID_ARQUETA (IDNode when
     ''' the layer has no such field) and the net area AREA_NETA (else Shape_Area).
     ''' </summary>
     Public Function GetListOfParcelas(ByVal sRed As String, ByVal bOnlySelectedRed As Boolean, ByRef dic As Dictionary(Of String, cParcelas)) As List(Of cParcelas)
@@ -51,7 +51,7 @@ Partial Public Class cParcelas
             End With
             If sRed = "" OrElse o.RED = sRed Then
                 lRet.Add(o)
-                If Not dic.ContainsKey(o.AGRUPACIO) Then dic.Add(o.AGRUPACIO, o)
+                If Not dic.ContainsKey(o.ID_PAR) Then dic.Add(o.ID_PAR, o)
             End If
             oFeat = oCur.NextFeature
         End While

@@ -46,7 +46,7 @@ Public Class HydraulicJobsTests
             sb.AppendLine("INSERT INTO TAB_Dotaciones (ID_HID, M7) VALUES (1, 1000);")
             sb.AppendLine("INSERT INTO Patrones_Reg (ID_REG, ID_HID, ID_DOT, HRiego, DRiego, Mes, RED) VALUES ('3', '3', '1', 10, 30, 7, 'R1');")
             sb.AppendLine("INSERT INTO Parcelas (SHAPE, ID_PAR, AGRUPACIO, ID_HID, ID_ARQUETA, AREA_NETA, RED) VALUES " &
-                          "('POLYGON ((1400 -50, 1600 -50, 1600 50, 1400 50, 1400 -50))', '1', '1', '3', '3', 20000, 'R1');")
+                          "('POLYGON ((1400 -50, 1600 -50, 1600 50, 1400 50, 1400 -50))', '1', 'G1', '3', '3', 20000, 'R1');")
         Else
             sb.AppendLine("INSERT INTO Meta (nomRed, Tipo_red) VALUES ('R2', 0);")
             sb.AppendLine("INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R2', 1, 'R2', 0);")
