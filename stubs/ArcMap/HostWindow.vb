@@ -53,13 +53,21 @@ Friend Class HostWindow
         Controls.Add(m_status)
 
         Dim file As New ToolStripMenuItem("&File")
+        file.DropDownItems.Add("&Add Data...", Nothing, Sub() AddData())
         file.DropDownItems.Add("E&xit", Nothing, Sub() Close())
         Dim view As New ToolStripMenuItem("&View")
         view.DropDownItems.Add("&Full extent", Nothing, Sub() MapPanel.ZoomToFullExtent())
         view.DropDownItems.Add("Zoom &in", Nothing, Sub() MapPanel.ZoomAt(MapPanel.Width \ 2, MapPanel.Height \ 2, 0.5))
         view.DropDownItems.Add("Zoom &out", Nothing, Sub() MapPanel.ZoomAt(MapPanel.Width \ 2, MapPanel.Height \ 2, 2))
         view.DropDownItems.Add("&No tool (pointer)", Nothing, Sub() m_app.CurrentTool = Nothing)
-        m_menuBar.Items.AddRange(New ToolStripItem() {file, view, m_addInMenus, m_customize})
+        Dim selection As New ToolStripMenuItem("&Selection")
+        Dim selectTool As New SelectTool()
+        selectTool.OnCreate(app)
+        Dim selectItem As New ToolStripMenuItem()
+        Describe(selectItem, selectTool, "Select Features")
+        selection.DropDownItems.Add(selectItem)
+        selection.DropDownItems.Add("&Clear Selected Features", Nothing, Sub() m_app.MxDocument.Map.ClearSelection())
+        m_menuBar.Items.AddRange(New ToolStripItem() {file, view, selection, m_addInMenus, m_customize})
         MainMenuStrip = m_menuBar
         Controls.Add(m_menuBar)
 
@@ -80,6 +88,23 @@ Friend Class HostWindow
         Loop
         Console.Error.WriteLine("ArcMap: " & what & ": " & ex.ToString())
         m_message.Text = (what & ": " & ex.Message).Replace(vbCr, " ").Replace(vbLf, " ")
+    End Sub
+
+    ''' <summary>File > Add Data: the items chosen in the catalog dialog become layers of the map.</summary>
+    Private Sub AddData()
+        Dim dialog As New ESRI.ArcGIS.CatalogUI.GxDialog() With {.AllowMultiSelect = True, .Title = "Add Data"}
+        If Program.DocumentGeodatabase IsNot Nothing Then dialog.StartingLocation = IO.Path.GetDirectoryName(Program.DocumentGeodatabase)
+        Dim chosen As ESRI.ArcGIS.Catalog.IEnumGxObject = Nothing
+        If Not dialog.DoModalOpen(Handle.ToInt32(), chosen) Then Exit Sub
+        Dim item As ESRI.ArcGIS.Catalog.IGxObject = chosen.Next()
+        Do While item IsNot Nothing
+            Try
+                Program.AddData(m_app.MxDocument.Map, item.FullName)
+            Catch ex As Exception
+                MessageBox.Show(Me, item.FullName & ": " & ex.Message, "Add Data")
+            End Try
+            item = chosen.Next()
+        Loop
     End Sub
 
     ' ---- layers ----
@@ -180,7 +205,7 @@ Friend Class HostWindow
         Next
         For Each kv In byCategory
             Dim sub1 As New ToolStripMenuItem(kv.Key)
-            sub1.DropDownItems.AddRange(kv.Value.ToArray())
+            AddFitting(sub1.DropDownItems, kv.Value)
             commands.DropDownItems.Add(sub1)
         Next
         If commands.DropDownItems.Count = 0 Then commands.DropDownItems.Add(New ToolStripMenuItem("(none registered)") With {.Enabled = False})
@@ -190,6 +215,22 @@ Friend Class HostWindow
         m_customize.DropDownItems.Add(problems)
         PollCommands()
         m_poll.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Adds menu items as many as the screen holds; Mono's drop-down menus do not scroll, so the rest go to a
+    ''' "More" submenu at the end (and so on), where each can still be picked.
+    ''' </summary>
+    Private Shared Sub AddFitting(ByVal items As ToolStripItemCollection, ByVal list As List(Of ToolStripItem))
+        Dim rows As Integer = Math.Max(10, (Screen.PrimaryScreen.Bounds.Height - 100) \ 24)
+        If list.Count <= rows Then
+            items.AddRange(list.ToArray())
+            Exit Sub
+        End If
+        items.AddRange(list.Take(rows - 1).ToArray())
+        Dim more As New ToolStripMenuItem("More")
+        AddFitting(more.DropDownItems, list.Skip(rows - 1).ToList())
+        items.Add(more)
     End Sub
 
     Private Shared Function SafeText(ByVal getter As Func(Of String), ByVal fallback As String) As String

@@ -154,6 +154,12 @@ Friend Class MapPanel
                 g.DrawEllipse(pen, x - 6, y - 6, 12, 12)
             End Using
         End If
+        Dim selectTool As SelectTool = TryCast(ActiveTool, SelectTool)
+        If selectTool IsNot Nothing AndAlso Not selectTool.Box.IsEmpty Then
+            Using pen As New Pen(Color.Black, 1.0F) With {.DashStyle = DashStyle.Dash}
+                g.DrawRectangle(pen, selectTool.Box)
+            End Using
+        End If
         MyBase.OnPaint(e)
         Try
             m_map.RaiseAfterDraw(esriViewDrawPhase.esriViewGeography)

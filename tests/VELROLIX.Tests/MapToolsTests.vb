@@ -234,22 +234,12 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
         Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Perfiles_PT"))
     End Sub
 
-    ''' <summary>Selects the features of a layer that meet a where clause, as a selection on the map does.</summary>
-    Private Shared Sub Selecciona(h As TestHost, sLayer As String, sWhere As String)
-        Dim oMap As ESRI.ArcGIS.Carto.IMap = h.App.MxDocument.FocusMap
-        For i = 0 To oMap.LayerCount - 1
-            If oMap.Layer(i).Name = sLayer Then
-                Dim oFilter As ESRI.ArcGIS.Geodatabase.IQueryFilter = New ESRI.ArcGIS.Geodatabase.QueryFilter With {.WhereClause = sWhere}
-                CType(oMap.Layer(i), ESRI.ArcGIS.Carto.IFeatureSelection).SelectFeatures(oFilter, ESRI.ArcGIS.Carto.esriSelectionResultEnum.esriSelectionResultNew, False)
-            End If
-        Next
-    End Sub
-
     <Fact>
     Public Sub J31_cmd_TAG_Asigna_gives_the_selected_equipment_a_TAG_OBRA_of_at_most_7_characters()
         Dim h = Muestra(ELEMENTOS & "INSERT INTO Ventosas (SHAPE, IDArc, RED, IDRamal, pk) VALUES ('POINT (30 0)', 'A1', 'R1', 1, 30);")
-        Selecciona(h, "Ventosas", "pk = 150")
-        Selecciona(h, "Desagues", "pk = 80")
+        ' The host's select tool: a box around the air valve at PK 150, then Shift-click on the drain at PK 80.
+        h.Selecciona(140, -5, 160, 5)
+        h.Selecciona(80, 0, 80, 0, True)
         Using d As New Dialogs("12345678", "123D002")
             h.Command("VELROLIX.cmd_TAG_Asigna").OnClick()
             Assert.Equal(2, d.Seen.Count)

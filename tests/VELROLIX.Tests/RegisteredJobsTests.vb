@@ -86,6 +86,18 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode, EXPLOTACIO, NTomas) VALUES ('PO
     End Sub
 
     <Fact>
+    Public Sub J59_Tool_ParcelaBorrra_picked_deletes_the_plots_selected_on_the_map()
+        Dim h = Muestra()
+        ' A box inside P2 with the host's select tool, then the tool is picked (OnClick) and the user says Yes.
+        h.Selecciona(120, 20, 180, 50)
+        Using d As New Dialogs(DialogResult.Yes)
+            Activa(h, "VELROLIX.Tool_ParcelaBorrra")
+            Assert.Single(d.Seen)
+        End Using
+        Assert.Equal("P1", h.Scalar("SELECT group_concat(ID_PAR) FROM Parcelas"))
+    End Sub
+
+    <Fact>
     Public Sub J60_Tool_ParcelasCortar_cuts_a_plot_in_two_with_a_drawn_line()
         Dim h = Muestra()
         Using d As New Dialogs()

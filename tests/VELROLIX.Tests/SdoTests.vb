@@ -90,10 +90,12 @@ Partial Public Class SdoTests
         Return Click(oHost, "VELROLIX.cmdCreaBD", DialogResult.OK, DialogResult.Yes, DialogResult.No, DialogResult.Yes, DialogResult.No)
     End Function
 
-    ''' <summary>The SDO.gdb classes as layers of the map, as the user adds them to publish.</summary>
+    ''' <summary>The SDO.gdb classes that publishing reads, added to the map with the host's File > Add Data.</summary>
     Private Shared Sub AddSdoLayers(oHost As TestHost)
         Dim sGdb = Path.Combine(Path.GetDirectoryName(oHost.GeoPath), "SDO.gdb")
-        ArcMap.Program.OpenGeodatabase(CType(oHost.App.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).Map, sGdb)
+        For Each sClase In {"Hidrantes_SDO", "MovTerras_SDO", "Terciarias_SDO", "TramosTuberias_SDO", "Estaciones_SDO", "Parcelas_SDO", "TerciariasPPIs_SDO", "Tomas_Lin_SDO"}
+            ArcMap.Program.AddData(CType(oHost.App.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).Map, Path.Combine(sGdb, sClase))
+        Next
     End Sub
 
     <Fact>
@@ -115,12 +117,10 @@ Partial Public Class SdoTests
     <Fact>
     Public Sub J33_with_a_selection_takes_only_the_selected_works_tags()
         Dim oHost As New TestHost(Sample)
-        ' The user selects station E01-VEN (TAG_OBRA OB01-E1) and hydrant H1 (Agrupacio OB01-H1) on the map.
-        Dim oMap = CType(oHost.App.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).Map
-        For Each sLayer In {"Estaciones", "Hidrantes"}
-            Dim oQF As IQueryFilter = New QueryFilter With {.WhereClause = If(sLayer = "Estaciones", "TAG = 'E01-VEN'", "TAG = 'H1'")}
-            CType(MODGIS_F.GetFlayer(sLayer), IFeatureSelection).SelectFeatures(oQF, esriSelectionResultEnum.esriSelectionResultNew, False)
-        Next
+        ' The user clicks station E01-VEN (TAG_OBRA OB01-E1) and Shift-clicks hydrant H1 (Agrupacio OB01-H1) with the
+        ' host's select tool.
+        oHost.Selecciona(150, 0, 150, 0)
+        oHost.Selecciona(200, 0, 200, 0, True)
         Dim seen = CreaBD(oHost)
         Assert.Contains(seen, Function(s) s.Contains("Se migrarán los 2"))
         Assert.Equal({"E01-VEN"}, SdoRows(oHost, "SELECT tag FROM Estaciones_SDO").ToArray())
@@ -176,17 +176,12 @@ Partial Public Class SdoTests
         End Try
     End Sub
 
-    ''' <summary>Selects the features of a map layer that match a where clause.</summary>
-    Private Shared Sub Selecciona(sLayer As String, sWhere As String)
-        CType(MODGIS_F.GetFlayer(sLayer), IFeatureSelection).SelectFeatures(New QueryFilter With {.WhereClause = sWhere}, esriSelectionResultEnum.esriSelectionResultNew, False)
-    End Sub
-
     <Fact>
     Public Sub J36_toolSDO_PublicaSI_and_NO_mark_the_selection_and_spread_to_the_outlets_of_the_same_works()
         Dim oHost As New TestHost(Sample)
         CreaBD(oHost)
         AddSdoLayers(oHost)
-        Selecciona("Hidrantes_SDO", "tag_estacio = 'H1'")
+        oHost.Selecciona(200, 0, 200, 0)
         Click(oHost, "VELROLIX.toolSDO_PublicaSI")
         Assert.Equal({"H1|SI"}, SdoRows(oHost, "SELECT tag_estacio, publicar FROM Hidrantes_SDO").ToArray())
         ' The outlets whose explotacio starts with the hydrant's works tag (7 characters) follow it.

@@ -50,6 +50,25 @@ Friend Class TestHost
         Return oCmd
     End Function
 
+    ''' <summary>
+    ''' The host's select tool (Selection > Select Features) dragged on the map from x0 y0 to x1 y1 (a click when they
+    ''' are the same point), with Shift adding to the selection.
+    ''' </summary>
+    Public Sub Selecciona(x0 As Double, y0 As Double, x1 As Double, y1 As Double, Optional bShift As Boolean = False)
+        Dim oTool As New ArcMap.SelectTool()
+        oTool.OnCreate(App)
+        Dim aPx(1), aPy(1) As Integer
+        For i As Integer = 0 To 1
+            Dim p As ESRI.ArcGIS.Geometry.IPoint = New ESRI.ArcGIS.Geometry.Point
+            p.PutCoords(If(i = 0, x0, x1), If(i = 0, y0, y1))
+            App.Display.DisplayTransformation.FromMapPoint(p, aPx(i), aPy(i))
+        Next
+        Dim iShift As Integer = If(bShift, 1, 0)
+        oTool.OnMouseDown(1, iShift, aPx(0), aPy(0))
+        oTool.OnMouseMove(1, iShift, aPx(1), aPy(1))
+        oTool.OnMouseUp(1, iShift, aPx(1), aPy(1))
+    End Sub
+
     ''' <summary>Clicks a button of a form by its field name, as the user does.</summary>
     Public Shared Sub Pulsa(oForm As Form, sBoton As String)
         Dim oBtn As Button = CType(oForm.GetType.GetProperty(sBoton, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(oForm), Button)

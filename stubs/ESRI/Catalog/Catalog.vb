@@ -1,8 +1,10 @@
 ' Stand-in for the host library's catalog objects and open dialog (ESRI.ArcGIS.Catalog IGxObject, IEnumGxObject,
-' IGxObjectFilter; ESRI.ArcGIS.CatalogUI GxDialog, GxFilterTables): a plain WinForms dialog where the user picks a
-' table or feature class of a geodatabase (a SQLite file, or a .gdb folder holding one) or names one in a file.
+' IGxObjectFilter; ESRI.ArcGIS.CatalogUI GxDialog, GxFilterTables): a plain WinForms dialog where the user picks an
+' entry of a folder, a table or feature class of a geodatabase (a SQLite file, or a .gdb folder holding one) or names
+' one in a file.
 Imports System.Collections.Generic
 Imports System.IO
+Imports System.Linq
 Imports System.Windows.Forms
 Imports ESRI.ArcGIS.Catalog
 
@@ -24,6 +26,8 @@ Namespace ESRI.ArcGIS.Catalog
     Public Interface IGxObjectFilter
         ReadOnly Property Name As String
         ReadOnly Property Description As String
+        ''' <summary>Whether the dialog lists the item.</summary>
+        Function CanDisplayObject(ByVal obj As IGxObject) As Boolean
     End Interface
 
     ''' <summary>A catalog item: a file or folder (no parent given) or a table inside one.</summary>
@@ -103,7 +107,7 @@ Namespace ESRI.ArcGIS.CatalogUI
         Function DoModalOpen(ByVal parentWindow As Integer, ByRef Selection As IEnumGxObject) As Boolean
     End Interface
 
-    ''' <summary>Shows tables and feature classes.</summary>
+    ''' <summary>Shows tables and feature classes: folders, geodatabases and workbooks, and the tables inside them.</summary>
     Public Class GxFilterTables
         Implements IGxObjectFilter
 
@@ -118,6 +122,10 @@ Namespace ESRI.ArcGIS.CatalogUI
                 Return "Tables and feature classes"
             End Get
         End Property
+
+        Public Function CanDisplayObject(ByVal obj As IGxObject) As Boolean Implements IGxObjectFilter.CanDisplayObject
+            Return Directory.Exists(obj.FullName) OrElse GxDialog.IsContainer(obj.Name)
+        End Function
     End Class
 
     Public Class GxFilterTablesClass
@@ -125,49 +133,83 @@ Namespace ESRI.ArcGIS.CatalogUI
     End Class
 
     ''' <summary>
-    ''' The open dialog: a container (a geodatabase file or folder, or another file) and the name of a table in it.
-    ''' The names of a geodatabase's tables are listed to pick from; in other files the name is typed.
+    ''' The open dialog, its title on top: a container (a folder, a geodatabase file or folder, or another file) and
+    ''' the name of an item in it. A folder's entries that the filter accepts and a geodatabase's tables are listed to
+    ''' pick from (double-click opens a folder, geodatabase or workbook, ".." goes up); in other files the name is typed.
     ''' </summary>
     Public Class GxDialog
         Implements IGxDialog
+
+        ''' <summary>The folder the last dialog ended in, where the next one starts when given no location.</summary>
+        Private Shared s_lastLocation As String
 
         Public Property AllowMultiSelect As Boolean Implements IGxDialog.AllowMultiSelect
         Public Property ObjectFilter As IGxObjectFilter Implements IGxDialog.ObjectFilter
         Public Property Title As String = "Open" Implements IGxDialog.Title
         Public Property StartingLocation As Object Implements IGxDialog.StartingLocation
 
+        ''' <summary>A file that holds tables: a personal geodatabase or a workbook.</summary>
+        Friend Shared Function IsContainer(ByVal name As String) As Boolean
+            Return {".mdb", ".xls", ".xlsx"}.Contains(Path.GetExtension(name).ToLowerInvariant())
+        End Function
+
+        ''' <summary>A personal geodatabase file or a file geodatabase folder (.gdb).</summary>
+        Friend Shared Function IsGeodatabase(ByVal container As String) As Boolean
+            Return (File.Exists(container) OrElse container.EndsWith(".gdb", StringComparison.OrdinalIgnoreCase)) AndAlso GeodatabaseTables.SqliteFile(container) IsNot Nothing
+        End Function
+
+        ''' <summary>What a container holds to pick from: a geodatabase's tables, or a folder's entries that the filter
+        ''' accepts (folders end with the directory separator); nothing for other paths.</summary>
+        Private Function Entries(ByVal container As String) As List(Of String)
+            If IsGeodatabase(container) Then Return GeodatabaseTables.Names(container)
+            Dim result As New List(Of String)
+            If Not Directory.Exists(container) Then Return result
+            result.Add("..")
+            For Each d As String In Directory.GetDirectories(container).OrderBy(Function(x) x, StringComparer.OrdinalIgnoreCase)
+                If ObjectFilter Is Nothing OrElse ObjectFilter.CanDisplayObject(New GxObject(d)) Then result.Add(Path.GetFileName(d) & Path.DirectorySeparatorChar)
+            Next
+            For Each f As String In Directory.GetFiles(container).OrderBy(Function(x) x, StringComparer.OrdinalIgnoreCase)
+                If ObjectFilter Is Nothing OrElse ObjectFilter.CanDisplayObject(New GxObject(f)) Then result.Add(Path.GetFileName(f))
+            Next
+            Return result
+        End Function
+
         Public Function DoModalOpen(ByVal parentWindow As Integer, ByRef Selection As IEnumGxObject) As Boolean Implements IGxDialog.DoModalOpen
             Selection = Nothing
-            Using f As New Form(), pathBox As New TextBox(), fileButton As New Button(), folderButton As New Button(),
+            Using f As New Form(), titleLabel As New Label(), pathBox As New TextBox(), fileButton As New Button(), folderButton As New Button(),
                   names As New ListBox(), nameBox As New TextBox(), ok As New Button(), cancel As New Button()
                 f.Text = Title
                 f.StartPosition = FormStartPosition.CenterScreen
-                f.ClientSize = New Drawing.Size(460, 320)
+                f.ClientSize = New Drawing.Size(460, 350)
                 f.FormBorderStyle = FormBorderStyle.FixedDialog
                 f.MinimizeBox = False
                 f.MaximizeBox = False
-                pathBox.SetBounds(10, 10, 300, 24)
-                fileButton.SetBounds(316, 8, 64, 26)
+                ' Without a window manager no title bar is drawn, so the title also stands inside the dialog.
+                titleLabel.SetBounds(10, 8, 440, 20)
+                titleLabel.Text = Title
+                titleLabel.Font = New Drawing.Font(titleLabel.Font, Drawing.FontStyle.Bold)
+                pathBox.SetBounds(10, 40, 300, 24)
+                fileButton.SetBounds(316, 38, 64, 26)
                 fileButton.Text = "File..."
-                folderButton.SetBounds(386, 8, 64, 26)
+                folderButton.SetBounds(386, 38, 64, 26)
                 folderButton.Text = "Folder..."
-                names.SetBounds(10, 42, 440, 200)
+                names.SetBounds(10, 72, 440, 200)
                 names.SelectionMode = If(AllowMultiSelect, SelectionMode.MultiExtended, SelectionMode.One)
-                nameBox.SetBounds(10, 250, 440, 24)
-                ok.SetBounds(290, 284, 76, 28)
+                nameBox.SetBounds(10, 280, 440, 24)
+                ok.SetBounds(290, 314, 76, 28)
                 ok.Text = "OK"
                 ok.DialogResult = DialogResult.OK
-                cancel.SetBounds(374, 284, 76, 28)
+                cancel.SetBounds(374, 314, 76, 28)
                 cancel.Text = "Cancel"
                 cancel.DialogResult = DialogResult.Cancel
-                f.Controls.AddRange(New Control() {pathBox, fileButton, folderButton, names, nameBox, ok, cancel})
+                f.Controls.AddRange(New Control() {titleLabel, pathBox, fileButton, folderButton, names, nameBox, ok, cancel})
                 f.AcceptButton = ok
                 f.CancelButton = cancel
 
-                If TypeOf StartingLocation Is String Then pathBox.Text = CStr(StartingLocation)
+                pathBox.Text = If(TypeOf StartingLocation Is String, CStr(StartingLocation), If(s_lastLocation, Environment.CurrentDirectory))
                 Dim fill = Sub()
                                names.Items.Clear()
-                               For Each n As String In GeodatabaseTables.Names(pathBox.Text.Trim())
+                               For Each n As String In Entries(pathBox.Text.Trim())
                                    names.Items.Add(n)
                                Next
                            End Sub
@@ -182,8 +224,20 @@ Namespace ESRI.ArcGIS.CatalogUI
                                                        If d.ShowDialog(f) = DialogResult.OK Then pathBox.Text = d.SelectedPath : fill()
                                                    End Using
                                                End Sub
-                AddHandler names.SelectedIndexChanged, Sub() If names.SelectedItem IsNot Nothing Then nameBox.Text = CStr(names.SelectedItem)
-                AddHandler names.DoubleClick, Sub() If names.SelectedItem IsNot Nothing Then f.DialogResult = DialogResult.OK
+                AddHandler names.SelectedIndexChanged, Sub() If names.SelectedItem IsNot Nothing Then nameBox.Text = CStr(names.SelectedItem).TrimEnd(Path.DirectorySeparatorChar)
+                AddHandler names.DoubleClick,
+                    Sub()
+                        If names.SelectedItem Is Nothing Then Exit Sub
+                        Dim item As String = CStr(names.SelectedItem)
+                        ' A folder, geodatabase or workbook opens; any other entry is the choice.
+                        If item = ".." OrElse item.EndsWith(Path.DirectorySeparatorChar) OrElse (Directory.Exists(pathBox.Text.Trim()) AndAlso IsContainer(item)) Then
+                            pathBox.Text = Path.GetFullPath(Path.Combine(pathBox.Text.Trim(), item.TrimEnd(Path.DirectorySeparatorChar)))
+                            nameBox.Text = ""
+                            fill()
+                        Else
+                            f.DialogResult = DialogResult.OK
+                        End If
+                    End Sub
                 fill()
 
                 Dim owner As IWin32Window = If(parentWindow = 0, Nothing, Control.FromHandle(New IntPtr(parentWindow)))
@@ -191,11 +245,12 @@ Namespace ESRI.ArcGIS.CatalogUI
 
                 Dim container As String = pathBox.Text.Trim().TrimEnd(Path.DirectorySeparatorChar)
                 If container = "" Then Return False
+                s_lastLocation = If(Directory.Exists(container) AndAlso Not IsGeodatabase(container), container, Path.GetDirectoryName(container))
                 Dim parent As New GxObject(container)
                 Dim chosen As New EnumGxObject()
                 If AllowMultiSelect AndAlso names.SelectedItems.Count > 1 Then
                     For Each n As Object In names.SelectedItems
-                        chosen.Add(New GxObject(container & Path.DirectorySeparatorChar & CStr(n), parent))
+                        chosen.Add(New GxObject(container & Path.DirectorySeparatorChar & CStr(n).TrimEnd(Path.DirectorySeparatorChar), parent))
                     Next
                 ElseIf nameBox.Text.Trim() <> "" Then
                     chosen.Add(New GxObject(container & Path.DirectorySeparatorChar & nameBox.Text.Trim(), parent))
