@@ -552,6 +552,7 @@ Partial Public Class cPerfilesL
                     .Ramal = Me.NomRamal
                     .PK = aPK
                     .Red = Me.oProjecte.sRED
+                    .oMDT = Me.oMDT
                 End With
 
                 oPerfil_T.GetLineaTerrenoReal(False)

@@ -296,9 +296,9 @@ Public Class MenuJobsTests
     End Sub
 
     ''' <summary>The profile sample of the long-profile jobs with its profiles drawn (J04) and a trench section type for its pipes.</summary>
-    Private Function ConPerfiles() As TestHost
+    Private Function ConPerfiles(Optional mdt As String = Nothing) As TestHost
         Dim h = Host(ProfileJobsTests.Sample & "INSERT INTO Tab_SeccionesTipo (ID, Nom, DExtmm, HTotal, BaseCama, SobreAnchoBase, Alfa, Recobrimento, HCambioTalude, HTVegetal, SobreAnchoTV, PendTalud1, PendTalud2, LTotalMax, H1Extra, H3Corte, Mat1, Mat2, Mat3, Mat4, H2Fija, ComputaV0, ComputaV1, ComputaV2, ComputaV3) VALUES " &
-                     "(1, 'Tierra', 200, 1.5, 0.1, 0.2, 60, 0.3, 1, 0.2, 0.5, 1, 1, 10, 0.1, 0.5, '0', '1', '2', '3', 0, 1, 1, 1, 1);UPDATE Arcos SET ID_Seccion=1", ProfileJobsTests.Terreno())
+                     "(1, 'Tierra', 200, 1.5, 0.1, 0.2, 60, 0.3, 1, 0.2, 0.5, 1, 1, 10, 0.1, 0.5, '0', '1', '2', '3', 0, 1, 1, 1, 1);UPDATE Arcos SET ID_Seccion=1", If(mdt, ProfileJobsTests.Terreno()))
         Dim oCultura = CType(Globalization.CultureInfo.InvariantCulture.Clone(), Globalization.CultureInfo)
         oCultura.NumberFormat.NumberDecimalSeparator = ","
         oCultura.NumberFormat.NumberGroupSeparator = "."
@@ -320,7 +320,9 @@ Public Class MenuJobsTests
 
     <Fact>
     Public Sub J19_cross_sections_every_interval_along_the_selected_branch()
-        Dim h = ConPerfiles()
+        ' The terrain falls 5 % westwards: across branch 2 (northwards along x 100).
+        Dim h = ConPerfiles("ncols 121" & vbLf & "nrows 81" & vbLf & "xllcorner -51.25" & vbLf & "yllcorner -51.25" & vbLf & "cellsize 2.5" & vbLf & "NODATA_value -9999" & vbLf &
+                            String.Join(vbLf, Enumerable.Repeat(String.Join(" ", Enumerable.Range(0, 121).Select(Function(c) (100 + 0.05 * (-50 + c * 2.5)).ToString(Globalization.CultureInfo.InvariantCulture))), 81)))
         Try
             Using d As New Dialogs()
                 h.Command("VELROLIX.cmdPerfilesTrans").OnClick()
@@ -340,6 +342,10 @@ Public Class MenuJobsTests
             Assert.Equal("0.0;25.0;50.0;75.0;100.0", h.Scalar("SELECT group_concat(pk, ';') FROM (SELECT DISTINCT pk FROM PerfilesTrans WHERE IDRamal=2 ORDER BY pk)"))
             Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM PerfilesTrans WHERE IDRamal<>2"))
             Assert.True(CLng(h.Scalar("SELECT COUNT(*) FROM PerfilesTrans_pt WHERE IDRamal=2")) > 0)
+            ' The topsoil layer (highest) lies on the ground across the pipe: its heights span its thickness (0.2 m) plus 5 % of its width.
+            Dim sTV = CStr(h.Scalar("SELECT SHAPE || ';' || (ZMax - ZMin) FROM PerfilesTrans WHERE pk=50 ORDER BY ZMax DESC LIMIT 1")).Split(";"c)
+            Dim lX = Text.RegularExpressions.Regex.Matches(sTV(0), "(-?[\d.]+) -?[\d.]+").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) Double.Parse(m.Groups(1).Value, Globalization.CultureInfo.InvariantCulture)).ToList()
+            Assert.Equal(0.2 + 0.05 * (lX.Max() - lX.Min()), Double.Parse(sTV(1), Globalization.CultureInfo.InvariantCulture), 3)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
         End Try
@@ -379,6 +385,7 @@ Public Class MenuJobsTests
             ' The singular PK 40 is kept and its section written.
             Assert.Equal("2:40.0", h.Scalar("SELECT group_concat(IDRamal || ':' || PK) FROM TAB_PerfilesTrans_pks"))
             Assert.Equal("40.0", h.Scalar("SELECT group_concat(DISTINCT pk) FROM PerfilesTrans"))
+            Assert.InRange(CDbl(h.Scalar("SELECT MIN(ZMin) FROM PerfilesTrans")), 95.0, 110.0)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
         End Try
