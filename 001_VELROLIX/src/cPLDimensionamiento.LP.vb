@@ -33,7 +33,7 @@ Partial Public Class cPLDimensionamiento
 
     ''' <summary>
     ''' Head loss per km of arc oArco with pipe oTub. The roughness is the pipe's Rugosidad (H-W C,
-    ''' D-W mm, as in the network file), else C_HW for H-W, else the formula's default.
+    ''' D-W mm, as in the network file), else C_HW (150) for H-W, else the formula's default.
     ''' </summary>
     Private Function PerdidaKm(ByVal oArco As cArcos, ByVal oTub As cTuberias) As Double
         Dim dRug As Double = -1

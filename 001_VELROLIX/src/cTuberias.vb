@@ -49,7 +49,7 @@ Public Class cTuberias
             o.DExt = DRVal(oRow, "DExt", 0)
             o.PN = DRVal(oRow, "PN", 0)
             o.PMaxima = DRVal(oRow, "PMaxima", 0)
-            o.C_HW = DRVal(oRow, "C_HW", 150)
+            o.C_HW = DRVal(oRow, "Rugosidad", 150)
             o.Rugosidad = DRVal(oRow, "Rugosidad", 0)
             o.Coste = DRVal(oRow, "Coste", 0)
             lRet.Add(o)

@@ -143,6 +143,8 @@ Public Class ProfileJobsTests
             End Try
         End Using
         Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Ventosas WHERE NOT Qm3h > 0"))
+        ' The flow takes the pipe's C from the catalogue (TAB_TUBERIAS.Rugosidad 140).
+        Assert.Equal(140.0, h.Scalar("SELECT DISTINCT TUB_HW FROM Ventosas"))
         ' Each valve takes the catalogue size whose air-flow range holds its flow.
         Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Ventosas v WHERE NOT EXISTS (SELECT 1 FROM TAB_VENTOSAS t " &
                                   "WHERE t.Tipo = 'V' AND v.Qm3h >= t.QinMin_m3h AND v.Qm3h < t.QinMax_m3h AND t.DVentosa = v.DN)"))
