@@ -31,7 +31,7 @@ Partial Public Class cArcos
             .TUB_DN = CStr(FVal(oFeat, "DN", ""))
             .TUB_DInt = FVal(oFeat, "TUB_DINT", 0)
             .TUB_DExt = FVal(oFeat, "TUB_DEXT", 0)
-            .TUB_PN = FVal(oFeat, "TUB_PN", 0)
+            .TUB_PN = FVal(oFeat, "PN", 0)
             .TUB_Q = FVal(oFeat, "TUB_Q", 0)
             .TUB_Rugosidad = FVal(oFeat, "TUB_Rugosidad", 0)
             .TUB_PEstatica = FVal(oFeat, "TUB_PEstatica", 0)

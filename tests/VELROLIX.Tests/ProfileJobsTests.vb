@@ -152,7 +152,7 @@ Public Class ProfileJobsTests
 
     <Fact>
     Public Sub J07_sizes_the_drains_from_the_pipe_bore()
-        Dim h As New TestHost(Sample & "INSERT INTO Tab_Desagues (ID, DN, Tub_DintMin, Tub_DintMax) VALUES (1, 50, 0, 150), (2, 80, 150, 300), (3, 100, 300, 600);", Terreno())
+        Dim h As New TestHost(Sample & "UPDATE Arcos SET PN = 10; INSERT INTO Tab_Desagues (ID, DN, Tub_DintMin, Tub_DintMax) VALUES (1, 50, 0, 150), (2, 80, 150, 300), (3, 100, 300, 600);", Terreno())
         Using d As New Dialogs()
             Dim f = AbreFormulario(h)
             Try
@@ -163,8 +163,8 @@ Public Class ProfileJobsTests
                 Cierra(f)
             End Try
         End Using
-        ' The 176 mm bore of PE200 lies in the 150..300 mm row: a DN 80 drain.
-        Assert.Equal(80.0, h.Scalar("SELECT DN FROM Desagues"))
+        ' The 176 mm bore of PE200 lies in the 150..300 mm row: a DN 80 drain, of its pipe's PN.
+        Assert.Equal("80.0|10.0", h.Scalar("SELECT DN || '|' || PN FROM Desagues"))
     End Sub
 
     <Fact>
