@@ -169,8 +169,8 @@ Partial Module modGIS_Editor
     ''' <summary>
     ''' Stores the network's topology as classified in memory (oProj) in the project geodatabase: for
     ''' each arc its branch (IDRamal), nested-set numbers (L, R) and start and end PKs; for each node its
-    ''' branch, generating branch (idRamalGen), flag, L, R and PK. Only the network sRed ("" the
-    ''' project's). With bAvisa the user is told how many were stored.
+    ''' branch, generating branch (idRamalGen), flag (FlagNode 1 where idRamalGen names a branch), L, R
+    ''' and PK. Only the network sRed ("" the project's). With bAvisa the user is told how many were stored.
     ''' </summary>
     Public Sub NetClass_SaveTopologicalData2(ByVal oProj As cProjecte, ByVal sRed As String, ByVal bAvisa As Boolean)
         Dim oGAM As cGlobalsArcMap = g_oGlobalsArcGis
@@ -211,7 +211,7 @@ Partial Module modGIS_Editor
             If dicNodos.TryGetValue(CStr(FieldValue(oFeature, "IDNode", "")), oNod) Then
                 SetValue(oFeature, "IDRamal", oNod.idRamal)
                 SetValue(oFeature, "idRamalGen", oNod.idRamalGen)
-                SetValue(oFeature, "FlagNode", oNod.FlagNode)
+                SetValue(oFeature, "FlagNode", If(oNod.idRamalGen <> -1, 1, 0))
                 SetValue(oFeature, "L", oNod.L)
                 SetValue(oFeature, "R", oNod.R)
                 SetValue(oFeature, "PK", Math.Round(oNod.pK, 3))

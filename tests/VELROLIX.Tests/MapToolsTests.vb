@@ -86,13 +86,14 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
             Dim t = Activa(h, "VELROLIX.Tool_Ramal")
             Clic(h, t, 100, 100)
             Clic(h, t, 50, 60)
-            Assert.Equal(2L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N4'"))
+            ' A flag for the branch list of the long profiles (FlagNode) as well.
+            Assert.Equal("2|1", h.Scalar("SELECT idRamalGen || '|' || FlagNode FROM Nodos WHERE IDNode='N4'"))
             Assert.Equal(2L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A3'"))
             Assert.Equal(1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A1'"))
             Assert.Equal(200.0, h.Scalar("SELECT pk_fin FROM Arcos WHERE IDArc='A2'"))
             Clic(h, t, 100, 100, 1)
         End Using
-        Assert.Equal(-1L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N4'"))
+        Assert.Equal("-1|0", h.Scalar("SELECT idRamalGen || '|' || FlagNode FROM Nodos WHERE IDNode='N4'"))
         Assert.Equal(-1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A3'"))
         Assert.Equal(1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A2'"))
     End Sub
@@ -101,11 +102,16 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
     Public Sub A_tertiary_branch_Ctrl_Shift_stays_on_the_outlet_and_takes_its_service_line()
         Dim h = Muestra()
         Using d As New Dialogs("3")
-            Clic(h, Activa(h, "VELROLIX.Tool_Ramal"), 150, 100, 3)
+            Dim t = Activa(h, "VELROLIX.Tool_Ramal")
+            Clic(h, t, 150, 100, 3)
+            Assert.Equal(3L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N5'"))
+            Assert.Equal(3L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A4'"))
+            Assert.Equal(-1L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N4'"))
+            ' Clearing the flag of branch 1 (N3) leaves the branch set with the tool.
+            Clic(h, t, 200, 0, 1)
         End Using
-        Assert.Equal(3L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N5'"))
+        Assert.Equal(-1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A2'"))
         Assert.Equal(3L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A4'"))
-        Assert.Equal(-1L, h.Scalar("SELECT idRamalGen FROM Nodos WHERE IDNode='N4'"))
     End Sub
 
     <Fact>
