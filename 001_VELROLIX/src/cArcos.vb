@@ -72,7 +72,12 @@ Partial Public Class cArcos
     Public Property Q_Turn As Double
     Public Property SysArcoFijo As String
     Public Property Orden As Long
-    Public Property iRamalAfecta As Integer
+    ''' <summary>Branch the arc belongs to (iRamalId), as the SDO earthworks pick a branch's arcs.</summary>
+    Public ReadOnly Property iRamalAfecta As Integer
+        Get
+            Return iRamalId
+        End Get
+    End Property
     Public Property iAdemParcela As Integer
     Public Property IDNode1 As String
     Public Property IDParcela As String

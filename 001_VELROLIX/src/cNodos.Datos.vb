@@ -58,7 +58,7 @@ Partial Public Class cNodos
             .isVent_First = DRVal(oRow, "isVent_First", 0)
             .EMI_Altura = DRVal(oRow, "EMI_Altura", 0)
             .dDistAGUA = DRVal(oRow, "dDistAGUA", 0)
-            .sGUID = DRVal(oRow, "sGUID", "")
+            .sGUID = DRVal(oRow, "sGUID", .IDNode)
             .L = DRVal(oRow, "L", -1)
             .R = DRVal(oRow, "R", -1)
             If .TIPUS = "PK" Then .eTipNode = enumTipo_Node.Pk

@@ -365,6 +365,8 @@ Salida:
         Dim Dic As New Dictionary(Of String, cTomas_Lin)
         Dim oClase As New cTomas_Lin(oGlobals.sGeoPath)
         lTomas_lin = oClase.GetTomasLin(sRed, Dic)
+        ' Each outlet is drawn to its node (Tomas_Lin.IDNode), which the SDO finds by the node's sGUID.
+        If lTomas_lin IsNot Nothing Then lTomas_lin.ForEach(Sub(t) t.sGUID_Nodo = GetNodo2(t.IDNode)?.sGUID)
         dicTomas_Lin = Dic
     End Sub
     Public Sub Get_ListNodos(sRed)

@@ -159,9 +159,9 @@ Partial Public Class cSDO
 
         If bPublicarPPIs = "True" Then
             If cSDO_Version = 1 Then
-                sbScript.AppendLine("Call ""c:\Progra~1\ArcGIS\Pro\bin\Python\scripts\propy.bat "" """ & sPathSDOPyFolder & "\SDO_UpLoad_PPI.py"" """ & sPathSDOgdb & """ ""Publicar='SI' and " & Claves_Obra_user & """")
+                sbScript.AppendLine("Call ""c:\Progra~1\ArcGIS\Pro\bin\Python\scripts\propy.bat "" """ & sPathSDOPyFolder & "\SDO_UpLoad_PPI.py"" """ & sPathSDOgdb & """ ""Publicar='SI' and (" & Claves_Obra_user & ")""")
             Else
-                sbScript.AppendLine("Call ""c:\Progra~1\ArcGIS\Pro\bin\Python\scripts\propy.bat "" """ & sPathSDOPyFolder & "\SDO_UpLoad_PPI_SDOv2.py"" """ & sPathSDOgdb & """ ""Publicar='SI' and " & Claves_Obra_user & """")
+                sbScript.AppendLine("Call ""c:\Progra~1\ArcGIS\Pro\bin\Python\scripts\propy.bat "" """ & sPathSDOPyFolder & "\SDO_UpLoad_PPI_SDOv2.py"" """ & sPathSDOgdb & """ ""Publicar='SI' and (" & Claves_Obra_user & ")""")
             End If
         End If
 

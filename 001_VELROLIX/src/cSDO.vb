@@ -57,6 +57,8 @@ Partial Public Class cSDO
 
         oProjGeoRed.Get_ListaTomas_lin(aRed)
 
+        oProjGeoRed.Get_ListaEstaciones(aRed)
+
         ' Every arc's branch id is set to -1 before branch classification runs, so no id from an
         ' earlier classification of this project carries over.
         oProjGeoRed.lArcos.ForEach(Sub(w) w.iRamalId = -1)

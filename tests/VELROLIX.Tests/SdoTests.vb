@@ -14,7 +14,7 @@ Imports Xunit
 '''                          |
 '''                          A3 --> N4 H2 (100,50)                     branch 2, no works key
 '''
-''' N3 and N4 are the branches' flag nodes (FlagNode 1, idRamalGen the branch).
+''' N3 and N4 are the branches' flag nodes (FlagNode 1, idRamalGen the branch); N5 (205,5) is the node of H1's outlet.
 '''
 ''' Stations E01-VEN (TAG_OBRA "OB01-E1", branch 1) and E02-VEN (branch 2); hydrants H1 (Agrupacio "OB01-H1", branch 1)
 ''' and H2 ("OB02-H2", branch 2); an outlet of each; one enclosure (Recintos) around station E01-VEN.
@@ -27,7 +27,8 @@ Partial Public Class SdoTests
         "('POINT ZM (0 0 100 NaN)', 'N1', 'RES', 'R1', 'R1', 0, 0, 100, 30, 1, NULL, -1, 0, -1, 1, 0)," &
         "('POINT ZM (100 0 100 NaN)', 'N2', 'NUS', NULL, 'R1', 100, 0, 100, 30, 1, NULL, -1, 0, -1, 2, 0)," &
         "('POINT ZM (200 0 100 NaN)', 'N3', 'REP', NULL, 'R1', 200, 0, 100, 30, 1, 'H1', -1, 1, 1, 3, 17)," &
-        "('POINT ZM (100 50 100 NaN)', 'N4', 'REP', NULL, 'R1', 100, 50, 100, 30, 2, 'H2', -1, 1, 2, 4, 0);" &
+        "('POINT ZM (100 50 100 NaN)', 'N4', 'REP', NULL, 'R1', 100, 50, 100, 30, 2, 'H2', -1, 1, 2, 4, 0)," &
+        "('POINT ZM (205 5 100 NaN)', 'N5', 'TOM', NULL, 'R1', 205, 5, 100, 30, 1, NULL, -1, 0, -1, 5, 0);" &
         "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED, IDRamal, clave_obra, DN, TUB_MATERIAL) VALUES " &
         "('LINESTRING ZM (0 0 100 0, 100 0 100 100)', 'A1', 'N1', 'N2', 'R', 'R1', 1, 'OB01', 200, '200_PE(PE-10)')," &
         "('LINESTRING ZM (100 0 100 100, 200 0 100 200)', 'A2', 'N2', 'N3', 'R', 'R1', 1, 'OB01', 200, '200_PE(PE-10)')," &
@@ -45,7 +46,7 @@ Partial Public Class SdoTests
         "('POINT ZM (150 0 100 NaN)', 1, 'E01-VEN', 'OB01-E1', 1, 150, 'R1', 'VEN', 1, 'CONTR1', 'SI', 'SI', 150, 0)," &
         "('POINT ZM (100 25 100 NaN)', 2, 'E02-VEN', 'OB02-E2', 2, 25, 'R1', 'VEN', 1, 'CONTR1', 'SI', 'SI', 100, 25);" &
         "INSERT INTO Tomas_Lin (SHAPE, IDNode, AGRUPACIO, EXPLOTACIO, ID_HID, RED, Q_ls, Q_m3h, Q_Min, Q_Max, DToma, TAG_NExplot) VALUES " &
-        "('POINT ZM (205 5 100 NaN)', 'N3', 'OB01-H1', 'OB01-H1-01', 'N3', 'R1', 1, 3.6, 0, 2, '2', '1')," &
+        "('POINT ZM (205 5 100 NaN)', 'N5', 'OB01-H1', 'OB01-H1-01', 'N3', 'R1', 1, 3.6, 0, 2, '2', '1')," &
         "('POINT ZM (105 55 100 NaN)', 'N4', 'OB02-H2', 'OB02-H2-01', 'N4', 'R1', 1, 3.6, 0, 2, '2', '1');" &
         "INSERT INTO Recintos (SHAPE, RED) VALUES ('POLYGON ((140 -10, 160 -10, 160 10, 140 10, 140 -10))', 'R1');" &
         "INSERT INTO TAB_DensidadPPIs (Material, DNMax, DLPPI) VALUES ('PE', 500, 20);"
@@ -108,8 +109,15 @@ Partial Public Class SdoTests
         Assert.True({"H1|OB01-H1|1|OB01"}.SequenceEqual(SdoRows(oHost, "SELECT tag_estacio, tag_obra, idramal, clave_obra FROM Hidrantes_SDO")), sSeen)
         ' Every station of the network goes in; one on a branch without a works key gets none.
         Assert.Equal({"E01-VEN|OB01-E1|OB01", "E02-VEN|OB02-E2|"}, SdoRows(oHost, "SELECT tag, tag_obra, clave_obra FROM Estaciones_SDO ORDER BY tag").ToArray())
-        ' Outlets of the hydrants taken, drawn from the hydrant to its node.
+        ' Outlets of the hydrants taken, drawn from the hydrant to its node (N5).
         Assert.Equal({"OB01-H1-01"}, SdoRows(oHost, "SELECT explotacio FROM Tomas_Lin_SDO").ToArray())
+        Assert.EndsWith("205 5))", SdoRows(oHost, "SELECT CAST(SHAPE AS TEXT) FROM Tomas_Lin_SDO").Single())
+        ' Earthworks and pipe-laying PPIs every 20 m (TAB_DensidadPPIs) along the 200 m of branch 1.
+        For Each sClase In {"MovTerras_SDO", "TramosTuberias_SDO"}
+            Assert.Equal("10|20|180|200", SdoRows(oHost, "SELECT COUNT(*), MIN(pkf), MAX(pki), MAX(pkf) FROM " & sClase & " WHERE idramal = 1").Single())
+        Next
+        ' The enclosure takes its station's tag, branch, PK and function.
+        Assert.Equal({"E01-VEN|1|150|VEN|OB01"}, SdoRows(oHost, "SELECT tag, idramal, pk, tipo, clave_obra FROM Recintos_SDO").ToArray())
     End Sub
 
     <Fact>
@@ -212,13 +220,16 @@ Partial Public Class SdoTests
     Public Sub J37_cmdPublicaSDO_writes_the_PPI_publishing_bat_for_the_contractor_SDO()
         Dim oHost As New TestHost(Sample)
         CreaBD(oHost)
-        ' Continue OK; delete the context layers No; SDO version "1"; delete the web PPIs No.
-        Dim lines = Publica(oHost, "VELROLIX.cmdPublicaSDO", Path.Combine("Publicar_SDO", "PublicarSDO.bat"), DialogResult.OK, DialogResult.No, "1", DialogResult.No)
+        ' Branch 2 (its row and axis) gets the works key OB02.
+        oHost.Execute("UPDATE Ejes_ZM SET clave_obra = 'OB02' WHERE IDRamal = 2; UPDATE TAB_Ramals SET clave_obra = 'OB02' WHERE IDRamal = 2")
+        ' Continue OK; works key 1; delete the context layers No; SDO version "1"; delete the web PPIs No.
+        Dim lines = Publica(oHost, "VELROLIX.cmdPublicaSDO", Path.Combine("Publicar_SDO", "PublicarSDO.bat"), DialogResult.OK, "1", DialogResult.No, "1", DialogResult.No)
         Dim sAll = String.Join(vbLf, lines)
         Assert.Contains("SDO_GeneralLogicDelete.py"" ""1=2"" False False False False", sAll)
-        Assert.Contains("ActualizarAgrupacionesExplotaciones.py"" ""Clave_obra='OB01'""", sAll)
+        Assert.Contains("ActualizarAgrupacionesExplotaciones.py"" ""Clave_obra='OB01' OR Clave_obra='OB02'""", sAll)
         Assert.Contains("SDO_UpLoad_PPI.py"" """, sAll)
-        Assert.Contains("""Publicar='SI' and Clave_obra='OB01'""", sAll)
+        ' Only what is published, of either works.
+        Assert.Contains("""Publicar='SI' and (Clave_obra='OB01' OR Clave_obra='OB02')""", sAll)
         Assert.DoesNotContain("SDO_Upload_AsBuiltV2.py", sAll)
         Assert.Contains("pause 9999", lines)
     End Sub
