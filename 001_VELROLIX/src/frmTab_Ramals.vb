@@ -440,6 +440,17 @@ Public Class frmTab_Ramals
 
     End Sub
 
+    Private Sub DataGridView1_KeyDown(sender As Object, e As KeyEventArgs) Handles DataGridView1.KeyDown
+        ' Mono's grid removes the selected rows on Delete without raising UserDeletingRow (.NET raises it): the
+        ' handler runs here, before the grid removes them, and the rows it cancels are unselected so they stay.
+        If e.KeyCode <> Keys.Delete OrElse Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
+        For Each oRow As DataGridViewRow In DataGridView1.SelectedRows.Cast(Of DataGridViewRow)().ToList()
+            Dim oArgs As New DataGridViewRowCancelEventArgs(oRow)
+            DataGridView1_UserDeletingRow(DataGridView1, oArgs)
+            If oArgs.Cancel Then oRow.Selected = False
+        Next
+    End Sub
+
     Private Sub DataGridView1_CurrentCellDirtyStateChanged(sender As Object, e As EventArgs) Handles DataGridView1.CurrentCellDirtyStateChanged
         'This event fires immediate when chechbox value change
         If TypeOf DataGridView1.CurrentCell Is DataGridViewCheckBoxCell Then

@@ -53,6 +53,13 @@ Public Class MenuJobsTests
                 ' The arc without a branch (A4) gets a row of its own (-1) when the form loads.
                 Assert.Equal({-1, 1, 2}, g.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("IDRamal").Value)).ToArray())
                 Escribe(g, 2, "Ramal", "Ramal Norte")
+                ' Delete on the selected row asks, and its branch row goes from the table at once.
+                g.ClearSelection()
+                g.Rows(0).Selected = True
+                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New KeyEventArgs(Keys.Delete)})
+                Assert.Contains(d.Seen, Function(s) s.Contains("borrará el registro"))
+                Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM TAB_Ramals WHERE IDRamal=-1"))
+                Assert.Equal({1, 2}, g.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("IDRamal").Value)).ToArray())
             Finally
                 Cierra()
             End Try
@@ -63,7 +70,10 @@ Public Class MenuJobsTests
     End Sub
 
     Private Sub Pulsa(nombre As String)
-        CType(theTab_RamalsForm.Controls.Find(nombre, True)(0), Button).PerformClick()
+        Dim b = CType(theTab_RamalsForm.Controls.Find(nombre, True)(0), Button)
+        ' The mouse reaches it: it stands inside the form.
+        Assert.True(theTab_RamalsForm.ClientRectangle.Contains(b.Bounds), b.Bounds.ToString())
+        b.PerformClick()
     End Sub
 
     <Fact>
