@@ -210,6 +210,9 @@ Public Class frmTab_Goteros
 
             With Me.DataGridView1
                 For Row As Integer = 0 To .RowCount - 2
+                    ' A row with no value at all is a new row left untouched, which Mono's grid keeps when Tab or Enter
+                    ' leaves the last row (.NET drops it): it is no dripper.
+                    If .Rows(Row).Cells.Cast(Of DataGridViewCell)().All(Function(c) Convert.ToString(c.Value) = "") Then Continue For
                     ' Creamos un nuevo gotero
                     Dim theGotLin As New cTab_Goteros
                     If Not IsDBNull(.Rows(Row).Cells("ObJectID").Value) Then
@@ -277,6 +280,12 @@ Public Class frmTab_Goteros
         ' Actualizar el DGrid
         FillDGrid(theTab_GoterosList)
 
+    End Sub
+
+    Private Sub DataGridView1_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellEndEdit
+        ' Mono's grid drops the pending edit of a row when Tab or Enter leaves it for the new row: each cell edit
+        ' goes into its row at once (.NET commits it when the row is left).
+        BindingContext(DataGridView1.DataSource).EndCurrentEdit()
     End Sub
 
     Private Sub DataGridView1_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellContentClick

@@ -59,6 +59,14 @@ Public Class CatalogueJobsTests
                 oHost.Command("VELROLIX.cmdTab_Goteros").OnClick()
                 Dim g = theTab_GoterosForm.DataGridView1
                 Assert.Equal("16", CStr(g.Rows(0).Cells("Dinterior").Value))
+                ' A value typed into the last cell of the last row, which Tab then leaves (Mono's grid keeps an empty new
+                ' row there): the value is saved, the empty row is not.
+                g.CurrentCell = g.Rows(0).Cells("C_HW")
+                g.BeginEdit(True)
+                g.EditingControl.Text = "145"
+                GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Tab})
+                TestHost.Pulsa(theTab_GoterosForm, "cmdGuardar")
+                Assert.Equal(145L, CLng(oHost.Scalar("SELECT C_HW FROM TAB_Goteros")))
                 Dim lCells() As Object = {"Modelo", "M2", "Qn", "4", "Dinterior", "20", "Fabricante", "F", "Ks", "1",
                                           "DN", "20", "PN", "10", "PMin", "5", "PMax", "40", "Rugosidad", "1", "C_HW", "150"}
                 AddRow(g, lCells)
@@ -66,7 +74,7 @@ Public Class CatalogueJobsTests
                 TestHost.Pulsa(theTab_GoterosForm, "cmdGuardar")
                 Assert.NotEmpty(oDlg.Seen)
                 Assert.Equal(1L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_Goteros")))
-                g.Rows(1).Cells("Material").Value = "PE"
+                g.Rows.Cast(Of DataGridViewRow)().Single(Function(r) "M2".Equals(r.Cells("Modelo").Value)).Cells("Material").Value = "PE"
                 TestHost.Pulsa(theTab_GoterosForm, "cmdGuardar")
                 Assert.Equal(2L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_Goteros")))
                 Assert.Equal(0.016, CDbl(oHost.Scalar("SELECT Dint FROM TAB_Goteros WHERE OBJECTID=5 AND ID=3")), 6)
