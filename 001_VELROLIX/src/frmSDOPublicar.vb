@@ -15,6 +15,8 @@ Public Class frmSDOPublicar
             MsgBox(m_oSDO.sErrorMsg, MsgBoxStyle.Critical, "SIGOPRAM")
             Exit Sub
         End If
+        ' The boxes are set by CellMouseDown and CellMouseClick alone: the grid's own toggle would come on top of theirs.
+        dgridSDOPublicar.Columns.OfType(Of DataGridViewCheckBoxColumn)().ToList().ForEach(Sub(c) c.ReadOnly = True)
         FillForm()
         m_hasLoaded = True
     End Sub
@@ -174,7 +176,7 @@ Public Class frmSDOPublicar
         If Not m_hasLoaded Then Exit Sub
         Dim col As Integer = dgridSDOPublicar.CurrentCell.ColumnIndex
 
-        If col >= 4 And col <= 8 Then
+        If col >= 6 And col <= 11 Then
             ' Checkboxes! Se gestiona en el mousedown. No se hace nada por aquí.
         Else
             ' pks. Cuando salga de pki o pkf para aqui y sincronizo 1
@@ -192,7 +194,7 @@ Public Class frmSDOPublicar
         Try
             Dim col As Integer = dgridSDOPublicar.CurrentCell.ColumnIndex
 
-            If col >= 4 And col <= 8 Then
+            If col >= 6 And col <= 11 Then
                 ' Checkboxes! Las pongo yo a la fuerza = Voy a evitar que usen espacio, etc. para meterlas mal
                 If dgridSDOPublicar.SelectedCells.Count = 1 Then
                     Dim curVal As Boolean = dgridSDOPublicar.CurrentCell.Value

@@ -157,20 +157,33 @@ Partial Public Class SdoTests
             Dim oSDO As cSDO = GetType(frmSDOPublicar).GetField("m_oSDO", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oForm)
             Dim oPub = oSDO.lSDO_publica.Single(Function(p) p.hasFlagNode)
             Assert.Equal({1.0, 0.0, 200.0}, {CDbl(oPub.idRamal), oPub.minPK, oPub.maxPK})
-            ' The user ticks "publicar" with a PK range wider than the branch: the range is cut to 0..200 and the
-            ' branch's classes are marked (what the grid's cell handler does after the edit).
-            Dim oRow = oForm.dgridSDOPublicar.Rows(0)
-            oRow.Cells("pki").Value = -50
-            oRow.Cells("pkf").Value = 500
-            oRow.Cells("publicar").Value = True
-            Using New Dialogs()
-                oForm.SyncSDOPublica()
-                GetType(frmSDOPublicar).GetMethod("refrescaMapa", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance,
-                    Nothing, {GetType(Integer), GetType(Boolean)}, Nothing).Invoke(oForm, New Object() {1, False})
+            ' The user ticks "publicar", unticks "Hidrantes", ticks "Arquetas" and clicks the pk fin cell: each change
+            ' reaches the branch's classes at once, as the grid shows it.
+            Dim g = oForm.dgridSDOPublicar
+            Using oDlg As New Dialogs()
+                For Each sCol In {"publicar", "Hidrantes", "arquetas", "pkf"}
+                    Dim r = g.GetCellDisplayRectangle(g.Columns(sCol).Index, 0, False)
+                    Dim e As New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
+                    For Each sOn In {"OnMouseDown", "OnMouseUp", "OnMouseClick"}
+                        GetType(Control).GetMethod(sOn, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {e})
+                    Next
+                Next
+                Assert.Equal({True, False, True}, {"publicar", "Hidrantes", "arquetas"}.Select(Function(c) CBool(g.Rows(0).Cells(c).EditedFormattedValue)).ToArray())
+                Assert.Equal({"H1|NO"}, SdoRows(oHost, "SELECT tag_estacio, publicar FROM Hidrantes_SDO").ToArray())
+                Assert.Equal({"1|SI"}, SdoRows(oHost, "SELECT idramal, publicar FROM Ejes_ZM_SDO").ToArray())
+                Assert.Equal({"E01-VEN|SI"}, SdoRows(oHost, "SELECT tag, publicar FROM Estaciones_SDO WHERE idramal = 1").ToArray())
+                ' Typed in pk fin (the current cell), then in pk inicial a value before the branch, which is cut to 0.
+                For Each a In {({"pkf", "120"}), ({"pki", "-50"})}
+                    g.CurrentCell = g.Rows(0).Cells(a(0))
+                    g.BeginEdit(True)
+                    g.EditingControl.Text = a(1)
+                    g.EndEdit()
+                Next
+                Assert.Empty(oDlg.Seen)
             End Using
-            Assert.Equal({0.0, 200.0}, {oPub.pki, oPub.pkf})
-            Assert.Equal({"H1|SI"}, SdoRows(oHost, "SELECT tag_estacio, publicar FROM Hidrantes_SDO").ToArray())
-            Assert.Equal({"1|SI"}, SdoRows(oHost, "SELECT idramal, publicar FROM Ejes_ZM_SDO").ToArray())
+            ' Station E01-VEN (pk 150) is now past the range.
+            Assert.Equal({0.0, 120.0}, {oPub.pki, oPub.pkf})
+            Assert.Equal({"E01-VEN|NO"}, SdoRows(oHost, "SELECT tag, publicar FROM Estaciones_SDO WHERE idramal = 1").ToArray())
         Finally
             oForm.Hide()
         End Try
