@@ -14,6 +14,8 @@ Module ModGIS_S
     ''' <summary>Points of the line being drawn with FeedBackLineDraw, to draw it again (DrawlineFeedback).</summary>
     Private m_lFeedbackPoints As New List(Of IPoint)
     Private m_eFeedbackTipo As TipoElemento = TipoElemento.Arc_Ramal
+    ''' <summary>The mark (and label) CenterMapToPoint drew last, removed by its next call with bClear.</summary>
+    Private m_lCenterMark As New List(Of IElement)
 
     ''' <summary>
     ''' Adds the geometry to the map's graphics: a point as a marker of iSize, a line of width
@@ -83,12 +85,15 @@ Module ModGIS_S
 
     ''' <summary>
     ''' Centres the map on (x, y) keeping the scale; with bAddPoint marks the point (iSize, colours)
-    ''' with sLabel; with bClear the graphics drawn before are removed first.
+    ''' with sLabel; with bClear the mark it drew before is removed first (what the caller drew stays).
     ''' </summary>
     Public Sub CenterMapToPoint(ByVal X As Double, ByVal Y As Double, ByVal bAddPoint As Boolean, ByVal bClear As Boolean, ByVal sLabel As String,
                                 ByVal oColor As System.Drawing.Color, ByVal oFillColor As System.Drawing.Color, ByVal iSize As Integer)
         Dim oView As IActiveView = g_oGlobalsArcGis.oMxDoc.ActiveView
-        If bClear Then CType(g_oGlobalsArcGis.oMxDoc.FocusMap, IGraphicsContainer).DeleteAllElements()
+        If bClear Then
+            For Each oOld As IElement In m_lCenterMark : CType(g_oGlobalsArcGis.oMxDoc.FocusMap, IGraphicsContainer).DeleteElement(oOld) : Next
+            m_lCenterMark.Clear()
+        End If
         Dim oExtent As IEnvelope = oView.Extent
         Dim dW As Double = oExtent.Width / 2, dH As Double = oExtent.Height / 2
         Dim oNew As IEnvelope = New Envelope
@@ -97,8 +102,10 @@ Module ModGIS_S
         If bAddPoint Then
             Dim oPoint As IPoint = New Point
             oPoint.PutCoords(X, Y)
-            Dim oElement As IElement = Nothing
-            AddGraphicToMap(g_oGlobalsArcGis.oMxDoc.FocusMap, oPoint, oColor, oFillColor, oElement, Nothing, sLabel, False, iSize)
+            Dim oElement As IElement = Nothing, oLabel As Object = Nothing
+            AddGraphicToMap(g_oGlobalsArcGis.oMxDoc.FocusMap, oPoint, oColor, oFillColor, oElement, oLabel, sLabel, False, iSize)
+            m_lCenterMark.Add(oElement)
+            If TypeOf oLabel Is IElement Then m_lCenterMark.Add(oLabel)
         End If
         oView.Refresh()
     End Sub

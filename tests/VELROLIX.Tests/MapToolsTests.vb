@@ -148,6 +148,11 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
             Clic(h, t, 50, -200.5)
             Assert.InRange(Centro(h)(0), 49, 51)
             Assert.InRange(Centro(h)(1), -1, 1)
+            ' Shift: the PK's tick and label are drawn in plan and stay.
+            Clic(h, t, 50, -200.5, 1)
+            Dim g = h.App.MxDocument.Map.Elements
+            Assert.Contains(g, Function(e) TypeOf e Is ESRI.ArcGIS.Carto.ILineElement)
+            Assert.Contains(g, Function(e) TypeOf e Is ESRI.ArcGIS.Carto.ITextElement AndAlso CType(e, ESRI.ArcGIS.Carto.ITextElement).Text.Contains("pk: 50"))
             Clic(h, t, 60, -100)
             Assert.Contains("Debe clickar sobre una tuberia de la red!", d.Seen.Last())
         End Using
