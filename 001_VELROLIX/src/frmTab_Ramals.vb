@@ -400,6 +400,8 @@ Public Class frmTab_Ramals
         ProgressBar1.Value = 0
         ' CInt cannot fail here, because only "0", "1" or "2" get past the checks above.
         Call Save(True, True, True, CInt(sRetType))
+        ' The grid and its backup list take the names and PKs just written, so later edits keep them.
+        FillDGrid(ReadTabRamals(m_sRed))
 
         Label1.Visible = False
 

@@ -91,17 +91,21 @@ Public Class MenuJobsTests
     <Fact>
     Public Sub J03_full_resync_takes_the_chosen_names_redoes_every_branch_and_warns_of_the_arc_without_branch()
         Dim h = Host()
-        h.Execute("UPDATE TAB_Ramals SET Ramal_Obra='Obra ' || IDRamal")
-        Using d As New Dialogs("1")
+        h.Execute("UPDATE TAB_Ramals SET Ramal_Explota='Explota ' || IDRamal")
+        Using d As New Dialogs("2")
             Dim g = AbreTablaRamales(h)
             Try
                 Pulsa("cmdRefrescarPKs")
+                ' The grid shows the names taken, and the next cell edit keeps them.
+                Assert.Equal("Explota 2", g.Rows(2).Cells("Ramal").Value)
+                Escribe(g, 2, "contratista", "C2")
             Finally
                 Cierra()
             End Try
             Assert.Contains(d.Seen, Function(s) s.Contains("A4") AndAlso s.Contains("sin ramal"))
         End Using
-        Assert.Equal("Obra 2", h.Scalar("SELECT Ramal FROM Arcos WHERE IDArc='A3'"))
+        Assert.Equal("Explota 2", h.Scalar("SELECT Ramal FROM Arcos WHERE IDArc='A3'"))
+        Assert.Equal("Explota 1", h.Scalar("SELECT Ramal FROM TAB_Ramals WHERE IDRamal=1"))
         Assert.Equal(21L, h.Scalar("SELECT COUNT(*) FROM pk WHERE IDRamal=1"))
         Assert.Equal(6L, h.Scalar("SELECT COUNT(*) FROM pk WHERE IDRamal=2"))
     End Sub
