@@ -43,7 +43,8 @@ Public Class frmCreaPK
             Exit Sub
         End If
         Dim dIntervalo As Double
-        If Not Double.TryParse(txtIntervalo.Text.Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dIntervalo) OrElse dIntervalo <= 0 Then
+        ' The ticks go every whole metre (CInt, as CrearCapaPk takes them): what rounds to no step is refused.
+        If Not Double.TryParse(txtIntervalo.Text.Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dIntervalo) OrElse Math.Round(dIntervalo) < 1 Then
             MsgBox("Intervalo no válido", MsgBoxStyle.Exclamation, "SIGOPRAM")
             Exit Sub
         End If

@@ -117,7 +117,7 @@ Public Class MenuJobsTests
             h.Command("VELROLIX.cmdCreaPK").OnClick()
             Dim f = theFrmCreapKForm
             Try
-                f.Controls.Find("txtIntervalo", True)(0).Text = "0"
+                f.Controls.Find("txtIntervalo", True)(0).Text = "0,4"
                 CType(f.Controls.Find("cmdCrear", True)(0), Button).PerformClick()
                 Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM pk"))
                 f.Controls.Find("txtIntervalo", True)(0).Text = "25"
