@@ -109,6 +109,10 @@ Partial Module modGIS_Editor
                End If
 
                If Marshal.IsComObject(oNodFCursor) Then Marshal.FinalReleaseComObject(oNodFCursor)
+               ' Both ends of the drawn line split it too, so an end in open ground gets its node.
+               For Each iEnd As Integer In {0, oPloyline.PointCount - 1}
+                  dicNodeIDPoint("#" & iEnd) = oPloyline.Point(iEnd)
+               Next
             Else
                ' construimos el diccionario con las coordenadas de los extremos del tramo
                oIPoint = New Point

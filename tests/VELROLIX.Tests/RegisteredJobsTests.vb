@@ -300,10 +300,10 @@ INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R3', 2, 'Quebrado',
  INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, IDRamal, CONECT) VALUES ('POINT ZM (0 70 98 NaN)', '4', 'NOD', 'R1', 0, 70, 98, 30, 1, 'SI');
 INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN, CONECT) VALUES ('LINESTRING Z (0 0 100, 0 70 98)', '3', '1', '4', 'R', 'R1', 1, 'PE200', 200, 'SI'),
  ('LINESTRING Z (50 5 99, 50 65 99)', '5', '11', '12', 'R', '?', 1, 'PE63', 63, 'NO'),
- ('LINESTRING Z (100 5 99, 100 65 99)', '6', '13', '14', 'R', '?', 1, 'PE63', 63, 'NO');
+ ('LINESTRING Z (80 5 99, 80 65 99)', '6', '13', '14', 'R', '?', 1, 'PE63', 63, 'NO');
 INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, CONECT) VALUES ('POINT ZM (50 5 99 NaN)', '11', 'NOD', '?', 50, 5, 99, 'NO'),
- ('POINT ZM (50 65 99 NaN)', '12', 'NOD', '?', 50, 65, 99, 'NO'), ('POINT ZM (100 5 99 NaN)', '13', 'NOD', '?', 100, 5, 99, 'NO'),
- ('POINT ZM (100 65 99 NaN)', '14', 'NOD', '?', 100, 65, 99, 'NO');")
+ ('POINT ZM (50 65 99 NaN)', '12', 'NOD', '?', 50, 65, 99, 'NO'), ('POINT ZM (80 5 99 NaN)', '13', 'NOD', '?', 80, 5, 99, 'NO'),
+ ('POINT ZM (80 65 99 NaN)', '14', 'NOD', '?', 80, 65, 99, 'NO');")
         Using d As New Dialogs()
             Dim t = Activa(h, "VELROLIX.Tool_RI_MallaPuntoSlope")
             Dim f = Application.OpenForms.Cast(Of Form)().Single(Function(x) x.Name = "frmRI_Malla")
@@ -317,9 +317,11 @@ INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, CONECT) VALUES ('POINT ZM
             Assert.Equal("2 laterales insertados", f.Controls.Find("lblParcela", True).Single().Text)
             f.Close()
         End Using
-        ' Laterals at y 25 and 45 (20 m apart, along 0 degrees) from the pipe at x 0, cut where they cross the '?' pipes.
-        Assert.Equal(4L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6 AND (SHAPE LIKE '%((0 25 %' OR SHAPE LIKE '%((50 25 %' OR SHAPE LIKE '%((0 45 %' OR SHAPE LIKE '%((50 45 %')"))
-        Assert.Equal(6L, h.Scalar("SELECT COUNT(*) FROM Nodos WHERE Y IN (25, 45) AND X IN (0, 50, 100)"))
+        ' Laterals at y 25 and 45 (20 m apart, along 0 degrees) from the pipe at x 0 to the plot's edge at x 100 in open
+        ' ground, cut where they cross the '?' pipes (x 50, 80): three pipes each, their whole length.
+        Assert.Equal(6L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6"))
+        Assert.Equal(200.0, CDbl(h.Scalar("SELECT SUM(Length_3D) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6")), 3)
+        Assert.Equal(8L, h.Scalar("SELECT COUNT(*) FROM Nodos WHERE Y IN (25, 45) AND X IN (0, 50, 80, 100)"))
     End Sub
 
 End Class
