@@ -410,20 +410,20 @@ Partial Public Class cGlobalsArcMap
 
     ''' <summary>
     ''' Moves the equipment of network sRed (air valves, drains, sector valves, generic elements) that
-    ''' lies within dRadio of a station onto that station's point (the nearest one), linking it to the
-    ''' station (IDEstacion).
+    ''' lies within dRadio of a station onto that station's point, height and PK (the nearest one),
+    ''' linking it to the station (IDEstacion).
     ''' </summary>
     Public Sub CentratEquiposenEstaciones(ByVal sRed As String, ByVal dRadio As Double)
         If Not GetProjectFClasses(False) OrElse oEstacionesFClass Is Nothing Then Exit Sub
         Dim oQF As IQueryFilter = New QueryFilter
         oQF.WhereClause = "RED='" & Replace(sRed, "'", "''") & "'"
-        Dim lEstaciones As New List(Of KeyValuePair(Of IPoint, Object))
+        Dim lEstaciones As New List(Of KeyValuePair(Of IPoint, IFeature))
         Dim oCursor As IFeatureCursor = oEstacionesFClass.Search(oQF, False)
         Dim iID As Integer = oCursor.FindField("ID")
         Dim oFeature As IFeature = oCursor.NextFeature
         Do While Not oFeature Is Nothing
             Dim oPt As IPoint = TryCast(oFeature.ShapeCopy, IPoint)
-            If Not oPt Is Nothing Then lEstaciones.Add(New KeyValuePair(Of IPoint, Object)(oPt, IIf(iID >= 0, oFeature.Value(iID), oFeature.OID)))
+            If Not oPt Is Nothing Then lEstaciones.Add(New KeyValuePair(Of IPoint, IFeature)(oPt, oFeature))
             oFeature = oCursor.NextFeature
         Loop
         If lEstaciones.Count = 0 Then Exit Sub
@@ -442,13 +442,14 @@ Partial Public Class cGlobalsArcMap
                         If d < dBest Then dBest = d : iBest = i
                     Next
                     If iBest >= 0 AndAlso dBest <= dRadio Then
-                        Dim oEst As IPoint = lEstaciones(iBest).Key
-                        Dim oNew As IPoint = New Point
-                        oNew.PutCoords(oEst.X, oEst.Y)
-                        oFeature.Shape = oNew
+                        ' The element takes the station's place (with its height) and PK.
+                        Dim oEst As IPoint = lEstaciones(iBest).Key, oEstFeat As IFeature = lEstaciones(iBest).Value
+                        oFeature.Shape = oEstFeat.ShapeCopy
                         SetField(oFeature, "X", oEst.X)
                         SetField(oFeature, "Y", oEst.Y)
-                        SetField(oFeature, "IDEstacion", lEstaciones(iBest).Value)
+                        SetField(oFeature, "Z", oEst.Z)
+                        SetField(oFeature, "pk", oEstFeat.Value(oEstFeat.Fields.FindField("pk")))
+                        SetField(oFeature, "IDEstacion", IIf(iID >= 0, oEstFeat.Value(iID), oEstFeat.OID))
                         oCursor.UpdateFeature(oFeature)
                         nMovidos += 1
                     End If

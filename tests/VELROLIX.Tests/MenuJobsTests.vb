@@ -208,14 +208,16 @@ Public Class MenuJobsTests
     <Fact>
     Public Sub J18_layout_elements_go_back_onto_their_arcs_and_near_equipment_onto_its_station()
         Dim h = Host()
-        h.Execute("INSERT INTO Ventosas (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (50 4 0 0)', 1, 'R1', 1, 50, 4), ('POINT ZM (300 9 0 0)', 2, 'R1', NULL, 300, 9);" &
+        h.Execute("INSERT INTO Ventosas (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (52 4 0 0)', 1, 'R1', 1, 52, 4), ('POINT ZM (300 9 0 0)', 2, 'R1', NULL, 300, 9);" &
                   "INSERT INTO Desagues (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (103 20 0 0)', 1, 'R1', 2, 103, 20);" &
                   "INSERT INTO Estaciones (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (50 1 0 0)', 5, 'R1', 1, 50, 1)")
         Using d As New Dialogs(DialogResult.OK, "3")
             h.Command("VELROLIX.cmdSnapToArcos").OnClick()
         End Using
-        ' Onto A1 at PK 50, with the station (also put back on A1) and onto it; the drain onto A3 at PK 20; the one without branch stays.
+        ' Onto A1 at PK 52, then onto the station 2 m away (also put back on A1, at PK 50): its place, PK and height; the
+        ' drain onto A3 at PK 20; the one without branch stays.
         Assert.Equal("A1:1:50.0:50.0,0.0:5", h.Scalar("SELECT IDArc || ':' || IDRamal || ':' || pk || ':' || X || ',' || Y || ':' || IDEstacion FROM Ventosas WHERE ID=1"))
+        Assert.Equal("POINT ZM (50 0 97.5 0):97.5", h.Scalar("SELECT SHAPE || ':' || Z FROM Ventosas WHERE ID=1"))
         Assert.Equal("A3:2:20.0", h.Scalar("SELECT IDArc || ':' || IDRamal || ':' || pk FROM Desagues"))
         Assert.Equal("300.0,9.0:", h.Scalar("SELECT X || ',' || Y || ':' || ifnull(IDArc, '') FROM Ventosas WHERE ID=2"))
     End Sub
