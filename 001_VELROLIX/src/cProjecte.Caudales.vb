@@ -96,13 +96,18 @@ Partial Public Class cProjecte
 
     ''' <summary>
     ''' Design flow of an on-farm (interior) network arc: every emitter and outlet below it open,
-    ''' the sum of their nominal flows.
+    ''' the sum of their nominal flows, the same in every month.
     ''' </summary>
     Public Sub Calcular2_ArcoQDisenoRI(ByVal oArco As cArcos)
         Dim dQ As Double = oArco.lNodosAvall.FindAll(Function(w) w.TIPUS = "TOM" Or w.TIPUS = "EMI" Or w.TIPUS = "GOT").Sum(Function(w) w.Qn)
         If oArco.Q_User Is Nothing Then oArco.dCaudalDisseny = dQ Else oArco.dCaudalDisseny = oArco.Q_User.Value
         oArco.Q_Ac = dQ
         oArco.inNodesTom = oArco.lNodosAvall.FindAll(Function(w) w.TIPUS = "TOM").Count
+        ' The same flow in every month (0 and 1 to 12), each record at its month's index as its readers take it.
+        oArco.lParamClementMensuals.Clear()
+        For iMes As Short = 0 To 12
+            oArco.lParamClementMensuals.Add(New DatosClementMensualesArcos With {.iMes = iMes, .dQ_Ac = dQ, .dQ_Disseny = dQ, .NTomas = oArco.inNodesTom})
+        Next
     End Sub
 
     Public Sub CalcularCaudalDisenyRI(ByVal lArcs As List(Of cArcos))

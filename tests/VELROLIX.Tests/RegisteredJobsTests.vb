@@ -164,7 +164,11 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode, EXPLOTACIO, NTomas) VALUES ('PO
 
     <Fact>
     Public Sub J55_ToolParqueSolar_sizes_a_solar_park_with_PVGIS_and_consolidates_it()
-        Dim h = Muestra()
+        ' An on-farm network whose outlet (node 3, plot P2 of 1 ha) has a pattern of 10 l/s/ha and 1080 m3/ha in July.
+        Dim h = Muestra("UPDATE Meta SET Tipo_red = 2; UPDATE Nodos SET TIPUS = 'TOM' WHERE IDNode = '3';
+UPDATE Parcelas SET IDNode = '3', ID_HID = '1', Shape_Area = 10000 WHERE ID_PAR = 'P2';
+INSERT INTO Patrones_Reg (ID_REG, ID_HID, ID_DOT, QCoberturaTotal, HRiego, DRiego, Mes, IncArea) VALUES ('1', '1', '1', 10, 10, 30, 7, 0);
+INSERT INTO TAB_Dotaciones (ID_HID, M1, M2, M3, M4, M5, M6, M7, M8, M9, M10, M11, M12) VALUES (1, 0, 0, 0, 0, 0, 0, 1080, 0, 0, 0, 0, 0);")
         Dim pSrv = PVGIS()
         Try
             Using d As New Dialogs()
@@ -179,6 +183,12 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode, EXPLOTACIO, NTomas) VALUES ('PO
                 Assert.NotEqual("", txt.Text)
                 Dim cbx = CType(f.Controls.Find("cbxNode", True).Single(), ComboBox)
                 Assert.Equal(1, cbx.Items.Count)
+                ' The source: its pumping flow is the monthly design flow of its arcs (10 l/s), July's volume is pumped in 30 h.
+                cbx.SelectedIndex = 0
+                Assert.Equal("10", f.Controls.Find("txtQMax", True).Single().Text)
+                Dim g = CType(f.Controls.Find("dgvMensual", True).Single(), DataGridView)
+                Espera(Function() CStr(g.Rows(5).Cells(7).Value) <> "0,0")
+                Assert.Equal({10.0, 30.0}, {CDbl(g.Rows(4).Cells(7).Value), CDbl(g.Rows(5).Cells(7).Value)})
                 CType(f.Controls.Find("Button2", True).Single(), Button).PerformClick()
                 f.Close()
                 ' Sizing: 3 matrices x 3 strings x 20 panels of 450 W = 180 panels, 81 kWp.
