@@ -101,17 +101,21 @@ Public Class MenuJobsTests
     <Fact>
     Public Sub J03_full_resync_takes_the_chosen_names_redoes_every_branch_and_warns_of_the_arc_without_branch()
         Dim h = Host()
-        h.Execute("UPDATE TAB_Ramals SET Ramal_Obra='Obra ' || IDRamal")
-        Using d As New Dialogs("1")
+        h.Execute("UPDATE TAB_Ramals SET Ramal_Explota='Explota ' || IDRamal")
+        Using d As New Dialogs("2")
             Dim g = AbreTablaRamales(h)
             Try
                 Pulsa("cmdRefrescarPKs")
+                ' The grid shows the names taken, and the next cell edit keeps them.
+                Assert.Equal("Explota 2", g.Rows(2).Cells("Ramal").Value)
+                Escribe(g, 2, "contratista", "C2")
             Finally
                 Cierra()
             End Try
             Assert.Contains(d.Seen, Function(s) s.Contains("A4") AndAlso s.Contains("sin ramal"))
         End Using
-        Assert.Equal("Obra 2", h.Scalar("SELECT Ramal FROM Arcos WHERE IDArc='A3'"))
+        Assert.Equal("Explota 2", h.Scalar("SELECT Ramal FROM Arcos WHERE IDArc='A3'"))
+        Assert.Equal("Explota 1", h.Scalar("SELECT Ramal FROM TAB_Ramals WHERE IDRamal=1"))
         Assert.Equal(21L, h.Scalar("SELECT COUNT(*) FROM pk WHERE IDRamal=1"))
         Assert.Equal(6L, h.Scalar("SELECT COUNT(*) FROM pk WHERE IDRamal=2"))
     End Sub
@@ -123,7 +127,7 @@ Public Class MenuJobsTests
             h.Command("VELROLIX.cmdCreaPK").OnClick()
             Dim f = theFrmCreapKForm
             Try
-                f.Controls.Find("txtIntervalo", True)(0).Text = "0"
+                f.Controls.Find("txtIntervalo", True)(0).Text = "0,4"
                 CType(f.Controls.Find("cmdCrear", True)(0), Button).PerformClick()
                 Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM pk"))
                 f.Controls.Find("txtIntervalo", True)(0).Text = "25"
@@ -215,14 +219,16 @@ Public Class MenuJobsTests
     <Fact>
     Public Sub J18_layout_elements_go_back_onto_their_arcs_and_near_equipment_onto_its_station()
         Dim h = Host()
-        h.Execute("INSERT INTO Ventosas (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (50 4 0 0)', 1, 'R1', 1, 50, 4), ('POINT ZM (300 9 0 0)', 2, 'R1', NULL, 300, 9);" &
+        h.Execute("INSERT INTO Ventosas (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (52 4 0 0)', 1, 'R1', 1, 52, 4), ('POINT ZM (300 9 0 0)', 2, 'R1', NULL, 300, 9);" &
                   "INSERT INTO Desagues (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (103 20 0 0)', 1, 'R1', 2, 103, 20);" &
                   "INSERT INTO Estaciones (SHAPE, ID, RED, IDRamal, X, Y) VALUES ('POINT ZM (50 1 0 0)', 5, 'R1', 1, 50, 1)")
         Using d As New Dialogs(DialogResult.OK, "3")
             h.Command("VELROLIX.cmdSnapToArcos").OnClick()
         End Using
-        ' Onto A1 at PK 50, with the station (also put back on A1) and onto it; the drain onto A3 at PK 20; the one without branch stays.
+        ' Onto A1 at PK 52, then onto the station 2 m away (also put back on A1, at PK 50): its place, PK and height; the
+        ' drain onto A3 at PK 20; the one without branch stays.
         Assert.Equal("A1:1:50.0:50.0,0.0:5", h.Scalar("SELECT IDArc || ':' || IDRamal || ':' || pk || ':' || X || ',' || Y || ':' || IDEstacion FROM Ventosas WHERE ID=1"))
+        Assert.Equal("POINT ZM (50 0 97.5 0):97.5", h.Scalar("SELECT SHAPE || ':' || Z FROM Ventosas WHERE ID=1"))
         Assert.Equal("A3:2:20.0", h.Scalar("SELECT IDArc || ':' || IDRamal || ':' || pk FROM Desagues"))
         Assert.Equal("300.0,9.0:", h.Scalar("SELECT X || ',' || Y || ':' || ifnull(IDArc, '') FROM Ventosas WHERE ID=2"))
     End Sub

@@ -176,7 +176,11 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode, EXPLOTACIO, NTomas) VALUES ('PO
 
     <Fact>
     Public Sub J55_ToolParqueSolar_sizes_a_solar_park_with_PVGIS_and_consolidates_it()
-        Dim h = Muestra()
+        ' An on-farm network whose outlet (node 3, plot P2 of 1 ha) has a pattern of 10 l/s/ha and 1080 m3/ha in July.
+        Dim h = Muestra("UPDATE Meta SET Tipo_red = 2; UPDATE Nodos SET TIPUS = 'TOM' WHERE IDNode = '3';
+UPDATE Parcelas SET IDNode = '3', ID_HID = '1', Shape_Area = 10000 WHERE ID_PAR = 'P2';
+INSERT INTO Patrones_Reg (ID_REG, ID_HID, ID_DOT, QCoberturaTotal, HRiego, DRiego, Mes, IncArea) VALUES ('1', '1', '1', 10, 10, 30, 7, 0);
+INSERT INTO TAB_Dotaciones (ID_HID, M1, M2, M3, M4, M5, M6, M7, M8, M9, M10, M11, M12) VALUES (1, 0, 0, 0, 0, 0, 0, 1080, 0, 0, 0, 0, 0);")
         Dim pSrv = PVGIS()
         Try
             Using d As New Dialogs()
@@ -191,6 +195,12 @@ INSERT INTO Hidrantes (SHAPE, AGRUPACIO, IDNode, EXPLOTACIO, NTomas) VALUES ('PO
                 Assert.NotEqual("", txt.Text)
                 Dim cbx = CType(f.Controls.Find("cbxNode", True).Single(), ComboBox)
                 Assert.Equal(1, cbx.Items.Count)
+                ' The source: its pumping flow is the monthly design flow of its arcs (10 l/s), July's volume is pumped in 30 h.
+                cbx.SelectedIndex = 0
+                Assert.Equal("10", f.Controls.Find("txtQMax", True).Single().Text)
+                Dim g = CType(f.Controls.Find("dgvMensual", True).Single(), DataGridView)
+                Espera(Function() CStr(g.Rows(5).Cells(7).Value) <> "0,0")
+                Assert.Equal({10.0, 30.0}, {CDbl(g.Rows(4).Cells(7).Value), CDbl(g.Rows(5).Cells(7).Value)})
                 CType(f.Controls.Find("Button2", True).Single(), Button).PerformClick()
                 f.Close()
                 ' Sizing: 3 matrices x 3 strings x 20 panels of 450 W = 180 panels, 81 kWp.
@@ -320,10 +330,10 @@ INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R3', 2, 'Quebrado',
  INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, IDRamal, CONECT) VALUES ('POINT ZM (0 70 98 NaN)', '4', 'NOD', 'R1', 0, 70, 98, 30, 1, 'SI');
 INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN, CONECT) VALUES ('LINESTRING Z (0 0 100, 0 70 98)', '3', '1', '4', 'R', 'R1', 1, 'PE200', 200, 'SI'),
  ('LINESTRING Z (50 5 99, 50 65 99)', '5', '11', '12', 'R', '?', 1, 'PE63', 63, 'NO'),
- ('LINESTRING Z (100 5 99, 100 65 99)', '6', '13', '14', 'R', '?', 1, 'PE63', 63, 'NO');
+ ('LINESTRING Z (80 5 99, 80 65 99)', '6', '13', '14', 'R', '?', 1, 'PE63', 63, 'NO');
 INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, CONECT) VALUES ('POINT ZM (50 5 99 NaN)', '11', 'NOD', '?', 50, 5, 99, 'NO'),
- ('POINT ZM (50 65 99 NaN)', '12', 'NOD', '?', 50, 65, 99, 'NO'), ('POINT ZM (100 5 99 NaN)', '13', 'NOD', '?', 100, 5, 99, 'NO'),
- ('POINT ZM (100 65 99 NaN)', '14', 'NOD', '?', 100, 65, 99, 'NO');")
+ ('POINT ZM (50 65 99 NaN)', '12', 'NOD', '?', 50, 65, 99, 'NO'), ('POINT ZM (80 5 99 NaN)', '13', 'NOD', '?', 80, 5, 99, 'NO'),
+ ('POINT ZM (80 65 99 NaN)', '14', 'NOD', '?', 80, 65, 99, 'NO');")
         Using d As New Dialogs()
             Dim t = Activa(h, "VELROLIX.Tool_RI_MallaPuntoSlope")
             Dim f = Application.OpenForms.Cast(Of Form)().Single(Function(x) x.Name = "frmRI_Malla")
@@ -337,9 +347,11 @@ INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, CONECT) VALUES ('POINT ZM
             Assert.Equal("2 laterales insertados", f.Controls.Find("lblParcela", True).Single().Text)
             f.Close()
         End Using
-        ' Laterals at y 25 and 45 (20 m apart, along 0 degrees) from the pipe at x 0, cut where they cross the '?' pipes.
-        Assert.Equal(4L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6 AND (SHAPE LIKE '%((0 25 %' OR SHAPE LIKE '%((50 25 %' OR SHAPE LIKE '%((0 45 %' OR SHAPE LIKE '%((50 45 %')"))
-        Assert.Equal(6L, h.Scalar("SELECT COUNT(*) FROM Nodos WHERE Y IN (25, 45) AND X IN (0, 50, 100)"))
+        ' Laterals at y 25 and 45 (20 m apart, along 0 degrees) from the pipe at x 0 to the plot's edge at x 100 in open
+        ' ground, cut where they cross the '?' pipes (x 50, 80): three pipes each, their whole length.
+        Assert.Equal(6L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6"))
+        Assert.Equal(200.0, CDbl(h.Scalar("SELECT SUM(Length_3D) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6")), 3)
+        Assert.Equal(8L, h.Scalar("SELECT COUNT(*) FROM Nodos WHERE Y IN (25, 45) AND X IN (0, 50, 80, 100)"))
     End Sub
 
 End Class
