@@ -367,7 +367,7 @@ Partial Public Class cPerfilesL
         ' This runs after the update loop has set Orden for pk0 and skips PK = pk0, so only later
         ' profiles shift. In the example, 40 goes from 3 to 4 while 30 keeps 3.
         If ReplaceExisting = False Then
-            g_oGlobalsArcGis.oWorkspace.ExecuteSQL("Update PerfilesTrans Set Orden=Orden+1 Where Orden>=" & newOrder & " and IDRamal= " & oPerfilT.IDRamal & " and Red='" & Replace(oPerfilT.Red, "'", "''") & "' And PK<> " & pk0)
+            g_oGlobalsArcGis.oWorkspace.ExecuteSQL("Update PerfilesTrans Set Orden=Orden+1 Where Orden>=" & newOrder & " and IDRamal= " & oPerfilT.IDRamal & " and Red='" & Replace(oPerfilT.Red, "'", "''") & "' And PK<> " & Replace(pk0, ",", "."))
         End If
 
         ' oPlotConfig is dereferenced here, so unlike GuardaPerfilesTrans this method requires
