@@ -23,10 +23,10 @@ Public Enum TipoElemento
     Arc_Desague
 End Enum
 
-''' <summary>Trench bed layer: pipe or backfill.</summary>
+''' <summary>Trench layer index: the pipe (0) or the topsoil (5, above the zones 1-4 of cTab_SeccionesTipo).</summary>
 Public Enum TipoCama
     TUB
-    TV
+    TV = 5
 End Enum
 
 Public Enum TAG_ILICIT

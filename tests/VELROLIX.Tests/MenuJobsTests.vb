@@ -396,16 +396,21 @@ Public Class MenuJobsTests
                     Assert.Equal("2:60.0", h.Scalar("SELECT group_concat(IDRamal || ':' || PK) FROM TAB_PerfilesTrans_pks"))
                     PulsaEnPagina(f, "Button2")
                     Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM TAB_PerfilesTrans_pks"))
-                    f.Controls.Find("cbxPK", True)(0).Text = "40"
+                    f.Controls.Find("txtDeltaPK", True)(0).Text = "25"
+                    CType(f.Controls.Find("cmdPerfilesTrans", True)(0), Button).PerformClick()
+                    Dim dZona1 = h.Scalar("SELECT SExcavacion FROM PerfilesTrans WHERE pk=25 AND IndexCamada=1")
+                    f.Controls.Find("cbxPK", True)(0).Text = "82,5"
                     PulsaEnPagina(f, "cmdDibujarPerfilPK")
+                    ' The sections of the branch keep their zones' own areas (the topsoil has an index of its own).
+                    Assert.Equal(dZona1, h.Scalar("SELECT SExcavacion FROM PerfilesTrans WHERE pk=25 AND IndexCamada=1"))
                 Finally
                     f.Close()
                 End Try
             End Using
-            ' The singular PK 40 is kept and its section written.
-            Assert.Equal("2:40.0", h.Scalar("SELECT group_concat(IDRamal || ':' || PK) FROM TAB_PerfilesTrans_pks"))
-            Assert.Equal("40.0", h.Scalar("SELECT group_concat(DISTINCT pk) FROM PerfilesTrans"))
-            Assert.InRange(CDbl(h.Scalar("SELECT MIN(ZMin) FROM PerfilesTrans")), 95.0, 110.0)
+            ' The singular PK 82,5 is kept and its section written in its place: the section after it moves on.
+            Assert.Equal("2:82.5", h.Scalar("SELECT group_concat(IDRamal || ':' || PK) FROM TAB_PerfilesTrans_pks"))
+            Assert.Equal("0.0:1;25.0:2;50.0:3;75.0:4;82.5:5;100.0:6", h.Scalar("SELECT group_concat(pk || ':' || Orden, ';') FROM (SELECT DISTINCT pk, Orden FROM PerfilesTrans ORDER BY pk)"))
+            Assert.InRange(CDbl(h.Scalar("SELECT MIN(ZMin) FROM PerfilesTrans WHERE pk=82.5")), 95.0, 110.0)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
         End Try
