@@ -99,7 +99,7 @@ Public Class frmParqueSolar
         m_oParqueSolar.bUsaQMes = m_bUsaQMes
         m_oParqueSolar.EFMotor = m_EFMotor
         m_oParqueSolar.QMax = m_QMax
-        Dim dRatioCalculado As Double
+        Dim dRatioCalculado As Double = CDbl(lblRatio.Text)
         m_oParqueSolar.ratio = dRatioCalculado
     End Sub
     Private Sub frmParqueSolar_Load(sender As Object, e As EventArgs) Handles Me.Load

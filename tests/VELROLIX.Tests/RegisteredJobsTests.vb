@@ -201,8 +201,11 @@ INSERT INTO TAB_Dotaciones (ID_HID, M1, M2, M3, M4, M5, M6, M7, M8, M9, M10, M11
                 Dim g = CType(f.Controls.Find("dgvMensual", True).Single(), DataGridView)
                 Espera(Function() CStr(g.Rows(5).Cells(7).Value) <> "0,0")
                 Assert.Equal({10.0, 30.0}, {CDbl(g.Rows(4).Cells(7).Value), CDbl(g.Rows(5).Cells(7).Value)})
+                Dim sRatio = f.Controls.Find("lblRatio", True).Single().Text
                 CType(f.Controls.Find("Button2", True).Single(), Button).PerformClick()
                 f.Close()
+                ' The ratio the form shows is stored.
+                Assert.Equal(CDbl(sRatio), CDbl(h.Scalar("SELECT ratio FROM ParqueSolar")), 6)
                 ' Sizing: 3 matrices x 3 strings x 20 panels of 450 W = 180 panels, 81 kWp.
                 Assert.Equal(180L, h.Scalar("SELECT NumPlacas FROM ParqueSolar"))
                 Assert.Equal(81.0, CDbl(h.Scalar("SELECT peakpowerTotal FROM ParqueSolar")), 6)
