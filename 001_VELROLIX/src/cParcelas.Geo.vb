@@ -42,7 +42,7 @@ Partial Public Class cParcelas
                 .projecte = FVal(oFeat, "projecte", "")
                 .obra = FVal(oFeat, "obra", "")
                 .SDO_Contratistas = FVal(oFeat, "SDO_Contratistas", "")
-                .SIT_ID = CStr(FVal(oFeat, "SIT_ID", ""))
+                .SIT_ID = FVal(oFeat, "SIT_ID", 0)
                 .SIT_Link = FVal(oFeat, "SIT_Link", "")
                 .SIT_Nom = FVal(oFeat, "SIT_Nom", "")
                 .SIT_rega = FVal(oFeat, "SIT_rega", "")

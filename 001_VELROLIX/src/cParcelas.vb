@@ -19,7 +19,7 @@ Partial Public Class cParcelas
     Public Property projecte As String
     Public Property obra As String
     Public Property SDO_Contratistas As String
-    Public Property SIT_ID As String
+    Public Property SIT_ID As Long
     Public Property SIT_Link As String
     Public Property SIT_Nom As String
     Public Property SIT_rega As String

@@ -536,7 +536,7 @@ Partial Public Class cSDO
                 If (GetFieldIndexOrThrow(diccCampos, sCampo, "") = -1) Then
                     strError += sCampo + ","
                 End If
-                oFBuffer.Value(GetFieldIndexOrThrow(diccCampos, "Area_neta", "")) = 99
+                oFBuffer.Value(GetFieldIndexOrThrow(diccCampos, "Area_neta", "")) = parcela.area_neta
                 sCampo = "pk"
                 If (GetFieldIndexOrThrow(diccCampos, sCampo, "") = -1) Then
                     strError += sCampo + ","
