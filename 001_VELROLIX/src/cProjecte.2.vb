@@ -365,8 +365,10 @@ Salida:
         Dim Dic As New Dictionary(Of String, cTomas_Lin)
         Dim oClase As New cTomas_Lin(oGlobals.sGeoPath)
         lTomas_lin = oClase.GetTomasLin(sRed, Dic)
-        ' Each outlet is drawn to its node (Tomas_Lin.IDNode), which the SDO finds by the node's sGUID.
+        ' Each outlet is drawn to its node (Tomas_Lin.IDNode), which the SDO finds by the node's sGUID;
+        ' its arc (iArcId, which the tertiaries match) is the T arc that ends at that node.
         If lTomas_lin IsNot Nothing Then lTomas_lin.ForEach(Sub(t) t.sGUID_Nodo = GetNodo2(t.IDNode)?.sGUID)
+        If lTomas_lin IsNot Nothing Then lTomas_lin.ForEach(Sub(t) t.iArcId = If(lArcos.Find(Function(a) a.TIPUS = "T" AndAlso a.NFIN = t.IDNode)?.iArcId, 0))
         dicTomas_Lin = Dic
     End Sub
     Public Sub Get_ListNodos(sRed)
