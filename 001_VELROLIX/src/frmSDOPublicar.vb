@@ -149,18 +149,18 @@ Public Class frmSDOPublicar
 
             If oSDO.publicar = "SI" Then
 
-                If oSDO.movterrasPPI Then .ExecuteSQL("UPDATE MovTerras_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & oSDO.pki & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
-                If oSDO.estaciones Then .ExecuteSQL("UPDATE estaciones_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & oSDO.pki & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
+                If oSDO.movterrasPPI Then .ExecuteSQL("UPDATE MovTerras_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & Replace(Str(oSDO.pki), ",", ".") & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
+                If oSDO.estaciones Then .ExecuteSQL("UPDATE estaciones_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & Replace(Str(oSDO.pki), ",", ".") & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
                 If oSDO.hidrantes Then
-                    .ExecuteSQL("UPDATE Hidrantes_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & oSDO.pki & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
-                    .ExecuteSQL("UPDATE Tomas_lin_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & oSDO.pki & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
-                    .ExecuteSQL("UPDATE acometidas_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & oSDO.pki & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
+                    .ExecuteSQL("UPDATE Hidrantes_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & Replace(Str(oSDO.pki), ",", ".") & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
+                    .ExecuteSQL("UPDATE Tomas_lin_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & Replace(Str(oSDO.pki), ",", ".") & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
+                    .ExecuteSQL("UPDATE acometidas_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & Replace(Str(oSDO.pki), ",", ".") & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
                 End If
                 If oSDO.terciarias Then
-                    .ExecuteSQL("UPDATE terciarias_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & oSDO.pki & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
-                    .ExecuteSQL("UPDATE terciariasPPis_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & oSDO.pki & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
+                    .ExecuteSQL("UPDATE terciarias_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & Replace(Str(oSDO.pki), ",", ".") & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
+                    .ExecuteSQL("UPDATE terciariasPPis_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & Replace(Str(oSDO.pki), ",", ".") & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
                 End If
-                If oSDO.colocaTuberiasPPI Then .ExecuteSQL("UPDATE TramosTuberias_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & oSDO.pki & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
+                If oSDO.colocaTuberiasPPI Then .ExecuteSQL("UPDATE TramosTuberias_SDO Set Publicar ='SI' Where idramal=" & IDRamal & " and pk>=" & Replace(Str(oSDO.pki), ",", ".") & " And pk<=" & Replace(Str(oSDO.pkf), ",", "."))
                 .ExecuteSQL("UPDATE Ejes_ZM_SDO Set Publicar ='SI' WHERE IDRamal=" & IDRamal)
                 .ExecuteSQL("UPDATE pk_SDO Set Publicar ='SI' WHERE IDRamal=" & IDRamal)
 

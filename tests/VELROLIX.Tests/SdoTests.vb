@@ -190,8 +190,8 @@ Partial Public Class SdoTests
                 Assert.Equal({"H1|NO"}, SdoRows(oHost, "SELECT tag_estacio, publicar FROM Hidrantes_SDO").ToArray())
                 Assert.Equal({"1|SI"}, SdoRows(oHost, "SELECT idramal, publicar FROM Ejes_ZM_SDO").ToArray())
                 Assert.Equal({"E01-VEN|SI"}, SdoRows(oHost, "SELECT tag, publicar FROM Estaciones_SDO WHERE idramal = 1").ToArray())
-                ' Typed in pk fin (the current cell), then in pk inicial a value before the branch, which is cut to 0.
-                For Each a In {({"pkf", "120"}), ({"pki", "-50"})}
+                ' Typed in pk fin (the current cell), then in pk inicial with the user's decimal comma.
+                For Each a In {({"pkf", "120"}), ({"pki", "100,5"})}
                     g.CurrentCell = g.Rows(0).Cells(a(0))
                     g.BeginEdit(True)
                     g.EditingControl.Text = a(1)
@@ -200,8 +200,9 @@ Partial Public Class SdoTests
                 Assert.Empty(oDlg.Seen)
             End Using
             ' Station E01-VEN (pk 150) is now past the range.
-            Assert.Equal({0.0, 120.0}, {oPub.pki, oPub.pkf})
+            Assert.Equal({100.5, 120.0}, {oPub.pki, oPub.pkf})
             Assert.Equal({"E01-VEN|NO"}, SdoRows(oHost, "SELECT tag, publicar FROM Estaciones_SDO WHERE idramal = 1").ToArray())
+            Assert.Equal({"1|SI"}, SdoRows(oHost, "SELECT idramal, publicar FROM Ejes_ZM_SDO").ToArray())
         Finally
             oForm.Hide()
         End Try
