@@ -102,9 +102,18 @@ Partial Public Class SdoTests
     <Fact>
     Public Sub J33_cmdCreaBD_builds_the_local_SDO_gdb_from_the_branches_with_a_works_key()
         Dim oHost As New TestHost(Sample)
+        ' A plot served by H1's outlet N5 (its contractor informed, as the command's notice asks; the template has no
+        ' SIT_ID) and the tertiary arc 4 (N3-N5) of that outlet: the plot with its net area, the tertiary with its outlet.
+        oHost.Execute("ALTER TABLE Parcelas ADD COLUMN SDO_Contratistas TEXT;" &
+                      "INSERT INTO Parcelas (SHAPE, ID_PAR, AGRUPACIO, Explotacio, ID_ARQUETA, AREA_NETA, RED, SDO_Contratistas) VALUES " &
+                      "('POLYGON ((200 0, 240 0, 240 40, 200 40, 200 0))', 'P1', 'OB01-H1', 'OB01-H1-01', 'N5', 1600, 'R1', 'CONTR1');" &
+                      "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED, DN, TUB_MATERIAL) VALUES " &
+                      "('LINESTRING ZM (200 0 100 200, 205 5 100 207)', '4', 'N3', 'N5', 'T', 'R1', 32, '32_PE(PE-10)')")
         Dim seen = CreaBD(oHost)
         Dim sSeen = String.Join(vbLf, seen)
         Assert.True(File.Exists(SdoFile(oHost)), sSeen)
+        Assert.Equal({"OB01-H1|1600"}, SdoRows(oHost, "SELECT agrupacion, area_neta FROM Parcelas_SDO").ToArray())
+        Assert.Equal({"OB01-H1-01"}, SdoRows(oHost, "SELECT explotacio FROM Terciarias_SDO").ToArray())
         Assert.Contains(seen, Function(s) s.Contains("Base de datos creada"))
         ' Only branch 1 has a 4-character works key: its axis, its hydrant H1 (with its outlet) and its station.
         Assert.Equal({"1|OB01|SI|CONTR1"}, SdoRows(oHost, "SELECT idramal, clave_obra, projecte, contratista FROM Ejes_ZM_SDO").ToArray())
@@ -181,8 +190,8 @@ Partial Public Class SdoTests
                 Assert.Equal({"H1|NO"}, SdoRows(oHost, "SELECT tag_estacio, publicar FROM Hidrantes_SDO").ToArray())
                 Assert.Equal({"1|SI"}, SdoRows(oHost, "SELECT idramal, publicar FROM Ejes_ZM_SDO").ToArray())
                 Assert.Equal({"E01-VEN|SI"}, SdoRows(oHost, "SELECT tag, publicar FROM Estaciones_SDO WHERE idramal = 1").ToArray())
-                ' Typed in pk fin (the current cell), then in pk inicial a value before the branch, which is cut to 0.
-                For Each a In {({"pkf", "120"}), ({"pki", "-50"})}
+                ' Typed in pk fin (the current cell), then in pk inicial with the user's decimal comma.
+                For Each a In {({"pkf", "120"}), ({"pki", "100,5"})}
                     g.CurrentCell = g.Rows(0).Cells(a(0))
                     g.BeginEdit(True)
                     g.EditingControl.Text = a(1)
@@ -191,8 +200,9 @@ Partial Public Class SdoTests
                 Assert.Empty(oDlg.Seen)
             End Using
             ' Station E01-VEN (pk 150) is now past the range.
-            Assert.Equal({0.0, 120.0}, {oPub.pki, oPub.pkf})
+            Assert.Equal({100.5, 120.0}, {oPub.pki, oPub.pkf})
             Assert.Equal({"E01-VEN|NO"}, SdoRows(oHost, "SELECT tag, publicar FROM Estaciones_SDO WHERE idramal = 1").ToArray())
+            Assert.Equal({"1|SI"}, SdoRows(oHost, "SELECT idramal, publicar FROM Ejes_ZM_SDO").ToArray())
         Finally
             oForm.Hide()
         End Try
