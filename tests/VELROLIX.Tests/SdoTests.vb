@@ -104,8 +104,7 @@ Partial Public Class SdoTests
         Dim oHost As New TestHost(Sample)
         ' A plot served by H1's outlet N5 (its contractor informed, as the command's notice asks; the template has no
         ' SIT_ID) and the tertiary arc 4 (N3-N5) of that outlet: the plot with its net area, the tertiary with its outlet.
-        oHost.Execute("ALTER TABLE Parcelas ADD COLUMN SDO_Contratistas TEXT;" &
-                      "INSERT INTO Parcelas (SHAPE, ID_PAR, AGRUPACIO, Explotacio, ID_ARQUETA, AREA_NETA, RED, SDO_Contratistas) VALUES " &
+        oHost.Execute("INSERT INTO Parcelas (SHAPE, ID_PAR, AGRUPACIO, Explotacio, ID_ARQUETA, AREA_NETA, RED, SDO_Contratistas) VALUES " &
                       "('POLYGON ((200 0, 240 0, 240 40, 200 40, 200 0))', 'P1', 'OB01-H1', 'OB01-H1-01', 'N5', 1600, 'R1', 'CONTR1');" &
                       "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED, DN, TUB_MATERIAL) VALUES " &
                       "('LINESTRING ZM (200 0 100 200, 205 5 100 207)', '4', 'N3', 'N5', 'T', 'R1', 32, '32_PE(PE-10)')")
