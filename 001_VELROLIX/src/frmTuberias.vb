@@ -182,9 +182,9 @@ Public Class frmTuberias
         Dim i As Integer
 
 
-        ' Columns.Add(name) creates String columns. Every value, including the Utilisar boolean
-        ' and the rounded numbers, is held as text. Later checks compare against "True" for this
-        ' reason.
+        ' Columns.Add(name) creates String columns. Every value but the Utilisar boolean, which the
+        ' checkbox column shows (Mono's shows text "True" unticked), is held as text, also the
+        ' rounded numbers.
         Dim dgtable As New DataTable
 
         dgtable.Columns.Add("Referencia")
@@ -199,7 +199,7 @@ Public Class frmTuberias
         dgtable.Columns.Add("PTrabajo")
         dgtable.Columns.Add("PMaxima")
         dgtable.Columns.Add("Peso")
-        dgtable.Columns.Add("Utilisar")
+        dgtable.Columns.Add("Utilisar", GetType(Boolean))
 
 
         Dim pCur As ICursor
@@ -342,6 +342,9 @@ Public Class frmTuberias
                 ' hidden by the filter checklists are still written, so filtering never drops data
                 ' from the table.
                 For i = 0 To DataGridView1.RowCount - 2
+                    ' A row with no value at all is a new row left untouched, which Mono's grid keeps when Tab or Enter
+                    ' leaves the last row (.NET drops it): it is no pipe.
+                    If .Rows(i).Cells.Cast(Of DataGridViewCell)().All(Function(c) Convert.ToString(c.Value) = "") Then Continue For
 
                     pfeature = ptable.CreateRow
 
@@ -364,9 +367,8 @@ Public Class frmTuberias
                     pfeature.Value(pfeature.Fields.FindField("PN")) = DataGridView1.Rows(i).Cells("PN").Value
                     pfeature.Value(pfeature.Fields.FindField("Material")) = DataGridView1.Rows(i).Cells("Material").Value
 
-                    ' The grid's Utilisar values are the text "True" or "False", because every
-                    ' column in dgtable is a String column. Only "True" stores 1. Nothing, DBNull
-                    ' and anything else store 0.
+                    ' The grid's Utilisar values are True or False (compared with "True" as a
+                    ' Boolean). Only True stores 1. Nothing, DBNull and anything else store 0.
                     If DataGridView1.Rows(i).Cells("Utilisar").Value Is Nothing Or IsDBNull(DataGridView1.Rows(i).Cells("Utilisar").Value) Then
                         pfeature.Value(pfeature.Fields.FindField("Utilisar")) = 0
                     ElseIf (DataGridView1.Rows(i).Cells("Utilisar").Value = "True") Then
@@ -438,6 +440,9 @@ Public Class frmTuberias
             DataGridView1.CurrentRow.Cells("REFERENCIA").Value = vREF
         End If
 
+        ' Mono's grid drops the pending edit of a row when Tab or Enter leaves it for the new row: each cell edit
+        ' goes into its row at once (.NET commits it when the row is left).
+        BindingContext(DataGridView1.DataSource).EndCurrentEdit()
 
     End Sub
 

@@ -120,14 +120,20 @@ Public Class CatalogueJobsTests
                 oHost.Command("VELROLIX.cmdTuberias").OnClick()
                 Dim g = theTuberiasForm.DataGridView1
                 Assert.Equal("160_(PE-6)", CStr(g.Rows(1).Cells("Referencia").Value))
+                ' A pipe stored in use shows its "Utilizar" box ticked (the box shows a Boolean only).
+                Assert.Equal(Of Object)(True, g.Rows(1).Cells("Utilisar").Value)
                 Assert.Equal(New Object() {"PE", "PVC"}, theTuberiasForm.chkMat.Items.Cast(Of Object).ToArray())
+                ' A new pipe typed cell by cell with Tab, out of its row too (Mono's grid keeps an empty new row there), whose
+                ' "Utilizar" cell was left empty: it is stored as not in use, the empty row not at all.
+                g.CurrentCell = g.Rows(g.RowCount - 1).Cells("Material")
+                For Each v In {"PVC", "125", "16", "110", "0", "7", "6", "160", "190", "5", Nothing}
+                    If v IsNot Nothing Then g.BeginEdit(True) : g.EditingControl.Text = v
+                    GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Tab})
+                Next
                 ' The filter lists the materials sorted; unticking PE hides its row.
                 theTuberiasForm.chkMat.SetItemChecked(0, False)
                 theTuberiasForm.chkMat.SelectedIndex = 0
                 Assert.False(g.Rows(1).Visible)
-                ' A new pipe whose "Utilizar" cell was left empty is stored as not in use.
-                AddRow(g, "Referencia", "125_(PVC-16)", "Material", "PVC", "DN", "125", "PN", "16", "Dint", "110", "Rugosidad", "0",
-                       "Coste", "7", "Espesor", "6", "PTrabajo", "160", "PMaxima", "190", "Peso", "5")
                 TestHost.Pulsa(theTuberiasForm, "Button1")
                 ' The hidden row is saved too; ORDEN numbers the rows in grid order.
                 Assert.Equal(3L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_TUBERIAS")))
