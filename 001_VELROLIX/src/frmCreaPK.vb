@@ -43,8 +43,8 @@ Public Class frmCreaPK
             Exit Sub
         End If
         Dim dIntervalo As Double
-        ' The ticks go every whole metre (CInt, as CrearCapaPk takes them): what rounds to no step is refused.
-        If Not Double.TryParse(txtIntervalo.Text.Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dIntervalo) OrElse Math.Round(dIntervalo) < 1 Then
+        ' The ticks go every whole metre (CInt, as CrearCapaPk takes them): an interval not whole, or under 1, is refused.
+        If Not Double.TryParse(txtIntervalo.Text.Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dIntervalo) OrElse dIntervalo < 1 OrElse dIntervalo <> Math.Round(dIntervalo) Then
             MsgBox("Intervalo no válido", MsgBoxStyle.Exclamation, "SIGOPRAM")
             Exit Sub
         End If

@@ -127,7 +127,7 @@ Public Class MenuJobsTests
             h.Command("VELROLIX.cmdCreaPK").OnClick()
             Dim f = theFrmCreapKForm
             Try
-                f.Controls.Find("txtIntervalo", True)(0).Text = "0,4"
+                f.Controls.Find("txtIntervalo", True)(0).Text = "2,5"
                 CType(f.Controls.Find("cmdCrear", True)(0), Button).PerformClick()
                 Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM pk"))
                 f.Controls.Find("txtIntervalo", True)(0).Text = "25"
