@@ -23,6 +23,8 @@ Public Class frmRI_Malla
 
     Private Sub frmRI_Malla_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         g_oRegional.UpdateControlText("", Me)
+        ' The default margin in the regional decimals, as LeeNumero reads it first ("0.5" read 5 under a comma decimal).
+        txtMargen.Text = CStr(0.5)
     End Sub
 
     Private Sub frmRI_Malla_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed

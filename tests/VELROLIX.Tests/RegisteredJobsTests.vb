@@ -338,6 +338,10 @@ INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, CONECT) VALUES ('POINT ZM
             Dim t = Activa(h, "VELROLIX.Tool_RI_MallaPuntoSlope")
             Dim f = Application.OpenForms.Cast(Of Form)().Single(Function(x) x.Name = "frmRI_Malla")
             f.Controls.Find("txtSeparacion", True).Single().Text = "20"
+            Clic(h, t, 50, 30)
+            ' The default margin shrinks the plot's outline by 0.5 m; a Shift click starts again with no margin.
+            Assert.Equal(0.5, theRI_MallaForm.m_theParcelBuffer.Geometry.Envelope.XMin, 6)
+            Clic(h, t, 50, 30, 1)
             f.Controls.Find("txtMargen", True).Single().Text = "0"
             Clic(h, t, 50, 30)
             Clic(h, t, 50, 25)
