@@ -76,18 +76,20 @@ Friend Class HostWindow
         AddHandler app.CurrentToolChanged, AddressOf CurrentToolChanged
         AddHandler MapPanel.MouseMapMoved, Sub(x, y) m_coordinates.Text = String.Format("{0:0.###}  {1:0.###}", x, y)
         AddHandler MapPanel.ToolFailed, Sub(ex) Failed("Tool", ex)
+        AddHandler MapPanel.DrawFailed, Sub(ex) Failed("Draw", ex, False)
         AddHandler app.MxDocument.Map.ContentsChanged, Sub() FillLayerList()
         m_poll.Interval = 500
         AddHandler m_poll.Tick, Sub() PollCommands()
         FillLayerList()
     End Sub
 
-    Private Sub Failed(ByVal what As String, ByVal ex As Exception)
+    Private Sub Failed(ByVal what As String, ByVal ex As Exception, Optional ByVal box As Boolean = True)
         Do While TypeOf ex Is Reflection.TargetInvocationException AndAlso ex.InnerException IsNot Nothing
             ex = ex.InnerException
         Loop
         Console.Error.WriteLine("ArcMap: " & what & ": " & ex.ToString())
         m_message.Text = (what & ": " & ex.Message).Replace(vbCr, " ").Replace(vbLf, " ")
+        If box Then MessageBox.Show(Me, ex.Message, "ArcMap - " & ex.GetType().Name, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
 
     ''' <summary>File > Add Data: the items chosen in the catalog dialog become layers of the map.</summary>

@@ -24,6 +24,8 @@ Friend Class MapPanel
     Public Event MouseMapMoved(ByVal x As Double, ByVal y As Double)
     ''' <summary>A tool's handler threw.</summary>
     Public Event ToolFailed(ByVal ex As Exception)
+    ''' <summary>A handler of the map's AfterDraw threw (no box: each repaint would show it again).</summary>
+    Public Event DrawFailed(ByVal ex As Exception)
 
     Private Shared ReadOnly LayerColors As Color() = {Color.SteelBlue, Color.DarkGreen, Color.SaddleBrown, Color.Purple,
                                                       Color.DarkOrange, Color.Teal, Color.Olive, Color.Maroon, Color.DimGray}
@@ -164,7 +166,7 @@ Friend Class MapPanel
         Try
             m_map.RaiseAfterDraw(esriViewDrawPhase.esriViewGeography)
         Catch ex As Exception
-            RaiseEvent ToolFailed(ex)
+            RaiseEvent DrawFailed(ex)
         End Try
     End Sub
 
