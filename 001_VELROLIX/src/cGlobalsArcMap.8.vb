@@ -222,6 +222,7 @@ Partial Public Class cGlobalsArcMap
                 oProj.lNodes.FindAll(AddressOf oProj.FindNodoById).ForEach(Sub(i)
                                                                                oProj.CalsificaRamalsFromFlagNodes(ProjRed)
                                                                            End Sub)
+                oProj.ClasificaNodosConRamalPks()
 
 
                 NetClass_SaveTopologicalData2(oProj, ProjRed, False)

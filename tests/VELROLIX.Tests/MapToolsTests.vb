@@ -96,6 +96,9 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
         Assert.Equal("-1|0", h.Scalar("SELECT idRamalGen || '|' || FlagNode FROM Nodos WHERE IDNode='N4'"))
         Assert.Equal(-1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A3'"))
         Assert.Equal(1L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A2'"))
+        ' The nodes of branch 1 keep their branch and PK; N4 of the cleared branch has none.
+        Assert.Equal("1 200.0", h.Scalar("SELECT IDRamal || ' ' || pk FROM Nodos WHERE IDNode='N3'"))
+        Assert.Equal(-1L, h.Scalar("SELECT IDRamal FROM Nodos WHERE IDNode='N4'"))
     End Sub
 
     <Fact>
