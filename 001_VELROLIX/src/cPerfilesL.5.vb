@@ -612,7 +612,7 @@ Partial Public Class cPerfilesL
                 '************************************  Crear Nodos ************************************
                 If bPlotNodes Then
 
-                    For Each oNode As cNodos In oProjecte.lNodes.FindAll(Function(w As cNodos) w.pK > pkini And w.pK < pkfin)
+                    For Each oNode As cNodos In oProjecte.lNodes.FindAll(Function(w As cNodos) w.idRamal = Me.RamalID And w.RED = Me.Red And w.pK > pkini And w.pK < pkfin)
                         ' Only these node types are plotted; all others are skipped.
                         If oNode.TIPUS = "RES" Or
                            oNode.TIPUS = "NOD" Or
