@@ -660,7 +660,7 @@ Partial Public Class cPerfilesL
                                 Dim ElLabel As String = labelsFill(iContador)
 
                                 oPoint = New PointClass
-                                oPoint.X = oNode.pK + MargenHojas * (iPageXPK - 1) - dMargenHojasPerfilLin
+                                oPoint.X = oNode.pK + MargenHojas * (iPageXPK - 1) + dMargenHojasPerfilLin
                                 Dim Flag As Boolean = True
                                 If Flag Then
                                     oPoint.Y = HoritzontalOriginalZ + ((oNode.Z - I1) * dFactor)

@@ -158,6 +158,7 @@ Public Class cPerfilesT
                 If pF.Value(pF.Fields.FindField("ZMax")).GetType.ToString <> "System.DBNull" Then OCamada.Zmax = CDbl(pF.Value(pF.Fields.FindField("ZMax")))
                 If pF.Value(pF.Fields.FindField("VolExcavacion")).GetType.ToString <> "System.DBNull" Then OCamada.VolExcavacion = CDbl(pF.Value(pF.Fields.FindField("VolExcavacion")))
                 If pF.Value(pF.Fields.FindField("VolRelleno")).GetType.ToString <> "System.DBNull" Then OCamada.VolRelleno = CDbl(pF.Value(pF.Fields.FindField("VolRelleno")))
+                If pF.Value(pF.Fields.FindField("IDMaterial")).GetType.ToString <> "System.DBNull" Then OCamada.IDMaterial = CStr(pF.Value(pF.Fields.FindField("IDMaterial")))
 
                 pF = pFC.NextFeature
             End While

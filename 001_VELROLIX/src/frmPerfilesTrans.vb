@@ -312,11 +312,8 @@ Public Class frmPerfilesTrans
 
             oPerfilesT = OPerfil.CalculaPerfilTransversal(m_lSecTipo, oPK, False, True, FEscala)
             oPerfilesT.oSecTipo.DibujaSeccionTipo(PictureBox1, True, oPerfilesT.Titulo)
+            OPerfil.InsertaPerfilTrans(oPerfilesT, bExisteix, GetPlotTipo)
         End If
-
-        ' This also runs when the PK text is not numeric. In that case it gets an empty cPerfilesT
-        ' and bExisteix False.
-        OPerfil.InsertaPerfilTrans(oPerfilesT, bExisteix, GetPlotTipo)
 
     End Sub
 

@@ -399,6 +399,8 @@ Public Class MenuJobsTests
                     f.Controls.Find("txtDeltaPK", True)(0).Text = "25"
                     CType(f.Controls.Find("cmdPerfilesTrans", True)(0), Button).PerformClick()
                     Dim dZona1 = h.Scalar("SELECT SExcavacion FROM PerfilesTrans WHERE pk=25 AND IndexCamada=1")
+                    f.Controls.Find("cbxPK", True)(0).Text = "abc"
+                    PulsaEnPagina(f, "cmdDibujarPerfilPK")
                     f.Controls.Find("cbxPK", True)(0).Text = "82,5"
                     PulsaEnPagina(f, "cmdDibujarPerfilPK")
                     ' The sections of the branch keep their zones' own areas (the topsoil has an index of its own).
@@ -411,6 +413,9 @@ Public Class MenuJobsTests
             Assert.Equal("2:82.5", h.Scalar("SELECT group_concat(IDRamal || ':' || PK) FROM TAB_PerfilesTrans_pks"))
             Assert.Equal("0.0:1;25.0:2;50.0:3;75.0:4;82.5:5;100.0:6", h.Scalar("SELECT group_concat(pk || ':' || Orden, ';') FROM (SELECT DISTINCT pk, Orden FROM PerfilesTrans ORDER BY pk)"))
             Assert.InRange(CDbl(h.Scalar("SELECT MIN(ZMin) FROM PerfilesTrans WHERE pk=82.5")), 95.0, 110.0)
+            ' Zones 2 and 3 (materials of their own) take their own volumes between 75, 82,5 and 100.
+            Assert.Equal(4L, h.Scalar("SELECT COUNT(*) FROM PerfilesTrans b JOIN PerfilesTrans a ON a.IndexCamada = b.IndexCamada AND a.pk = (SELECT MAX(pk) FROM PerfilesTrans WHERE pk < b.pk) " &
+                                      "WHERE b.pk > 80 AND b.IndexCamada IN (2, 3) AND abs(b.VolExcavacion - (b.pk - a.pk) * (a.SExcavacion + b.SExcavacion) / 2) < 0.001"))
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
         End Try

@@ -73,8 +73,8 @@ Public Class ProfileJobsTests
 
     <Fact>
     Public Sub J04_draws_the_profiles_of_both_branches_with_the_pipe_between_the_depth_limits()
-        ' Node 2 of branch 1 (pk 100) is a model node, within the PKs of branch 2 as well.
-        Dim h As New TestHost(Sample & "UPDATE Nodos SET TIPUS = 'NOD' WHERE IDNode = '2';", Terreno())
+        ' Node 2 of branch 1 (pk 1100, 100 m from its start at 1000) is a model node, within the PKs of branch 2 as well.
+        Dim h As New TestHost(Sample & "UPDATE Nodos SET TIPUS = 'NOD' WHERE IDNode = '2'; UPDATE TAB_Ramals SET pkini = 1000 WHERE IDRamal = 1; UPDATE Nodos SET pk = pk + 1000 WHERE IDRamal = 1;", Terreno())
         Using d As New Dialogs()
             Dim f = AbreFormulario(h)
             Try
@@ -91,7 +91,7 @@ Public Class ProfileJobsTests
         For Each iRamal In {1, 2}
             Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM Perfiles_Lin WHERE Layer = 'Pipe' AND IDRamal = " & iRamal))
         Next
-        Assert.Equal("1", h.Scalar("SELECT group_concat(DISTINCT IDRamal) FROM Perfiles_PT WHERE Layer = 'Nodos'"))
+        Assert.Equal("1 POINT (100 100)", h.Scalar("SELECT group_concat(DISTINCT IDRamal || ' ' || SHAPE) FROM Perfiles_PT WHERE Layer = 'Nodos'"))
         ' Depth of the pipe under the terrain at each PK box: inside ProfTubMin..ProfTubMax (1 m..1.5 m).
         Dim sDepths = CStr(h.Scalar("SELECT group_concat(label, ' ') FROM Perfiles_Lin WHERE Layer = 'Box_Depth'"))
         Dim lDepths = sDepths.Split(" "c).Select(Function(x) Double.Parse(x.Replace(",", "."), CultureInfo.InvariantCulture)).ToList()
