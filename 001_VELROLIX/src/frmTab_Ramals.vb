@@ -110,11 +110,12 @@ Public Class frmTab_Ramals
             Next
         End With
 
+        ' A branch the table already lists keeps its one row.
+        If rTabRamals.Exists(Function(w) w.IDRamal = oTabRamal.IDRamal) Then Exit Sub
         rTabRamals.Add(oTabRamal)
         FillDGrid(rTabRamals)
 
-        ' Add throws if this IDRamal is already present, and the INSERT below is then skipped.
-        m_dicAuxIdRamalPkIni.Add(oTabRamal.IDRamal, oTabRamal.pkini)
+        m_dicAuxIdRamalPkIni(oTabRamal.IDRamal) = oTabRamal.pkini
         ' Only Red and IdRamal are written. The other columns get the next Save's values or the
         ' table defaults.
         g_oGlobalsArcGis.oWorkspace.ExecuteSQL("INSERT INTO Tab_Ramals (Red, IdRamal) VALUES (" & "'" & Replace(oTabRamal.Red, "'", "''") & "'" & ", " & oTabRamal.IDRamal & ")")
@@ -197,6 +198,8 @@ Public Class frmTab_Ramals
                     Optional bUpdataAllBD As Boolean = False,
                     Optional iOptNomRamal As Integer = 0)
         Try
+            ' The branches as they are in the network now (the flag tool may have changed them since Load).
+            m_oProjecte = New cProjecte(g_oGlobals.sConnString, m_sRed, g_oGlobals, 2, True, False, False, True, False, Nothing, False, False)
             Dim rlIdRamalsNewPK As New List(Of Integer)
             Dim oListTab_Ramals As New List(Of cTab_Ramals)
             With DataGridView1

@@ -81,11 +81,23 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
 
     <Fact>
     Public Sub J22_Tool_Ramal_flags_a_node_and_its_arcs_get_the_branch_Shift_clears_it()
-        Dim h = Muestra()
+        Dim h = Muestra("INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R1', 2, 'Norte', 500);")
         Using d As New Dialogs("2")
+            ' With the branch table (J01) open, which lists branch 2 before it has a flag.
+            h.Command("VELROLIX.cmdTab_Ramals").OnClick()
             Dim t = Activa(h, "VELROLIX.Tool_Ramal")
-            Clic(h, t, 100, 100)
-            Clic(h, t, 50, 60)
+            Try
+                Clic(h, t, 100, 100)
+                Clic(h, t, 50, 60)
+                ' A rename in the table keeps the branch and PKs the flag gave; branch 2 keeps one row.
+                Dim g = CType(theTab_RamalsForm.Controls.Find("DataGridView1", True)(0), DataGridView)
+                g.CurrentCell = g.Rows(2).Cells("Ramal")
+                g.CurrentCell.Value = "Norte 2"
+            Finally
+                theTab_RamalsForm?.Close()
+            End Try
+            Assert.Equal("Norte 2|1", h.Scalar("SELECT Ramal || '|' || COUNT(*) FROM TAB_Ramals WHERE IDRamal=2"))
+            Assert.Equal("Norte 2 500.0 600.0", h.Scalar("SELECT a.Ramal || ' ' || a.pk_ini || ' ' || n.PK FROM Arcos a, Nodos n WHERE a.IDArc='A3' AND n.IDNode='N4'"))
             ' A flag for the branch list of the long profiles (FlagNode) as well.
             Assert.Equal("2|1", h.Scalar("SELECT idRamalGen || '|' || FlagNode FROM Nodos WHERE IDNode='N4'"))
             Assert.Equal(2L, h.Scalar("SELECT IDRamal FROM Arcos WHERE IDArc='A3'"))
