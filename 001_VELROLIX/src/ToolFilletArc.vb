@@ -188,7 +188,7 @@ Public NotInheritable Class ToolFilletArc
                 ' another network.
                 If m_lPTClick.Count = 0 Then
                     m_sRed = pFeature.Value(pFeature.Fields.FindField("RED"))
-                    m_oProjecte = New cProjecte(g_oGlobals.sConnString, m_sRed, g_oGlobals, 6)
+                    m_oProjecte = New cProjecte(g_oGlobals.sConnString, m_sRed, g_oGlobals, 6, False)
                     m_oProjecte.Get_ListTabTuberias()
                     m_oAcuerdoCircular = New cTrazado.cAcuerdoCircular(g_oGlobalsArcGis, m_oProjecte)
                 End If

@@ -14,7 +14,7 @@ Partial Public Class frmRI_Malla
         If m_lLaterales.Count = 0 Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
         Try
-            Dim oProjecte As New cProjecte(g_oGlobals.sConnString, m_sRed, g_oGlobals, cProjecte.Tabla.topologia, True, False, False, True, False, Nothing, False, False)
+            Dim oProjecte As New cProjecte(g_oGlobals.sConnString, m_sRed, g_oGlobals, cProjecte.Tabla.topologia, False, False, False, True, False, Nothing, False, False)
             Dim n As Integer = 0
             For Each pLateral As IPolyline In m_lLaterales
                 Dim lNodes As List(Of cNodos) = Nothing

@@ -222,7 +222,6 @@ Partial Module modGIS_Editor
 
             ' partimos la geometria empleando como puntos de corte los vertices del multipunto
             enumSplitPoint = oPloyline2.SplitAtPoints(sta, False, True, -1)
-            If Not enumSplitPoint.SplitHappened Then Return False
 
             oGC = oPloyline2
 

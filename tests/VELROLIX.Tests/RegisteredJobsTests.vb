@@ -333,10 +333,10 @@ INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R3', 2, 'Quebrado',
  INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, IDRamal, CONECT) VALUES ('POINT ZM (0 70 98 NaN)', '4', 'NOD', 'R1', 0, 70, 98, 30, 1, 'SI');
 INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN, CONECT) VALUES ('LINESTRING Z (0 0 100, 0 70 98)', '3', '1', '4', 'R', 'R1', 1, 'PE200', 200, 'SI'),
  ('LINESTRING Z (50 5 99, 50 65 99)', '5', '11', '12', 'R', '?', 1, 'PE63', 63, 'NO'),
- ('LINESTRING Z (80 5 99, 80 65 99)', '6', '13', '14', 'R', '?', 1, 'PE63', 63, 'NO');
+ ('LINESTRING Z (80 5 99, 80 25.42 99)', '6', '13', '15', 'R', '?', 1, 'PE63', 63, 'NO'), ('LINESTRING Z (80 25.42 99, 80 65 99)', '4', '15', '14', 'R', '?', 1, 'PE63', 63, 'NO');
 INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, CONECT) VALUES ('POINT ZM (50 5 99 NaN)', '11', 'NOD', '?', 50, 5, 99, 'NO'),
  ('POINT ZM (50 65 99 NaN)', '12', 'NOD', '?', 50, 65, 99, 'NO'), ('POINT ZM (80 5 99 NaN)', '13', 'NOD', '?', 80, 5, 99, 'NO'),
- ('POINT ZM (80 65 99 NaN)', '14', 'NOD', '?', 80, 65, 99, 'NO');")
+ ('POINT ZM (80 65 99 NaN)', '14', 'NOD', '?', 80, 65, 99, 'NO'), ('POINT ZM (80 25.42 99 NaN)', '15', 'NOD', '?', 80, 25.42, 99, 'NO');")
         Using d As New Dialogs()
             Dim t = Activa(h, "VELROLIX.Tool_RI_MallaPuntoSlope")
             Dim f = Application.OpenForms.Cast(Of Form)().Single(Function(x) x.Name = "frmRI_Malla")
@@ -348,17 +348,32 @@ INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, CONECT) VALUES ('POINT ZM
             f.Controls.Find("txtMargen", True).Single().Text = "0"
             Clic(h, t, 50, 30)
             Clic(h, t, 50, 25)
-            Clic(h, t, 80, 25)
+            Clic(h, t, 65, 25)
             Assert.Equal("Parcela P1 (R1)", f.Controls.Find("lblParcela", True).Single().Text)
             t.OnKeyDown(Keys.Enter, 0)
             Assert.Equal("2 laterales insertados", f.Controls.Find("lblParcela", True).Single().Text)
+            ' In P2 laterals at 45 degrees: the one from the end node (100 25) of the lateral at y 25 meets no pipe, the others touch nothing.
+            Clic(h, t, 150, 30)
+            Clic(h, t, 100, 25)
+            Clic(h, t, 110, 35)
+            t.OnKeyDown(Keys.Enter, 0)
+            Assert.Equal("1 laterales insertados", f.Controls.Find("lblParcela", True).Single().Text)
             f.Close()
+            ' J53 on the bend of the network at that node.
+            t = Activa(h, "VELROLIX.ToolFilletArc")
+            Clic(h, t, 90, 25)
+            Clic(h, t, 110, 35)
+            Assert.Empty(d.Seen)
+            Application.OpenForms.Cast(Of Form)().Single(Function(x) x.Name = "frmSetRadioCurvatura").Close()
         End Using
         ' Laterals at y 25 and 45 (20 m apart, along 0 degrees) from the pipe at x 0 to the plot's edge at x 100 in open
-        ' ground, cut where they cross the '?' pipes (x 50, 80): three pipes each, their whole length.
-        Assert.Equal(6L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6"))
-        Assert.Equal(200.0, CDbl(h.Scalar("SELECT SUM(Length_3D) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6")), 3)
-        Assert.Equal(8L, h.Scalar("SELECT COUNT(*) FROM Nodos WHERE Y IN (25, 45) AND X IN (0, 50, 80, 100)"))
+        ' ground, cut where they cross the '?' pipes (x 50, 80; at y 25 the node 15 0.42 m off): three pipes each, their
+        ' whole length; in P2 one pipe of 35·√2 m from (100 25), its end node the only node more.
+        Assert.Equal(7L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6"))
+        Assert.Equal(200 + 35 * Math.Sqrt(2), CDbl(h.Scalar("SELECT SUM(Length_3D) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6")), 3)
+        Assert.Equal(2L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE '15' IN (NINI, NFIN) AND RED = 'R1'"))
+        Assert.Equal(17L, h.Scalar("SELECT COUNT(*) FROM Nodos"))
+        Assert.Equal(2L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE (SELECT IDNode FROM Nodos WHERE X = 100 AND Y = 25) IN (NINI, NFIN)"))
     End Sub
 
 End Class
