@@ -60,8 +60,8 @@ Public Class cTab_SeccionesTipo
 
 
     ''' <summary>
-    ''' Copy constructor. Both lists are shared with aSecTipo rather than copied, so editing one
-    ''' section's materials or zones changes the other's. booH2Fija, SeccionGlobal, EixPointF,
+    ''' Copy constructor. The materials are copied; the zones (lCamadas) are shared with aSecTipo,
+    ''' so editing one section's zones changes the other's. booH2Fija, SeccionGlobal, EixPointF,
     ''' Marcoglobal and LTopoZanjaReal are not copied. Passing Nothing gives an instance with the
     ''' defaults.
     ''' </summary>
@@ -82,7 +82,7 @@ Public Class cTab_SeccionesTipo
             .LTotalMax = aSecTipo.LTotalMax
             .lCamadas = aSecTipo.lCamadas
 
-            .lMateriales = aSecTipo.lMateriales
+            .lMateriales = New List(Of String)(aSecTipo.lMateriales)
             .HCorteMat1 = aSecTipo.HCorteMat1
             .HCorteMat2 = aSecTipo.HCorteMat2
             .HCorteMat3 = aSecTipo.HCorteMat3

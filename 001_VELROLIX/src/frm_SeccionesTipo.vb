@@ -115,18 +115,22 @@ Public Class frm_SeccionesTipo
     End Sub
     ''' <summary>
     ''' Raises m_bIsLoading while the grid is rebound. The source is cleared first so the grid picks
-    ''' up items added to or removed from the list. A selectedRow below 0 leaves m_oSecTipo
-    ''' unchanged.
+    ''' up items added to or removed from the list, and its position is refreshed (after a removal
+    ''' Mono's grid took its current row past the list's end). The selected row becomes the current
+    ''' one and its type is shown in the boxes. A selectedRow below 0 leaves m_oSecTipo unchanged.
     ''' </summary>
     Private Sub FillDGrid(ByVal selectedRow As Integer)
         m_bIsLoading = True
         DataGridView1.DataSource = Nothing
+        CType(BindingContext(m_lSecTipo), CurrencyManager).Refresh()
         DataGridView1.DataSource = m_lSecTipo
         DataGridView1.Columns(0).Width = 20
         DataGridView1.Columns(1).Width = 180
         If selectedRow >= 0 Then
+            DataGridView1.CurrentCell = DataGridView1.Rows(selectedRow).Cells(0)
             DataGridView1.Rows(selectedRow).Selected = True
             m_oSecTipo = m_lSecTipo(selectedRow)
+            FillForm(m_oSecTipo)
         End If
         m_bIsLoading = False
     End Sub
@@ -218,7 +222,7 @@ Public Class frm_SeccionesTipo
     ''' <summary>
     ''' Reloads the list from its source, discarding unsaved edits, and selects the first row.
     ''' </summary>
-    Private Sub cmdCancelar_Click(sender As Object, e As EventArgs)
+    Private Sub cmdCancelar_Click(sender As Object, e As EventArgs) Handles cmdCancelar.Click
         Dim sTmp As New cTab_SeccionesTipo
         m_lSecTipo = sTmp.GetListOfSeccionesTipo(True)
         FillDGrid(0)

@@ -238,18 +238,37 @@ Public Class MenuJobsTests
         Dim h = Host()
         h.Execute("INSERT INTO Tab_SeccionesTipo (ID, Nom, DExtmm, HTotal, BaseCama, SobreAnchoBase, Alfa, Recobrimento, HCambioTalude, HTVegetal, SobreAnchoTV, PendTalud1, PendTalud2, LTotalMax, H1Extra, H3Corte, Mat1, Mat2, Mat3, Mat4, H2Fija, ComputaV0, ComputaV1, ComputaV2, ComputaV3) VALUES " &
                   "(1, 'Tierra', 200, 1.5, 0.1, 0.2, 60, 0.3, 1, 0.2, 0.5, 1, 1, 10, 0.1, 0.5, '0', '1', '2', '3', 0, 1, 1, 1, 1), (2, 'Roca', 300, 1.2, 0.1, 0.2, 80, 0.3, 1, 0.2, 0.5, 5, 5, 8, 0.1, 0.5, NULL, NULL, NULL, NULL, 0, 1, 0, 0, 0)")
+        Dim sTipos = "SELECT group_concat(ID || ':' || ifnull(Nom, '') || ':' || CAST(DExtmm AS INT) || ':' || Mat1, ';') FROM (SELECT * FROM Tab_SeccionesTipo ORDER BY ID)"
         Using d As New Dialogs()
             h.Command("VELROLIX.cmdTab_SeccionTipo").OnClick()
             Dim f = theSeccionesTipoForm
+            Dim Box = Function(s As String) f.Controls.Find(s, True)(0)
+            Dim Pulsa = Sub(s As String) CType(Box(s), Button).PerformClick()
+            Dim Teclea = Sub(s As String, v As String)
+                             Box(s).Text = v
+                             GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Box(s), {New KeyEventArgs(Keys.D0)})
+                         End Sub
             Try
-                CType(f.Controls.Find("cmdAdd", True)(0), Button).PerformClick()
-                CType(f.Controls.Find("cmdDibujar", True)(0), Button).PerformClick()
-                CType(f.Controls.Find("cmdGuardar", True)(0), Button).PerformClick()
+                ' The boxes show the selected type: Roca on opening (by name), the new type 3 after "+" (a key there
+                ' changes type 3 only), Tierra after "-" removes type 3, Roca again after Cancelar drops an edit.
+                Assert.Equal("300", Box("txtDN").Text)
+                Pulsa("cmdAdd")
+                Teclea("txtMat1", "9")
+                Pulsa("cmdDibujar")
+                Pulsa("cmdGuardar")
+                Assert.Equal("1:Tierra:200:0;2:Roca:300:0;3::300:9", h.Scalar(sTipos))
+                Pulsa("cmdRemove")
+                Teclea("txtDN", "250")
+                Pulsa("cmdGuardar")
+                Teclea("txtDN", "999")
+                Pulsa("cmdCancelar")
+                Assert.Equal("300", Box("txtDN").Text)
+                Pulsa("cmdGuardar")
             Finally
                 f.Close()
             End Try
         End Using
-        Assert.Equal("1:Tierra;2:Roca;3:", h.Scalar("SELECT group_concat(ID || ':' || ifnull(Nom, ''), ';') FROM (SELECT * FROM Tab_SeccionesTipo ORDER BY ID)"))
+        Assert.Equal("1:Tierra:250:0;2:Roca:300:0", h.Scalar(sTipos))
     End Sub
 
     <Fact>
