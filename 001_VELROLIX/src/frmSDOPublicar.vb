@@ -180,7 +180,7 @@ Public Class frmSDOPublicar
             ' Checkboxes! Se gestiona en el mousedown. No se hace nada por aquí.
         Else
             ' pks. Cuando salga de pki o pkf para aqui y sincronizo 1
-            If dgridSDOPublicar.SelectedCells.Count = 1 Then
+            If dgridSDOPublicar.SelectedCells.Count <= 1 Then
                 Dim idRamal As Integer = dgridSDOPublicar.CurrentRow.Cells("idRamal").Value
                 SyncSDOPublica()
                 refrescaMapa(idRamal)

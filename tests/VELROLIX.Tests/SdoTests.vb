@@ -202,6 +202,13 @@ Partial Public Class SdoTests
             Assert.Equal({100.5, 120.0}, {oPub.pki, oPub.pkf})
             Assert.Equal({"E01-VEN|NO"}, SdoRows(oHost, "SELECT tag, publicar FROM Estaciones_SDO WHERE idramal = 1").ToArray())
             Assert.Equal({"1|SI"}, SdoRows(oHost, "SELECT idramal, publicar FROM Ejes_ZM_SDO").ToArray())
+            ' "abc" in pk fin: the grid does not let the cell go; corrected to "160", it is applied when the cell is left.
+            g.CurrentCell = g.Rows(0).Cells("pkf")
+            For Each s In {"abc", "160"}
+                g.EditingControl.Text = s
+                g.CurrentCell = g.Rows(0).Cells("pki")
+            Next
+            Assert.Equal({"E01-VEN|SI"}, SdoRows(oHost, "SELECT tag, publicar FROM Estaciones_SDO WHERE idramal = 1").ToArray())
         Finally
             oForm.Hide()
         End Try
