@@ -406,7 +406,9 @@ Public Class frmTuberias
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         ' Reloads the grid from the database, discarding unsaved edits but keeping the checklist
-        ' ticks.
+        ' ticks. The columns go first, with them every row: Mono's grid keeps a last row that is not its
+        ' placeholder (left there by Tab or Return) through a new source, with the cells of the Utilisar column alone.
+        DataGridView1.Columns.Clear()
         FillTuberiasForm(strwhereclause, False)
     End Sub
 
@@ -444,6 +446,16 @@ Public Class frmTuberias
         ' goes into its row at once (.NET commits it when the row is left).
         BindingContext(DataGridView1.DataSource).EndCurrentEdit()
 
+    End Sub
+
+    Private Sub DataGridView1_DataBindingComplete(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs) Handles DataGridView1.DataBindingComplete
+        ' Mono's grid keeps its new-row mode (entered when Tab or Return leaves the last row) across a new data
+        ' source and takes the source's last row for its new row (a reload by Cancelar showed the last pipe empty):
+        ' an edit cancelled on the last row while binding ends that mode.
+        If DataGridView1.RowCount = 0 Then Return
+        DataGridView1.CurrentCell = DataGridView1.Rows(DataGridView1.RowCount - 1).Cells(0)
+        DataGridView1.CancelEdit()
+        BindingContext(DataGridView1.DataSource).Position = 0
     End Sub
 
     Private Sub cbxMat_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)

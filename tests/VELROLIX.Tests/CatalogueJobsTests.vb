@@ -67,6 +67,9 @@ Public Class CatalogueJobsTests
                 GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Tab})
                 TestHost.Pulsa(theTab_GoterosForm, "cmdGuardar")
                 Assert.Equal(145L, CLng(oHost.Scalar("SELECT C_HW FROM TAB_Goteros")))
+                ' Cancelar there (the current cell on the new row) shows the stored dripper again, and the saves below keep it.
+                TestHost.Pulsa(theTab_GoterosForm, "cmdCancelar")
+                Assert.Equal("M1", CStr(g.Rows(0).Cells("Modelo").Value))
                 Dim lCells() As Object = {"Modelo", "M2", "Qn", "2.2", "Dinterior", "20", "Fabricante", "F", "Ks", "1",
                                           "DN", "20", "PN", "10", "PMin", "5", "PMax", "40", "Rugosidad", "1", "C_HW", "150"}
                 AddRow(g, lCells)
@@ -123,6 +126,11 @@ Public Class CatalogueJobsTests
                 ' A pipe stored in use shows its "Utilizar" box ticked (the box shows a Boolean only).
                 Assert.Equal(Of Object)(True, g.Rows(1).Cells("Utilisar").Value)
                 Assert.Equal(New Object() {"PE", "PVC"}, theTuberiasForm.chkMat.Items.Cast(Of Object).ToArray())
+                ' An edit of the last pipe left with Return, then Cancelar: the stored pipes are shown again.
+                g.CurrentCell = g.Rows(1).Cells("Peso") : g.BeginEdit(True) : g.EditingControl.Text = "8"
+                GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Enter})
+                TestHost.Pulsa(theTuberiasForm, "Button2")
+                Assert.Equal({"110_(PVC-10)", "160_(PE-6)", Nothing}, g.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("Referencia").Value)))
                 ' A new pipe typed cell by cell with Tab, out of its row too (Mono's grid keeps an empty new row there), whose
                 ' "Utilizar" cell was left empty: it is stored as not in use, the empty row not at all.
                 g.CurrentCell = g.Rows(g.RowCount - 1).Cells("Material")
