@@ -516,8 +516,10 @@ Public Class frmTuberias
                     For j = 0 To DataGridView1.Rows.Count - 1
                         If listMAT.Contains(.Rows(j).Cells("Material").Value) Or listPN.Contains(.Rows(j).Cells("PN").Value) Or listDN.Contains(.Rows(j).Cells("DN").Value) Then
                             ' The row holding the current cell cannot be hidden, so the current
-                            ' cell is cleared first.
+                            ' cell is cleared first; nor can the row at the currency manager's position,
+                            ' which that leaves in place: it goes to another visible row.
                             .CurrentCell = Nothing
+                            If BindingContext(.DataSource).Position = j Then BindingContext(.DataSource).Position = .Rows.Cast(Of DataGridViewRow)().First(Function(r) r.Visible AndAlso Not r.IsNewRow AndAlso r.Index <> j).Index
                             .Rows(j).Visible = False
 
                         Else

@@ -131,6 +131,12 @@ Public Class CatalogueJobsTests
                 GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Enter})
                 TestHost.Pulsa(theTuberiasForm, "Button2")
                 Assert.Equal({"110_(PVC-10)", "160_(PE-6)", Nothing}, g.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("Referencia").Value)))
+                ' Unticking DN 110, the pipe at the grid's position, hides it; ticking it shows it again.
+                theTuberiasForm.chkDN.SetItemChecked(0, False) : theTuberiasForm.chkDN.SelectedIndex = 0
+                Assert.False(g.Rows(0).Visible)
+                theTuberiasForm.chkDN.SetItemChecked(0, True) : theTuberiasForm.chkDN.SelectedIndex = 1
+                Assert.True(g.Rows(0).Visible)
+                Assert.Empty(oDlg.Seen)
                 ' A new pipe typed cell by cell with Tab, out of its row too (Mono's grid keeps an empty new row there), whose
                 ' "Utilizar" cell was left empty: it is stored as not in use, the empty row not at all.
                 g.CurrentCell = g.Rows(g.RowCount - 1).Cells("Material")
