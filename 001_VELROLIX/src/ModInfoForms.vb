@@ -6,7 +6,8 @@ Imports ESRI.ArcGIS.Geometry
 ''' <summary>
 ''' Helpers of the information forms of the node/arc tool (frmSetPmin, frmTuberiasInfo, frmEB,
 ''' frmVRP, frmNodeInfo2, frmBalsas, frmInfoHid, frmNodoRedFicticia): read a field of a row as
-''' text, write a text back in the field's own type, and show or save a row as a grid of fields.
+''' text, write a text back in the field's own type, and show or save a row as a grid of fields;
+''' and, for the catalogue grids (frmTab_Goteros, frmTuberias), end Mono's new-row mode after a rebind.
 ''' </summary>
 Module ModInfoForms
 
@@ -88,6 +89,18 @@ Module ModInfoForms
             If sNew <> GetFieldText(oRow, sField) Then SetFieldText(oRow, sField, sNew)
         Next
         oRow.Store()
+    End Sub
+
+    ''' <summary>
+    ''' Mono's grid keeps its new-row mode (entered when Tab or Return leaves the last row) across a new data
+    ''' source and takes the source's last row for its new row (a reload by Cancelar showed the last row empty,
+    ''' and a Guardar then deleted it): an edit cancelled on the last row while binding ends that mode.
+    ''' </summary>
+    Public Sub EndGridNewRowMode(ByVal dgv As DataGridView)
+        If dgv.RowCount = 0 Then Return
+        dgv.CurrentCell = dgv.Rows(dgv.RowCount - 1).Cells(0)
+        dgv.CancelEdit()
+        dgv.BindingContext(dgv.DataSource).Position = 0
     End Sub
 
     ''' <summary>The node of the legacy nodes class (g_NodFClass) with this IDNode; Nothing if none.</summary>

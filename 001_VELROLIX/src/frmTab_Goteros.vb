@@ -289,13 +289,7 @@ Public Class frmTab_Goteros
     End Sub
 
     Private Sub DataGridView1_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles DataGridView1.DataBindingComplete
-        ' Mono's grid keeps its new-row mode (entered when Tab or Return leaves the last row) across a new data
-        ' source and takes the source's last row for its new row (Cancelar showed the last dripper empty and a
-        ' Guardar then deleted it): an edit cancelled on the last row while binding ends that mode.
-        If DataGridView1.RowCount = 0 Then Return
-        DataGridView1.CurrentCell = DataGridView1.Rows(DataGridView1.RowCount - 1).Cells(0)
-        DataGridView1.CancelEdit()
-        BindingContext(DataGridView1.DataSource).Position = 0
+        EndGridNewRowMode(DataGridView1)
     End Sub
 
     Private Sub DataGridView1_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellContentClick

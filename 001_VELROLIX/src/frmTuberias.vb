@@ -449,13 +449,7 @@ Public Class frmTuberias
     End Sub
 
     Private Sub DataGridView1_DataBindingComplete(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs) Handles DataGridView1.DataBindingComplete
-        ' Mono's grid keeps its new-row mode (entered when Tab or Return leaves the last row) across a new data
-        ' source and takes the source's last row for its new row (a reload by Cancelar showed the last pipe empty):
-        ' an edit cancelled on the last row while binding ends that mode.
-        If DataGridView1.RowCount = 0 Then Return
-        DataGridView1.CurrentCell = DataGridView1.Rows(DataGridView1.RowCount - 1).Cells(0)
-        DataGridView1.CancelEdit()
-        BindingContext(DataGridView1.DataSource).Position = 0
+        EndGridNewRowMode(DataGridView1)
     End Sub
 
     Private Sub cbxMat_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
