@@ -266,6 +266,8 @@ Public Class frmSDOPublicar
                         reply2 = MsgBox("Desea asignar un mismo valor a todos los registros seleccionados?", MsgBoxStyle.YesNo)
                         If reply2 = MsgBoxResult.Yes Then
                             Dim val As String = InputBox("Introduzca Valor.", "SIGOPRAM")
+                            ' The clicked cell is already in edit with its old text, which would come back over the value.
+                            dgrid.CancelEdit()
                             For Each row As DataGridViewRow In selected
                                 If row.Visible Then row.Cells(e.ColumnIndex).Value = val
                             Next

@@ -177,13 +177,16 @@ Partial Public Class SdoTests
             ' The user ticks "publicar", unticks "Hidrantes", ticks "Arquetas" and clicks the pk fin cell: each change
             ' reaches the branch's classes at once, as the grid shows it.
             Dim g = oForm.dgridSDOPublicar
+            Dim ClickCell = Sub(sCol As String, iRow As Integer)
+                                Dim r = g.GetCellDisplayRectangle(g.Columns(sCol).Index, iRow, False)
+                                Dim e As New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
+                                For Each sOn In {"OnMouseDown", "OnMouseUp", "OnMouseClick"}
+                                    GetType(Control).GetMethod(sOn, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {e})
+                                Next
+                            End Sub
             Using oDlg As New Dialogs()
                 For Each sCol In {"publicar", "Hidrantes", "arquetas", "pkf"}
-                    Dim r = g.GetCellDisplayRectangle(g.Columns(sCol).Index, 0, False)
-                    Dim e As New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
-                    For Each sOn In {"OnMouseDown", "OnMouseUp", "OnMouseClick"}
-                        GetType(Control).GetMethod(sOn, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {e})
-                    Next
+                    ClickCell(sCol, 0)
                 Next
                 Assert.Equal({True, False, True}, {"publicar", "Hidrantes", "arquetas"}.Select(Function(c) CBool(g.Rows(0).Cells(c).EditedFormattedValue)).ToArray())
                 Assert.Equal({"H1|NO"}, SdoRows(oHost, "SELECT tag_estacio, publicar FROM Hidrantes_SDO").ToArray())
@@ -209,6 +212,23 @@ Partial Public Class SdoTests
                 g.CurrentCell = g.Rows(0).Cells("pki")
             Next
             Assert.Equal({"E01-VEN|SI"}, SdoRows(oHost, "SELECT tag, publicar FROM Estaciones_SDO WHERE idramal = 1").ToArray())
+            ' Branch 2 with works key OB02 and flag root N4: the wizard opened again lists both. Row 1's "publicar" ticked,
+            ' both rows selected, pk fin of row 1 clicked: one value for all (Yes, "20,5"), the clicked row too, which keeps
+            ' it when its "Hidrantes" box syncs it: branch 1's earthworks PPIs published to pk 20,5 only (pk 10).
+            oForm.Close()
+            oHost.Execute("UPDATE TAB_Ramals SET clave_obra = 'OB02' WHERE IDRamal = 2; UPDATE Nodos SET TipusNodeId = 17 WHERE IDNode = 'N4'")
+            Click(oHost, "VELROLIX.cmdGridPublica")
+            oForm = theSDOPublicarForm
+            g = oForm.dgridSDOPublicar
+            ClickCell("publicar", 0)
+            g.Rows(0).Selected = True
+            g.Rows(1).Selected = True
+            Using New Dialogs(DialogResult.Yes, "20,5")
+                ClickCell("pkf", 0)
+            End Using
+            ClickCell("Hidrantes", 0)
+            Assert.Equal({"20,5", "20,5"}, {CStr(g.Rows(0).Cells("pkf").Value), CStr(g.Rows(1).Cells("pkf").Value)})
+            Assert.Equal({"10"}, SdoRows(oHost, "SELECT pk FROM MovTerras_SDO WHERE idramal = 1 AND publicar = 'SI'").ToArray())
         Finally
             oForm.Hide()
         End Try
