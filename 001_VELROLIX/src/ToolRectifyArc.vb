@@ -148,7 +148,7 @@ Public NotInheritable Class ToolRectifyArc
         ' the pipe clicked. The second point's arc is looked up in that same project.
         If m_lPTClick.Count = 0 Then
           m_sRed = pFeat.Value(pFeat.Fields.FindField("RED"))
-          m_oProjecte = New cProjecte(g_oGlobals.sConnString, m_sRed, g_oGlobals, 6, True, False, False, True, False, Nothing, False, False)
+          m_oProjecte = New cProjecte(g_oGlobals.sConnString, m_sRed, g_oGlobals, 6, False, False, False, True, False, Nothing, False, False)
           m_oProjecte.Get_ListTabTuberias()
           m_oAcuerdoRecto = New cTrazado.cAcuerdoRecto(g_oGlobalsArcGis, m_oProjecte)
         End If

@@ -368,9 +368,9 @@ Partial Module modGIS_Editor
     ''' Checks a drawn line before it is inserted in the network: the project node at each end
     ''' (oStartNode, oEndNode: an empty node, IDNode Nothing, when there is none) and the arc each end
     ''' lies on (oFirstArc, oLastArc). A line that touches the network only at its end was drawn
-    ''' against the flow: bEsReves is True and the ends are swapped. Returns the new arc (its network
-    ''' and its type from the types of its end nodes, GetArcTipus), or Nothing when the line touches
-    ''' no node or arc of the project.
+    ''' against the flow: bEsReves is True and the ends are swapped. Returns the new arc (its network,
+    ''' that of its start or the project's when that is "?", and its type from the types of its end
+    ''' nodes, GetArcTipus), or Nothing when the line touches no node or arc of the project.
     ''' </summary>
     Public Function GetInsertTramoArcTipus(ByVal oLine As IPolyline, ByVal oProj As cProjecte, ByRef bEsReves As Boolean, ByRef oStartNode As cNodos,
                                            ByRef oEndNode As cNodos, ByRef oFirstArc As cArcos, ByRef oLastArc As cArcos) As cArcos
@@ -391,6 +391,7 @@ Partial Module modGIS_Editor
         End If
         Dim oArc As New cArcos
         oArc.RED = IIf(oStartNode.IDNode IsNot Nothing, oStartNode.RED, IIf(oFirstArc IsNot Nothing, oFirstArc?.RED, oProj.sRED))
+        If oArc.RED = "?" Then oArc.RED = oProj.sRED
         Dim sStd As String = ""
         Dim sTipoIni As String = IIf(oStartNode.IDNode IsNot Nothing, oStartNode.TIPUS, "NOD")
         Dim sTipoFin As String = IIf(oEndNode.IDNode IsNot Nothing, oEndNode.TIPUS, "NOD")

@@ -266,7 +266,9 @@ INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R3', 2, 'Quebrado',
 
     <Fact>
     Public Sub J54_ToolRectifyArc_joins_two_points_of_a_branch_in_a_straight_line()
-        Dim h = Muestra(QUEBRADO)
+        ' As after a J61 mesh: a lateral of R3 from N14 ends at a '?' node.
+        Dim h = Muestra(QUEBRADO & "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z) VALUES ('POINT ZM (250 -100 97 NaN)', '21', 'NOD', '?', 250, -100, 97);
+INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, CONECT) VALUES ('LINESTRING Z (250 -150 97, 250 -100 97)', '21', '14', '21', 'R', 'R3', 'SI');")
         Using d As New Dialogs(DialogResult.OK)
             Dim t = Activa(h, "VELROLIX.ToolRectifyArc")
             Clic(h, t, 50, -200)
@@ -336,7 +338,8 @@ INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, 
  ('LINESTRING Z (80 5 99, 80 25.42 99)', '6', '13', '15', 'R', '?', 1, 'PE63', 63, 'NO'), ('LINESTRING Z (80 25.42 99, 80 65 99)', '4', '15', '14', 'R', '?', 1, 'PE63', 63, 'NO');
 INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, CONECT) VALUES ('POINT ZM (50 5 99 NaN)', '11', 'NOD', '?', 50, 5, 99, 'NO'),
  ('POINT ZM (50 65 99 NaN)', '12', 'NOD', '?', 50, 65, 99, 'NO'), ('POINT ZM (80 5 99 NaN)', '13', 'NOD', '?', 80, 5, 99, 'NO'),
- ('POINT ZM (80 65 99 NaN)', '14', 'NOD', '?', 80, 65, 99, 'NO'), ('POINT ZM (80 25.42 99 NaN)', '15', 'NOD', '?', 80, 25.42, 99, 'NO');")
+ ('POINT ZM (80 65 99 NaN)', '14', 'NOD', '?', 80, 65, 99, 'NO'), ('POINT ZM (80 25.42 99 NaN)', '15', 'NOD', '?', 80, 25.42, 99, 'NO');
+INSERT INTO Parcelas (SHAPE, ID_PAR, RED) VALUES ('POLYGON ((10 65, 10 100, 100 100, 100 65, 10 65))', 'P3', 'R1');")
         Using d As New Dialogs()
             Dim t = Activa(h, "VELROLIX.Tool_RI_MallaPuntoSlope")
             Dim f = Application.OpenForms.Cast(Of Form)().Single(Function(x) x.Name = "frmRI_Malla")
@@ -358,6 +361,13 @@ INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, CONECT) VALUES ('POINT ZM
             Clic(h, t, 110, 35)
             t.OnKeyDown(Keys.Enter, 0)
             Assert.Equal("1 laterales insertados", f.Controls.Find("lblParcela", True).Single().Text)
+            ' In P3 laterals at 90 degrees, 30 m apart, from the '?' nodes 12 and 14 (x 50, 80) on its edge; the one at x 20 touches nothing.
+            f.Controls.Find("txtSeparacion", True).Single().Text = "30"
+            Clic(h, t, 50, 80)
+            Clic(h, t, 50, 65)
+            Clic(h, t, 50, 90)
+            t.OnKeyDown(Keys.Enter, 0)
+            Assert.Equal("2 laterales insertados", f.Controls.Find("lblParcela", True).Single().Text)
             f.Close()
             ' J53 on the bend of the network at that node.
             t = Activa(h, "VELROLIX.ToolFilletArc")
@@ -368,11 +378,14 @@ INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, CONECT) VALUES ('POINT ZM
         End Using
         ' Laterals at y 25 and 45 (20 m apart, along 0 degrees) from the pipe at x 0 to the plot's edge at x 100 in open
         ' ground, cut where they cross the '?' pipes (x 50, 80; at y 25 the node 15 0.42 m off): three pipes each, their
-        ' whole length; in P2 one pipe of 35·√2 m from (100 25), its end node the only node more.
-        Assert.Equal(7L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6"))
-        Assert.Equal(200 + 35 * Math.Sqrt(2), CDbl(h.Scalar("SELECT SUM(Length_3D) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6")), 3)
+        ' whole length; in P2 one pipe of 35·√2 m from (100 25), its end node the only node more; in P3 two R1 pipes of
+        ' 35 m from nodes 12 and 14, with their end nodes.
+        Assert.Equal(9L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6"))
+        Assert.Equal(270 + 35 * Math.Sqrt(2), CDbl(h.Scalar("SELECT SUM(Length_3D) FROM Arcos WHERE CAST(IDArc AS INTEGER) > 6")), 3)
         Assert.Equal(2L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE '15' IN (NINI, NFIN) AND RED = 'R1'"))
-        Assert.Equal(17L, h.Scalar("SELECT COUNT(*) FROM Nodos"))
+        Assert.Equal(2L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE NINI IN ('12', '14') AND RED = 'R1'"))
+        Assert.Equal(19L, h.Scalar("SELECT COUNT(*) FROM Nodos"))
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Nodos WHERE IDNode NOT IN (SELECT NINI FROM Arcos UNION SELECT NFIN FROM Arcos)"))
         Assert.Equal(2L, h.Scalar("SELECT COUNT(*) FROM Arcos WHERE (SELECT IDNode FROM Nodos WHERE X = 100 AND Y = 25) IN (NINI, NFIN)"))
     End Sub
 
