@@ -460,10 +460,11 @@ Public Class cTab_SeccionesTipo
         Dim myHatchBrushAux As Drawing2D.HatchBrush
 
 
-        ' CreateGraphics draws straight onto the control, so the picture is lost when the
-        ' PictureBox repaints and must be drawn again by calling this.
-        Dim e As Graphics = aPictureBox.CreateGraphics()
-        aPictureBox.CreateGraphics().Clear(aPictureBox.BackColor)
+        ' The section is drawn into a new image of the PictureBox, which keeps it through every
+        ' repaint of the box (under Mono a click on the form or a list dropped over it repaints it).
+        aPictureBox.Image = New Bitmap(aPictureBox.Width, aPictureBox.Height)
+        Dim e As Graphics = Graphics.FromImage(aPictureBox.Image)
+        e.Clear(aPictureBox.BackColor)
 
         '"Create solid brushes."
         Dim blueBrush As New SolidBrush(Color.Blue)

@@ -159,7 +159,7 @@ Public Class frmPerfilesTrans
                 ' The cursor is released at once so it does not keep the feature class open.
                 If Not m_oFCursor Is Nothing AndAlso IsComObject(m_oFCursor) Then FinalReleaseComObject(m_oFCursor)
             Else
-                PictureBox1.CreateGraphics.Clear(PictureBox1.BackColor)
+                PictureBox1.Image = Nothing
             End If
 
         End If

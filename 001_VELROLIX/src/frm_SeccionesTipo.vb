@@ -117,7 +117,8 @@ Public Class frm_SeccionesTipo
     ''' Raises m_bIsLoading while the grid is rebound. The source is cleared first so the grid picks
     ''' up items added to or removed from the list, and its position is refreshed (after a removal
     ''' Mono's grid took its current row past the list's end). The selected row becomes the current
-    ''' one and its type is shown in the boxes. A selectedRow below 0 leaves m_oSecTipo unchanged.
+    ''' one and its type is shown in the boxes and drawn. A selectedRow below 0 leaves m_oSecTipo
+    ''' unchanged.
     ''' </summary>
     Private Sub FillDGrid(ByVal selectedRow As Integer)
         m_bIsLoading = True
@@ -126,11 +127,14 @@ Public Class frm_SeccionesTipo
         DataGridView1.DataSource = m_lSecTipo
         DataGridView1.Columns(0).Width = 20
         DataGridView1.Columns(1).Width = 180
+        ' Mono's grid binds the columns of a List read-only; the name is typed in its cell.
+        DataGridView1.Columns(1).ReadOnly = False
         If selectedRow >= 0 Then
             DataGridView1.CurrentCell = DataGridView1.Rows(selectedRow).Cells(0)
             DataGridView1.Rows(selectedRow).Selected = True
             m_oSecTipo = m_lSecTipo(selectedRow)
             FillForm(m_oSecTipo)
+            cmdDibujar_Click(Nothing, Nothing)
         End If
         m_bIsLoading = False
     End Sub

@@ -248,16 +248,32 @@ Public Class MenuJobsTests
                              Box(s).Text = v
                              GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Box(s), {New KeyEventArgs(Keys.D0)})
                          End Sub
+            Dim g = CType(Box("DataGridView1"), DataGridView)
+            Dim pb = CType(Box("PictureBox1"), PictureBox)
+            ' A row click, "+", "Refrescar" and "-" each leave a new drawing in the picture box, kept through its repaints.
+            Dim Dibuja = Sub(a As Action)
+                             Dim img = pb.Image
+                             a()
+                             Assert.NotSame(img, pb.Image)
+                         End Sub
             Try
                 ' The boxes show the selected type: Roca on opening (by name), the new type 3 after "+" (a key there
                 ' changes type 3 only), Tierra after "-" removes type 3, Roca again after Cancelar drops an edit.
                 Assert.Equal("300", Box("txtDN").Text)
-                Pulsa("cmdAdd")
+                Dibuja(Sub() GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New DataGridViewCellEventArgs(1, 0)}))
+                ' The section's axis, in black at the middle of the box.
+                Assert.Equal(Drawing.Color.Black.ToArgb(), CType(pb.Image, Drawing.Bitmap).GetPixel(pb.Width \ 2, pb.Height \ 2).ToArgb())
+                Dibuja(Sub() Pulsa("cmdAdd"))
+                ' The new type is named in its cell.
+                g.CurrentCell = g.Rows(2).Cells(1)
+                Assert.True(g.BeginEdit(True))
+                g.EditingControl.Text = "Arena"
+                g.EndEdit()
                 Teclea("txtMat1", "9")
-                Pulsa("cmdDibujar")
+                Dibuja(Sub() Pulsa("cmdDibujar"))
                 Pulsa("cmdGuardar")
-                Assert.Equal("1:Tierra:200:0;2:Roca:300:0;3::300:9", h.Scalar(sTipos))
-                Pulsa("cmdRemove")
+                Assert.Equal("1:Tierra:200:0;2:Roca:300:0;3:Arena:300:9", h.Scalar(sTipos))
+                Dibuja(Sub() Pulsa("cmdRemove"))
                 Teclea("txtDN", "250")
                 Pulsa("cmdGuardar")
                 Teclea("txtDN", "999")
@@ -422,6 +438,13 @@ Public Class MenuJobsTests
                     PulsaEnPagina(f, "cmdDibujarPerfilPK")
                     f.Controls.Find("cbxPK", True)(0).Text = "82,5"
                     PulsaEnPagina(f, "cmdDibujarPerfilPK")
+                    ' Its section stays in the picture box until "Todos" is chosen.
+                    Dim pb = CType(f.Controls.Find("PictureBox1", True)(0), PictureBox)
+                    Assert.NotNull(pb.Image)
+                    Dim cbx = CType(f.Controls.Find("cbxPK", True)(0), ComboBox)
+                    cbx.SelectedIndex = 0
+                    GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cbx, {EventArgs.Empty})
+                    Assert.Null(pb.Image)
                     ' The sections of the branch keep their zones' own areas (the topsoil has an index of its own).
                     Assert.Equal(dZona1, h.Scalar("SELECT SExcavacion FROM PerfilesTrans WHERE pk=25 AND IndexCamada=1"))
                 Finally
