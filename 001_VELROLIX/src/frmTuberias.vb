@@ -452,6 +452,16 @@ Public Class frmTuberias
         EndGridNewRowMode(DataGridView1)
     End Sub
 
+    Private Sub DataGridView1_RowEnter(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles DataGridView1.RowEnter
+        ' Mono's grid, entering its new row, first moves to the row above it; a row the filters hide there left it on the
+        ' new row it removes (ArgumentOutOfRange, the host ended): that row is shown for the move and hidden again after.
+        If e.RowIndex > 0 AndAlso e.RowIndex = DataGridView1.NewRowIndex AndAlso Not DataGridView1.Rows(e.RowIndex - 1).Visible Then
+            Dim oFila As DataGridViewRow = DataGridView1.Rows(e.RowIndex - 1)
+            oFila.Visible = True
+            BeginInvoke(New Action(Sub() oFila.Visible = False))
+        End If
+    End Sub
+
     Private Sub cbxMat_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
     End Sub

@@ -137,16 +137,18 @@ Public Class CatalogueJobsTests
                 theTuberiasForm.chkDN.SetItemChecked(0, True) : theTuberiasForm.chkDN.SelectedIndex = 1
                 Assert.True(g.Rows(0).Visible)
                 Assert.Empty(oDlg.Seen)
-                ' A new pipe typed cell by cell with Tab, out of its row too (Mono's grid keeps an empty new row there), whose
-                ' "Utilizar" cell was left empty: it is stored as not in use, the empty row not at all.
-                g.CurrentCell = g.Rows(g.RowCount - 1).Cells("Material")
-                For Each v In {"PVC", "125", "16", "110", "0", "7", "6", "160", "190", "5", Nothing}
+                ' The filter lists the materials sorted; unticking PE hides its row, the last pipe.
+                theTuberiasForm.chkMat.SetItemChecked(0, False)
+                theTuberiasForm.chkMat.SelectedIndex = 0
+                ' A new pipe typed cell by cell with Tab, from the last pipe shown into the new row (the hidden pipe between
+                ' ended the host) and out of its row too (Mono's grid keeps an empty new row there), whose "Utilizar" cell was
+                ' left empty: it is stored as not in use, the empty row not at all; the hidden pipe stays hidden.
+                g.CurrentCell = g.Rows(0).Cells("Utilisar")
+                For Each v In {Nothing, Nothing, "PVC", "125", "16", "110", "0", "7", "6", "160", "190", "5", Nothing}
                     If v IsNot Nothing Then g.BeginEdit(True) : g.EditingControl.Text = v
                     GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Tab})
                 Next
-                ' The filter lists the materials sorted; unticking PE hides its row.
-                theTuberiasForm.chkMat.SetItemChecked(0, False)
-                theTuberiasForm.chkMat.SelectedIndex = 0
+                Application.DoEvents()
                 Assert.False(g.Rows(1).Visible)
                 TestHost.Pulsa(theTuberiasForm, "Button1")
                 ' The hidden row is saved too; ORDEN numbers the rows in grid order.
