@@ -236,7 +236,7 @@ Public Class MenuJobsTests
     <Fact>
     Public Sub J21_typical_trench_sections_are_added_drawn_and_saved()
         Dim h = Host()
-        h.Execute("INSERT INTO Tab_SeccionesTipo (ID, Nom, DExtmm, HTotal, BaseCama, SobreAnchoBase, Alfa, Recobrimento, HCambioTalude, HTVegetal, SobreAnchoTV, PendTalud1, PendTalud2, LTotalMax, H1Extra, H3Corte, Mat1, Mat2, Mat3, Mat4, H2Fija, ComputaV0, ComputaV1, ComputaV2, ComputaV3) VALUES " &
+        h.Execute("DELETE FROM Tab_SeccionesTipo;INSERT INTO Tab_SeccionesTipo (ID, Nom, DExtmm, HTotal, BaseCama, SobreAnchoBase, Alfa, Recobrimento, HCambioTalude, HTVegetal, SobreAnchoTV, PendTalud1, PendTalud2, LTotalMax, H1Extra, H3Corte, Mat1, Mat2, Mat3, Mat4, H2Fija, ComputaV0, ComputaV1, ComputaV2, ComputaV3) VALUES " &
                   "(1, 'Tierra', 200, 1.5, 0.1, 0.2, 60, 0.3, 1, 0.2, 0.5, 1, 1, 10, 0.1, 0.5, '0', '1', '2', '3', 0, 1, 1, 1, 1), (2, 'Roca', 300, 1.2, 0.1, 0.2, 80, 0.3, 1, 0.2, 0.5, 5, 5, 8, 0.1, 0.5, NULL, NULL, NULL, NULL, 0, 1, 0, 0, 0)")
         Dim sTipos = "SELECT group_concat(ID || ':' || ifnull(Nom, '') || ':' || CAST(DExtmm AS INT) || ':' || Mat1, ';') FROM (SELECT * FROM Tab_SeccionesTipo ORDER BY ID)"
         Using d As New Dialogs()
@@ -285,6 +285,22 @@ Public Class MenuJobsTests
             End Try
         End Using
         Assert.Equal("1:Tierra:250:0;2:Roca:300:0", h.Scalar(sTipos))
+    End Sub
+
+    <Fact>
+    Public Sub J21_a_new_project_holds_a_type_to_copy()
+        Dim h = Host("")
+        Using d As New Dialogs()
+            h.Command("VELROLIX.cmdTab_SeccionTipo").OnClick()
+            Dim f = theSeccionesTipoForm
+            Try
+                CType(f.Controls.Find("cmdAdd", True)(0), Button).PerformClick()
+                CType(f.Controls.Find("cmdGuardar", True)(0), Button).PerformClick()
+            Finally
+                f.Close()
+            End Try
+        End Using
+        Assert.Equal("1:Tipo 1:100.0;2::100.0", h.Scalar("SELECT group_concat(ID || ':' || Nom || ':' || DExtmm, ';') FROM Tab_SeccionesTipo"))
     End Sub
 
     <Fact>
@@ -352,7 +368,7 @@ Public Class MenuJobsTests
 
     ''' <summary>The profile sample of the long-profile jobs with its profiles drawn (J04) and a trench section type for its pipes.</summary>
     Private Function ConPerfiles(Optional mdt As String = Nothing) As TestHost
-        Dim h = Host(ProfileJobsTests.Sample & "INSERT INTO Tab_SeccionesTipo (ID, Nom, DExtmm, HTotal, BaseCama, SobreAnchoBase, Alfa, Recobrimento, HCambioTalude, HTVegetal, SobreAnchoTV, PendTalud1, PendTalud2, LTotalMax, H1Extra, H3Corte, Mat1, Mat2, Mat3, Mat4, H2Fija, ComputaV0, ComputaV1, ComputaV2, ComputaV3) VALUES " &
+        Dim h = Host(ProfileJobsTests.Sample & "DELETE FROM Tab_SeccionesTipo;INSERT INTO Tab_SeccionesTipo (ID, Nom, DExtmm, HTotal, BaseCama, SobreAnchoBase, Alfa, Recobrimento, HCambioTalude, HTVegetal, SobreAnchoTV, PendTalud1, PendTalud2, LTotalMax, H1Extra, H3Corte, Mat1, Mat2, Mat3, Mat4, H2Fija, ComputaV0, ComputaV1, ComputaV2, ComputaV3) VALUES " &
                      "(1, 'Tierra', 200, 1.5, 0.1, 0.2, 60, 0.3, 1, 0.2, 0.5, 1, 1, 10, 0.1, 0.5, '0', '1', '2', '3', 0, 1, 1, 1, 1);UPDATE Arcos SET ID_Seccion=1", If(mdt, ProfileJobsTests.Terreno()))
         Dim oCultura = CType(Globalization.CultureInfo.InvariantCulture.Clone(), Globalization.CultureInfo)
         oCultura.NumberFormat.NumberDecimalSeparator = ","

@@ -12,7 +12,7 @@ Imports Xunit
 ''' </summary>
 Public Class RegisteredJobsTests
 
-    Private Const RED As String = "INSERT INTO Meta (nomRed) VALUES ('R1');
+    Private Const RED As String = "INSERT INTO Meta (nomRed, Tipo_red, IdNodeRES, VMin, Vmax, PMinH, PMinN, DeltaH, DeltaN, CFC, HRiego, NHidrantesIryda, Clementtoma, TurnosInNodes, LMinZanja) VALUES ('R1', 0, '1', 0.5, 1.5, 25, 5, 0, 0, -1, -1, -1, 1, 1, 6);
 INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, IDRamal) VALUES
  ('POINT ZM (0 0 100 NaN)', '1', 'RES', 'R1', 0, 0, 100, 30, 1),
  ('POINT ZM (100 0 99 NaN)', '2', 'NOD', 'R1', 100, 0, 99, 30, 1),
@@ -331,7 +331,7 @@ INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, CONECT) VALUES ('LINEST
 
     <Fact>
     Public Sub J61_Tool_RI_MallaPuntoSlope_draws_laterals_in_a_plot_and_inserts_them()
-        Dim h = Muestra("UPDATE Meta SET Tipo_red = 2, VMin = 0.5, Vmax = 2;
+        Dim h = Muestra("UPDATE Meta SET Tipo_red = 2;
  INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, PMin, IDRamal, CONECT) VALUES ('POINT ZM (0 70 98 NaN)', '4', 'NOD', 'R1', 0, 70, 98, 30, 1, 'SI');
 INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN, CONECT) VALUES ('LINESTRING Z (0 0 100, 0 70 98)', '3', '1', '4', 'R', 'R1', 1, 'PE200', 200, 'SI'),
  ('LINESTRING Z (50 5 99, 50 65 99)', '5', '11', '12', 'R', '?', 1, 'PE63', 63, 'NO'),

@@ -1152,6 +1152,11 @@ CREATE TABLE Tab_SeccionesTipo (
     SobreAnchoBase DOUBLE,
     SobreAnchoTV DOUBLE
 );
+-- One plain type with the defaults of cTab_SeccionesTipo: "Secciones tipo" adds a type by copying the current one.
+INSERT INTO Tab_SeccionesTipo (ID, Nom, DExtmm, HTotal, BaseCama, SobreAnchoBase, Alfa, Recobrimento, HCambioTalude,
+    HTVegetal, SobreAnchoTV, PendTalud1, PendTalud2, LTotalMax, H1Extra, H2Fija, H3Corte, Mat1, Mat2, Mat3, Mat4,
+    ComputaV0, ComputaV1, ComputaV2, ComputaV3)
+    VALUES (1, 'Tipo 1', 100, 2, 0.1, 0.1, 180, 0.1, 1, 0.1, 0.1, 1, 1, 5, 0, 0, 0, '0', '0', '0', '0', 1, 1, 1, 1);
 
 CREATE TABLE Tab_PerfilesConfig (
     OBJECTID INTEGER PRIMARY KEY,
