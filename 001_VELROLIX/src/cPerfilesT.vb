@@ -251,13 +251,15 @@ Public Class cPerfilesT
                 Dim lCamadas As List(Of cCamada) = Me.oSecTipo.lCamadas.FindAll(Function(w) w.Nom <> "TV" And w.index <> 0)
                 ' Walks from the end of the list and extends only the first layer with
                 ' geometry it meets, up to maxY, then rebuilds that layer's polygon from the
-                ' new Hpoints.
+                ' new Hpoints; the layer keeps its own Hpoints, which DibujaSeccionTipo draws.
                 For iCamadaCPT As Integer = lCamadas.Count - 1 To 0 Step -1
                     Dim aCamadaCTP As cCamada = lCamadas(iCamadaCPT)
                     If Not aCamadaCTP.pGeometry Is Nothing Then
                         'La máxima Cota de la base de las camadas
+                        Dim aHpoints As PointF() = aCamadaCTP.Hpoints
                         ProlongaCamadasHastaCota(maxY, aCamadaCTP)
                         SetGeometryFromHPoints(aCamadaCTP, FEscala)
+                        aCamadaCTP.Hpoints = aHpoints
                         indexCamadaMax = Me.oSecTipo.lCamadas.IndexOf(aCamadaCTP)
                         Exit For
                     End If

@@ -90,7 +90,7 @@ Partial Class frmPerfilesTrans
         Me.PictureBox1.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Me.PictureBox1.Location = New System.Drawing.Point(6, 42)
         Me.PictureBox1.Name = "PictureBox1"
-        Me.PictureBox1.Size = New System.Drawing.Size(673, 487)
+        Me.PictureBox1.Size = New System.Drawing.Size(636, 277)
         Me.PictureBox1.TabIndex = 81
         Me.PictureBox1.TabStop = False
         '
@@ -205,7 +205,7 @@ Partial Class frmPerfilesTrans
         Me.TabPage1.Location = New System.Drawing.Point(4, 23)
         Me.TabPage1.Name = "TabPage1"
         Me.TabPage1.Padding = New System.Windows.Forms.Padding(3)
-        Me.TabPage1.Size = New System.Drawing.Size(685, 535)
+        Me.TabPage1.Size = New System.Drawing.Size(648, 325)
         Me.TabPage1.TabIndex = 0
         Me.TabPage1.Text = "Visor"
         Me.TabPage1.UseVisualStyleBackColor = True

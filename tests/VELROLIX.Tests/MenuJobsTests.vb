@@ -388,6 +388,17 @@ Public Class MenuJobsTests
                     lst.SetSelected(0, True)
                     f.Controls.Find("txtDeltaPK", True)(0).Text = "25"
                     CType(f.Controls.Find("cmdPerfilesTrans", True)(0), Button).PerformClick()
+                    ' The preview of the last section is its drawing from the PK list (ResizeEnd draws it so), in a box within its page.
+                    Dim pb = CType(f.Controls.Find("PictureBox1", True)(0), PictureBox)
+                    Dim Img = Function() CType(New Drawing.ImageConverter().ConvertTo(pb.Image, GetType(Byte())), Byte())
+                    Dim bGen = Img()
+                    f.Controls.Find("cbxPK", True)(0).Text = "100"
+                    GetType(Form).GetMethod("OnResizeEnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                    Assert.Equal(bGen, Img())
+                    Assert.True(pb.Parent.ClientRectangle.Contains(pb.Bounds))
+                    f.Height += 200
+                    Application.DoEvents()
+                    Assert.True(pb.Parent.ClientRectangle.Contains(pb.Bounds))
                 Finally
                     f.Close()
                 End Try
