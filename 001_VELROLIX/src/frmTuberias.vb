@@ -452,6 +452,12 @@ Public Class frmTuberias
         EndGridNewRowMode(DataGridView1)
     End Sub
 
+    Private Sub DataGridView1_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles DataGridView1.MouseDown
+        ' Mono's grid, clicked into its new row, has the list add its row after it moved there; a Tab before any typing
+        ' cancels that row and goes on with a cell of it (ArgumentOutOfRange, the host ended): the list adds it first.
+        If DataGridView1.HitTest(e.X, e.Y).RowIndex = DataGridView1.NewRowIndex Then BindingContext(DataGridView1.DataSource).AddNew()
+    End Sub
+
     Private Sub DataGridView1_RowEnter(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles DataGridView1.RowEnter
         ' Mono's grid, entering its new row, first moves to the row above it; a row the filters hide there left it on the
         ' new row it removes (ArgumentOutOfRange, the host ended): that row is shown for the move and hidden again after.

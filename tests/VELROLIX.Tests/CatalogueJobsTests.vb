@@ -73,6 +73,10 @@ Public Class CatalogueJobsTests
                 Dim lCells() As Object = {"Modelo", "M2", "Qn", "2.2", "Dinterior", "20", "Fabricante", "F", "Ks", "1",
                                           "DN", "20", "PN", "10", "PMin", "5", "PMax", "40", "Rugosidad", "1", "C_HW", "150"}
                 AddRow(g, lCells)
+                ' A click into the new row's Qn cell, then Tab before any typing (this ended the host).
+                Dim rc = g.GetCellDisplayRectangle(g.Columns("Qn").Index, g.NewRowIndex, False)
+                GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New MouseEventArgs(MouseButtons.Left, 1, rc.X + 2, rc.Y + 2, 0)})
+                GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Tab})
                 ' A row left without its material stops the save before anything is deleted.
                 TestHost.Pulsa(theTab_GoterosForm, "cmdGuardar")
                 Assert.NotEmpty(oDlg.Seen)
@@ -126,6 +130,10 @@ Public Class CatalogueJobsTests
                 ' A pipe stored in use shows its "Utilizar" box ticked (the box shows a Boolean only).
                 Assert.Equal(Of Object)(True, g.Rows(1).Cells("Utilisar").Value)
                 Assert.Equal(New Object() {"PE", "PVC"}, theTuberiasForm.chkMat.Items.Cast(Of Object).ToArray())
+                ' A click into the new row's Material cell, then Tab before any typing (this ended the host).
+                Dim rc = g.GetCellDisplayRectangle(g.Columns("Material").Index, g.NewRowIndex, False)
+                GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New MouseEventArgs(MouseButtons.Left, 1, rc.X + 2, rc.Y + 2, 0)})
+                GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Tab})
                 ' An edit of the last pipe left with Return, then Cancelar: the stored pipes are shown again.
                 g.CurrentCell = g.Rows(1).Cells("Peso") : g.BeginEdit(True) : g.EditingControl.Text = "8"
                 GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Enter})
