@@ -103,6 +103,15 @@ Module ModInfoForms
         dgv.BindingContext(dgv.DataSource).Position = 0
     End Sub
 
+    ''' <summary>
+    ''' Mono's grid, clicked into its new row, has the list add its row after it moved there; a Tab before any typing
+    ''' cancels that row and goes on with a cell of it (ArgumentOutOfRange, the host ended): on a mouse down over the
+    ''' new row the list adds it first.
+    ''' </summary>
+    Public Sub AddGridNewRowOnClick(ByVal dgv As DataGridView, ByVal e As MouseEventArgs)
+        If dgv.HitTest(e.X, e.Y).RowIndex = dgv.NewRowIndex Then dgv.BindingContext(dgv.DataSource).AddNew()
+    End Sub
+
     ''' <summary>The node of the legacy nodes class (g_NodFClass) with this IDNode; Nothing if none.</summary>
     Public Function GetNodeFeature(ByVal sIDNode As String, Optional ByVal sRed As String = "") As IFeature
         If g_NodFClass Is Nothing Or sIDNode Is Nothing Then Return Nothing

@@ -293,9 +293,7 @@ Public Class frmTab_Goteros
     End Sub
 
     Private Sub DataGridView1_MouseDown(sender As Object, e As MouseEventArgs) Handles DataGridView1.MouseDown
-        ' Mono's grid, clicked into its new row, has the list add its row after it moved there; a Tab before any typing
-        ' cancels that row and goes on with a cell of it (ArgumentOutOfRange, the host ended): the list adds it first.
-        If DataGridView1.HitTest(e.X, e.Y).RowIndex = DataGridView1.NewRowIndex Then BindingContext(DataGridView1.DataSource).AddNew()
+        AddGridNewRowOnClick(DataGridView1, e)
     End Sub
 
     Private Sub DataGridView1_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellContentClick

@@ -8,6 +8,13 @@ Imports Xunit
 ''' </summary>
 Public Class CatalogueJobsTests
 
+    ''' <summary>A mouse down on the column's cell of the grid's new row, then Tab, as the user does.</summary>
+    Private Sub ClickNewRowThenTab(g As DataGridView, col As String)
+        Dim rc = g.GetCellDisplayRectangle(g.Columns(col).Index, g.NewRowIndex, False)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New MouseEventArgs(MouseButtons.Left, 1, rc.X + 2, rc.Y + 2, 0)})
+        GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Tab})
+    End Sub
+
     ''' <summary>Adds a row to a grid (unbound: a new grid row; bound: a new row of its DataTable) with the given cells.</summary>
     Private Sub AddRow(g As DataGridView, ParamArray cells() As Object)
         If TypeOf g.DataSource Is DataTable Then
@@ -74,9 +81,7 @@ Public Class CatalogueJobsTests
                                           "DN", "20", "PN", "10", "PMin", "5", "PMax", "40", "Rugosidad", "1", "C_HW", "150"}
                 AddRow(g, lCells)
                 ' A click into the new row's Qn cell, then Tab before any typing (this ended the host).
-                Dim rc = g.GetCellDisplayRectangle(g.Columns("Qn").Index, g.NewRowIndex, False)
-                GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New MouseEventArgs(MouseButtons.Left, 1, rc.X + 2, rc.Y + 2, 0)})
-                GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Tab})
+                ClickNewRowThenTab(g, "Qn")
                 ' A row left without its material stops the save before anything is deleted.
                 TestHost.Pulsa(theTab_GoterosForm, "cmdGuardar")
                 Assert.NotEmpty(oDlg.Seen)
@@ -131,9 +136,7 @@ Public Class CatalogueJobsTests
                 Assert.Equal(Of Object)(True, g.Rows(1).Cells("Utilisar").Value)
                 Assert.Equal(New Object() {"PE", "PVC"}, theTuberiasForm.chkMat.Items.Cast(Of Object).ToArray())
                 ' A click into the new row's Material cell, then Tab before any typing (this ended the host).
-                Dim rc = g.GetCellDisplayRectangle(g.Columns("Material").Index, g.NewRowIndex, False)
-                GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New MouseEventArgs(MouseButtons.Left, 1, rc.X + 2, rc.Y + 2, 0)})
-                GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Tab})
+                ClickNewRowThenTab(g, "Material")
                 ' An edit of the last pipe left with Return, then Cancelar: the stored pipes are shown again.
                 g.CurrentCell = g.Rows(1).Cells("Peso") : g.BeginEdit(True) : g.EditingControl.Text = "8"
                 GetType(Control).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Enter})

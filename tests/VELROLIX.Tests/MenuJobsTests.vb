@@ -294,8 +294,8 @@ Public Class MenuJobsTests
             h.Command("VELROLIX.cmdTab_SeccionTipo").OnClick()
             Dim f = theSeccionesTipoForm
             Try
-                CType(f.Controls.Find("cmdAdd", True)(0), Button).PerformClick()
-                CType(f.Controls.Find("cmdGuardar", True)(0), Button).PerformClick()
+                TestHost.Pulsa(f, "cmdAdd")
+                TestHost.Pulsa(f, "cmdGuardar")
             Finally
                 f.Close()
             End Try
