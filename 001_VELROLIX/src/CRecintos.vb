@@ -159,6 +159,9 @@ Public Class cRecintos
             If System.Runtime.InteropServices.Marshal.IsComObject(pRequiredCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pRequiredCursor)
 
         Catch ex As Exception
+            If pRequiredCursor IsNot Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(pRequiredCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pRequiredCursor)
+            End If
             ' Any failure returns Nothing rather than a partial list, so callers must check for
             ' Nothing.
             oRecinto = Nothing
