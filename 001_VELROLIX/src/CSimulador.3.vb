@@ -49,7 +49,7 @@ Partial Public Class cSimulador
             Dim IDNODE2 As String
             ' Mesh links are added to the project's own arc list, so both lArcs and the
             ' oProjecte.lArcos lookups below include them.
-            oProjecte.lArcos.AddRange(oProjecte.lArcosMalla) 'add closed mesh links
+            oProjecte.lArcos.AddRange(oProjecte.lArcosMalla.FindAll(Function(w As cArcos) Not oProjecte.lArcos.Contains(w))) 'add closed mesh links
 
             Dim lMeta As New List(Of cMeta)
             Dim lNodes As New List(Of cNodos)
@@ -120,6 +120,7 @@ Partial Public Class cSimulador
 
                 Else
                     If nodo.TIPUS = "GOT" Then
+                        df_demanda = 0
                         GoTo destaca
                     ElseIf nodo.TIPUS = "RED" Then
                         Dim mesRed As Integer
