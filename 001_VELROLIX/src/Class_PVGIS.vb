@@ -91,12 +91,12 @@ Public Class cPVGis
 
             End With
 
-            ' FIXED is typed Object, so the lookups below are late bound. If either key is absent,
-            ' the "?." leaves that property as Nothing.
+            ' The angles are read from the mounting system inputs, since the totals hold only energy
+            ' and irradiation figures. If either value is absent, the "?." leaves that property as Nothing.
             Dim FIXED As Object = jsonObj("outputs")("totals")("fixed")
             If FIXED IsNot Nothing Then
-                result.Slope = FIXED("slope")?.Value(Of Double)()
-                result.Azimuth = FIXED("azimuth")?.Value(Of Double)()
+                result.Slope = jsonObj("inputs")("mounting_system")("fixed")("slope")?("value")?.Value(Of Double)()
+                result.Azimuth = jsonObj("inputs")("mounting_system")("fixed")("azimuth")?("value")?.Value(Of Double)()
             End If
 
 
