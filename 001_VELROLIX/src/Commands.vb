@@ -172,7 +172,9 @@ Public NotInheritable Class cmdCheckSDOAsBuild
             If dResult = DialogResult.Yes Then
                 ' The user is offered 20 as the default maximum shift distance for station
                 ' relocation.
-                Dim iMaximunDistanceReRober As Integer = InputBox("Introduzca una distancia máxima de desplazamiento de seguridad.", "SIGOPRAM", 20)
+                Dim sDistancia As String = InputBox("Introduzca una distancia máxima de desplazamiento de seguridad.", "SIGOPRAM", 20)
+                If Not IsNumeric(sDistancia) Then Exit Sub
+                Dim iMaximunDistanceReRober As Integer = sDistancia
                 oSDO.CompararSDOAsBuild(True, iMaximunDistanceReRober)
             ElseIf dResult = DialogResult.No Then
                 ' "No" only compares existences and leaves the web stations where they are.
@@ -392,8 +394,12 @@ Partial Public NotInheritable Class cmdGridPublica
     End Sub
     Public Overrides Sub OnClick()
         Dim sRed As String = getSelectedTextFromCombo(theRedesListCtrl.cbxSimuls, True)
-        ' The form is created once and then reused. m_red is taken from the combo only at
-        ' creation, so later clicks show the form with that first value.
+        ' The form is created once and then reused. m_red is read when the form loads, so a form
+        ' open on another network is closed and a new one made for the network now selected.
+        If Not theSDOPublicarForm Is Nothing AndAlso theSDOPublicarForm.m_red <> sRed Then
+            theSDOPublicarForm.Close()
+            theSDOPublicarForm = Nothing
+        End If
         If theSDOPublicarForm Is Nothing Then
             theSDOPublicarForm = New frmSDOPublicar()
             SetWindowLong(theSDOPublicarForm.Handle.ToInt32(), -8, m_application.hWnd)
