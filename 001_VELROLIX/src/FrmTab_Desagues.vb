@@ -88,9 +88,9 @@ Public Class FrmTab_Desagues
                     Dim reg As New cTab_Desagues
                     ' A row the user added has no ID, and CLng(Nothing) gives 0.
                     reg.ID = CLng(.Rows(j).Cells("ID").Value)
-                    ' The dot becomes a comma before CDbl parses with the current culture, e.g.
-                    ' "52.4" becomes "52,4". An empty cell makes CDbl throw.
-                    reg.Tub_DintMax = CDbl(Replace(CStr(.Rows(j).Cells("Tub_DintMax").Value), ".", ","))
+                    ' The dot becomes the current culture's decimal separator before CDbl parses,
+                    ' e.g. "52.4" becomes "52,4" where that separator is a comma. An empty cell makes CDbl throw.
+                    reg.Tub_DintMax = CDbl(Replace(CStr(.Rows(j).Cells("Tub_DintMax").Value), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
                     reg.DN = CStr(.Rows(j).Cells("DN").Value)
                     l_items.Add(reg)
                 Next
