@@ -19,6 +19,8 @@ Module ModTCQ
         Dim conn As New ADODB.Connection
         ' Jet OLE DB 4.0 is available only to 32-bit processes.
         conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db_path)
+        Dim rAvance As ADODB.Recordset
+        Try
 
         Dim command As New ADODB.Command
         command.ActiveConnection = conn
@@ -43,7 +45,11 @@ Module ModTCQ
         consulta_borrar_Tab_AvanceObra_Tuberias.Execute()
 
         rConsulta_Avance.CommandText = "SELECT IDRamalGlobal, pkIni, pkFin, Estat FROM Tab_AvanceObra"
-        Dim rAvance As ADODB.Recordset = rConsulta_Avance.Execute()
+        rAvance = rConsulta_Avance.Execute()
+        Catch
+            conn.Close()
+            Throw
+        End Try
 
         Dim IDRamalGlbl As String
         Dim pkIni, pkFin As Double
@@ -51,6 +57,10 @@ Module ModTCQ
         Try
             While Not rAvance.EOF
                 IDRamalGlbl = rAvance.Fields("IDRamalGlobal").Value.ToString
+                If IsDBNull(rAvance.Fields("pkIni").Value) OrElse IsDBNull(rAvance.Fields("pkFin").Value) Then
+                    rAvance.MoveNext()
+                    Continue While
+                End If
                 ' Both bounds are rounded to three decimals before they are compared with node pk
                 ' values and written out.
                 pkIni = Math.Round(Convert.ToDouble(rAvance.Fields("pkIni").Value), 3)
@@ -123,20 +133,20 @@ Module ModTCQ
                         If indice = 0 Then
                             consulta_cambios_material.Parameters("pkFin").Value = pks(indice)
                             consulta_cambios_material.Parameters("tub_material").Value = tub_us(indice)
-                            consulta_cambios_material.Parameters("id_Seccion").Value = sec_us(indice)
+                            consulta_cambios_material.Parameters("id_Seccion").Value = ValorSeccion(sec_us(indice))
                             consulta_cambios_material.Execute()
                         End If
                         If indice = pks.Count - 1 Then
                             consulta_cambios_material.Parameters("pkIni").Value = pks(indice)
                             consulta_cambios_material.Parameters("pkFin").Value = pkFin
                             consulta_cambios_material.Parameters("tub_material").Value = tub_ds(indice)
-                            consulta_cambios_material.Parameters("id_Seccion").Value = sec_ds(indice)
+                            consulta_cambios_material.Parameters("id_Seccion").Value = ValorSeccion(sec_ds(indice))
                             consulta_cambios_material.Execute()
                         Else
                             consulta_cambios_material.Parameters("pkIni").Value = pks(indice)
                             consulta_cambios_material.Parameters("pkFin").Value = pks(indice + 1)
                             consulta_cambios_material.Parameters("tub_material").Value = tub_us(indice + 1)
-                            consulta_cambios_material.Parameters("id_Seccion").Value = sec_us(indice + 1)
+                            consulta_cambios_material.Parameters("id_Seccion").Value = ValorSeccion(sec_us(indice + 1))
                             consulta_cambios_material.Execute()
                         End If
                     Next
@@ -212,24 +222,29 @@ Module ModTCQ
                     consulta_cambios_material.Parameters("pkIni").Value = pkIni
                     consulta_cambios_material.Parameters("pkFin").Value = pkFin
                     consulta_cambios_material.Parameters("tub_material").Value = Tub_US_SINCambios_def
-                    consulta_cambios_material.Parameters("id_seccion").Value = Sec_US_SINCambios_def
+                    consulta_cambios_material.Parameters("id_seccion").Value = ValorSeccion(Sec_US_SINCambios_def)
                     consulta_cambios_material.Execute()
                 End If
 
                 rAvance.MoveNext()
             End While
+
+            System.Windows.Forms.MessageBox.Show("Tabla de Tab_Avance_Obra_Tuberias creada correctamente!", "SIGOPRAM", MessageBoxButtons.OK)
             
         Catch ex As Exception
             MessageBox.Show("Error: " & ex.Message & vbCrLf & ex.StackTrace)
+            Throw
         Finally
             ' No transaction is used, so rows inserted before an error stay in the table and the
             ' remaining progress rows are not processed.
             rAvance.Close()
             conn.Close()
-
-            System.Windows.Forms.MessageBox.Show("Tabla de Tab_Avance_Obra_Tuberias creada correctamente!", "SIGOPRAM", MessageBoxButtons.OK)
         End Try
     End Sub
+    Private Function ValorSeccion(ByVal sec As String) As Object
+        If sec = "" Then Return -1
+        Return sec
+    End Function
     ''' <summary>
     ''' Replaces the named object in the personal geodatabase with a view over the given SQL text.
     ''' </summary>
