@@ -199,6 +199,7 @@ Module Mod_Dimensionamiento
                             feature = featureCursor.NextFeature()
                             feature.Value(feature.Fields.FindField("HMAX")) = COTA_NOD_MAX
                             featureCursor.UpdateFeature(feature)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(featureCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(featureCursor)
                             featureCursor = Nothing
                         Else
                             'Actualizar Hmax del arranque
@@ -211,6 +212,7 @@ Module Mod_Dimensionamiento
                             feature.Value(feature.Fields.FindField("TIPUS")) = "VRP"
                             feature.Value(feature.Fields.FindField("HMAX")) = COTA_NOD_MAX
                             featureCursor.UpdateFeature(feature)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(featureCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(featureCursor)
                             featureCursor = Nothing
 
                             'Añadir Nodo Equipo para el respectivo nodo VRP
@@ -222,8 +224,10 @@ Module Mod_Dimensionamiento
                             ' An equipment row is inserted only when the node has none. Repeated
                             ' runs therefore do not duplicate the VRP equipment.
                             If RowEquis Is Nothing Then
+                                If System.Runtime.InteropServices.Marshal.IsComObject(CursorEquips) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(CursorEquips)
                                 CursorEquips = Nothing
                                 CursorEquips = TabEquis.Update(Nothing, False)
+                                If System.Runtime.InteropServices.Marshal.IsComObject(CursorEquips) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(CursorEquips)
                                 CursorEquips = TabEquis.Insert(True)
                                 RowBuffer = TabEquis.CreateRowBuffer
                                 RowBuffer.Value(RowBuffer.Fields.FindField("Node_ID")) = IDnode
@@ -231,7 +235,10 @@ Module Mod_Dimensionamiento
                                 RowBuffer.Value(RowBuffer.Fields.FindField("NOM")) = "VRP"
                                 RowBuffer.Value(RowBuffer.Fields.FindField("CURVA_ID")) = -1
                                 CursorEquips.InsertRow(RowBuffer)
+                                CursorEquips.Flush()
                             End If
+                            If System.Runtime.InteropServices.Marshal.IsComObject(CursorEquips) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(CursorEquips)
+                            CursorEquips = Nothing
 
                             ' Arcs and topology are reloaded after the node and equipment edits,
                             ' so the upstream search runs on the current state.
@@ -367,7 +374,7 @@ Module Mod_Dimensionamiento
         ModVar.g_workspace.ExecuteSQL("Update Nodos Set EN_Status=1 where Red='" & Replace(aRed, "'", "''") & "'")
 
         Dim ENET_Valida As Integer
-        Dim NumeroCicloTotal As Integer
+        Dim NumeroCicloTotal As Object
         Dim Continuar As Boolean = True
         Dim ENETrpt As String = g_SimulPath & "\" & g_Simul & "\ENet_report.txt"
         Dim FCursor As IFeatureCursor
@@ -402,7 +409,8 @@ Module Mod_Dimensionamiento
             NumeroCicloTotal = GetMaxValue(g_NodFClass, "TURNO", "")
         End If
 
-        If IsDBNull(NumeroCicloTotal) = False Then
+        ' GetMaxValue gives 0 when no node of the network has a TURNO; that is reported as a null is.
+        If IsDBNull(NumeroCicloTotal) = False AndAlso NumeroCicloTotal > 0 Then
             g_ENNetFile = g_SimulPath & "\" & ModVar.g_Simul & "\ENet.inp"
 
             WriteInputFileNIter(g_ENNetFile, g_GeoCon, g_Simul, 1, aRed, False, Nothing, Nothing, False, _
