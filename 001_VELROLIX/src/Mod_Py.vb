@@ -44,6 +44,8 @@ Module Mod_Py
 
             errore = 4
             Dim Result As String = Proc.StandardOutput.ReadToEnd
+            Proc.WaitForExit()
+            Proc.Dispose()
 
             ' Holds at most three values. A fourth token throws, which shows a message and returns
             ' Nothing.
@@ -58,8 +60,8 @@ Module Mod_Py
             If InStr(Result, "ERROR") <= 0 Then
                 For i = 0 To UBound(spaceStrings)
                     If Not spaceStrings(i) = "" Then
-                        ' Dots become commas before the implicit conversion to Double.
-                        ResOut(cont) = Trim(Replace(spaceStrings(i), ".", ","))
+                        ' Values are parsed with the invariant culture, where the dot is the decimal separator.
+                        ResOut(cont) = Double.Parse(Trim(spaceStrings(i)), Globalization.CultureInfo.InvariantCulture)
                         cont = cont + 1
                     End If
                 Next
