@@ -114,7 +114,7 @@ Public NotInheritable Class ToolFilletArc
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If (g_oGlobals.sConnString Is Nothing) Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If
@@ -180,6 +180,7 @@ Public NotInheritable Class ToolFilletArc
             ' Only the first feature from the cursor is used. If nothing is found, the click is
             ' ignored and the click count stays the same.
             pFeature = pFCursor.NextFeature
+            If Marshal.IsComObject(pFCursor) Then Marshal.ReleaseComObject(pFCursor)
 
             If Not pFeature Is Nothing Then
                 Dim fno As Long = pFeature.OID
@@ -234,8 +235,9 @@ Public NotInheritable Class ToolFilletArc
                 End If
             End If
         Catch ex As Exception
-            ' Any failure drops the form reference, so the next pair opens a new form. It also
+            ' Any failure closes the form and drops its reference, so the next pair opens a new form. It also
             ' clears marks and clicks, so the pair must be picked again.
+            If theSetRadioCurvaturaForm IsNot Nothing AndAlso Not theSetRadioCurvaturaForm.IsDisposed Then theSetRadioCurvaturaForm.Close()
             theSetRadioCurvaturaForm = Nothing
             pGra.DeleteAllElements()
             m_lPTClick.Clear()
