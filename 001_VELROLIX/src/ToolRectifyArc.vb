@@ -82,7 +82,7 @@ Public NotInheritable Class ToolRectifyArc
 #End Region
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
-            If g_oGlobals.sConnString Is Nothing Then Return Not MyBase.Enabled Else Return MyBase.Enabled
+            If g_oGlobals.sConnString Is Nothing Then Return False Else Return MyBase.Enabled
         End Get
     End Property
   Public Overrides Sub OnCreate(hook As Object)
@@ -139,6 +139,7 @@ Public NotInheritable Class ToolRectifyArc
       y1 = g_MousePoint.Y
 
       pFeat = pFCursor.NextFeature
+      If Marshal.IsComObject(pFCursor) Then Marshal.ReleaseComObject(pFCursor)
 
       ' A click that finds no pipe feature does nothing and keeps any stored point.
       If Not pFeat Is Nothing Then
@@ -193,12 +194,14 @@ Public NotInheritable Class ToolRectifyArc
 
             oTraz.ImplantaTrazado(10000.0)
 
-            ' The points are cleared only after confirmation. Setting the feedback to Nothing
+            ' The points are cleared here and on Cancel. Setting the feedback to Nothing
             ' stops OnMouseMove from moving it.
             m_lPTClick.Clear()
             g_pNewlinefeedback = Nothing
             g_oGlobalsArcGis.SincronizaRamal(m_oProjecte.sRED, -1, Nothing)
             'clickar para empezar de nuevo
+          Else
+            m_lPTClick.Clear()
           End If
         End If
 
@@ -208,9 +211,10 @@ Public NotInheritable Class ToolRectifyArc
     Catch ex As Exception
 
       ' Any failure drops the graphics and stored points, so the next click starts a new route.
-      ' The error is not shown.
+      ' The error message is shown.
       pGrafics.DeleteAllElements()
       m_lPTClick.Clear()
+      MsgBox(ex.Message)
 
     End Try
   End Sub
