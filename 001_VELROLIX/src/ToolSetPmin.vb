@@ -162,9 +162,9 @@ Public NotInheritable Class ToolSetPmin
     ''' Nodes take precedence. Pipes are searched only when no node is under that point.
     ''' </summary>
     Public Overrides Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
+        Dim pFeatCursor As IFeatureCursor = Nothing
         Try
             Dim pRs As Recordset
-            Dim pFeatCursor As IFeatureCursor
             Dim pFeat As IFeature
             Dim theIDNode As String
             Dim Tipus As String
@@ -236,7 +236,9 @@ Public NotInheritable Class ToolSetPmin
                         If Not theNodoRedFicticiaForm Is Nothing Then theNodoRedFicticiaForm.Close()
 
                         ' Hide other forms 
-                        If Not theNodoRedFicticiaForm Is Nothing Then theNodoRedFicticiaForm.Close()
+                        If Not theSetPMinForm Is Nothing Then theSetPMinForm.Close()
+                        If Not theEBForm Is Nothing Then theEBForm.Close()
+                        If Not theVRPForm Is Nothing Then theVRPForm.Close()
                         ' Check to see whether the Pmin form is open or not
                         If theNodoRedFicticiaForm Is Nothing Then
                             ' Manage the Node Info form instance (no form becomes available)
@@ -280,6 +282,8 @@ Public NotInheritable Class ToolSetPmin
                         pFeatCursorx = SearchFeature(g_ParFClass, pFeat.Shape, "")
                         pFeatNode = pFeatCursorx.NextFeature()
                         Dim idhid As String = pFeatNode.Value(pFeatNode.Fields.FindField("AGRUPACIO"))
+                        If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursorx) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursorx)
+                        pFeatCursorx = Nothing
                         If theSetPMinForm IsNot Nothing Then theSetPMinForm.Close()
                         If theEBForm IsNot Nothing Then theEBForm.Close()
                         ' Check to see whether the Pmin form is open or not
@@ -362,6 +366,10 @@ Public NotInheritable Class ToolSetPmin
                 End If
             Else
                 'buscar el feat de les tuberies
+                If Not pFeatCursor Is Nothing Then
+                    If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+                End If
+                pFeatCursor = Nothing
                 pFeatCursor = SearchFeature(g_ArcFClass, g_MousePoint, "")
 
                 'Defining the active feature from the form annotation
@@ -393,6 +401,10 @@ Public NotInheritable Class ToolSetPmin
             ' Any failure while identifying or filling a form is shown to the user as a message
             ' box.
             MsgBox(Err.Description())
+            If Not pFeatCursor Is Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+            End If
+            pFeatCursor = Nothing
         End Try
     End Sub
 
