@@ -117,7 +117,7 @@ Public NotInheritable Class ToolVSP
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If
@@ -179,7 +179,13 @@ Public NotInheritable Class ToolVSP
                     ' This takes the first line found at the point and reads its network name from
                     ' the "RED" field.
                     Dim oArcFeat As IFeature = oFcursor.NextFeature
-                    Dim sNameRed As String = oArcFeat.Value(oArcFeat.Fields.FindField("RED"))
+                    If oArcFeat Is Nothing Then
+                        If System.Runtime.InteropServices.Marshal.IsComObject(oFcursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcursor)
+                        Exit Sub
+                    End If
+                    Dim vRed As Object = oArcFeat.Value(oArcFeat.Fields.FindField("RED"))
+                    Dim sNameRed As String = ""
+                    If vRed IsNot Nothing AndAlso Not IsDBNull(vRed) Then sNameRed = CStr(vRed)
 
                     If System.Runtime.InteropServices.Marshal.IsComObject(oFcursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcursor)
 
