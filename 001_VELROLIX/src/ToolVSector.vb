@@ -92,7 +92,7 @@ Public NotInheritable Class ToolVSector
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If (g_oGlobals.sConnString Is Nothing) Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If
@@ -223,6 +223,7 @@ Public NotInheritable Class ToolVSector
                 sNewTipo = "VSC"
             Else
                 MsgBox("No se puede convertir el nodo en Seccionamiento", MsgBoxStyle.Exclamation)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
                 Exit Sub
             End If
 
@@ -291,6 +292,10 @@ Public NotInheritable Class ToolVSector
                     Dim cNewSecc As cSeccionament = lSecc.Find(Function(w As cSeccionament) w.OBJECTID = sId)
                     If Not cNewSecc Is Nothing Then
                         Dim cTabRamal As cTab_Ramals = oproj.lTab_Ramals.Find(Function(w As cTab_Ramals) w.IDRamal = newNod.idRamal)
+                        If cTabRamal Is Nothing Then
+                            cTabRamal = New cTab_Ramals()
+                            cTabRamal.IDRamal = newNod.idRamal
+                        End If
 
                         ' The existing equipment takes the node's id, branch, pk and coordinates
                         ' before it is moved there.
