@@ -119,7 +119,7 @@ Public NotInheritable Class Tool_DeleteVentosaDesague
     Public Overrides ReadOnly Property Enabled As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             End If
 
             Return MyBase.Enabled
@@ -218,6 +218,7 @@ Public NotInheritable Class Tool_DeleteVentosaDesague
                                 ' an element without a profile point skips the Perfiles_PT delete.
                                 Dim vIdPerfilPT As String = oFeature.Value(oFeature.Fields.FindField("ID_PerfilPT")) & ""
                                 Dim vId As String = oFeature.Value(oFeature.Fields.FindField("ObjectID"))
+                                If System.Runtime.InteropServices.Marshal.IsComObject(oFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
                                 g_oGlobalsArcGis.oWorkspace.ExecuteSQL("Delete * From " & sNomFeaClass & " Where OBJECTID=" & vId)
                                 If vIdPerfilPT <> "" Then
                                     g_oGlobalsArcGis.oWorkspace.ExecuteSQL("Delete * From Perfiles_PT Where ID = " & vIdPerfilPT)
