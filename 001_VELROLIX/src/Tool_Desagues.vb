@@ -104,7 +104,7 @@ Public NotInheritable Class Tool_Desagues
     Public Overrides ReadOnly Property Enabled As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             End If
 
             Return MyBase.Enabled
@@ -146,10 +146,10 @@ Public NotInheritable Class Tool_Desagues
     ''' </summary>
     Public Overrides Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
 
+        Dim oFCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor = Nothing
         Try
             Dim vCam As String
             Dim vCao As String
-            Dim oFCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor
             Dim oFeature As ESRI.ArcGIS.Geodatabase.IFeature
             Dim bPrimerPunto As Boolean = False
             Dim oProj As cProjecte
@@ -254,6 +254,7 @@ Public NotInheritable Class Tool_Desagues
             ' tool is deactivated.
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
             gm_dicProjectes.Clear()
+            If Not oFCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursor)
             DeactivateTool(g_oGlobalsArcGis.oMxApp, False)
         End Try
     End Sub
