@@ -109,7 +109,7 @@ Public NotInheritable Class Tool_ElementPlanta
     Public Overrides ReadOnly Property Enabled As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If
@@ -153,7 +153,7 @@ Public NotInheritable Class Tool_ElementPlanta
     ''' </summary>
     Public Overrides Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
         Dim sAut As String
-        Dim oArcFCursor As IFeatureCursor
+        Dim oArcFCursor As IFeatureCursor = Nothing
         Dim oArcFeat As IFeature
         Dim bNewProjecte As Boolean = False
         Dim oProj As cProjecte
@@ -259,6 +259,7 @@ Public NotInheritable Class Tool_ElementPlanta
             ' Any failure shows the message and stack trace, empties the project cache so the next
             ' click rebuilds projects from the connection string, and deactivates the tool.
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
+            If oArcFCursor IsNot Nothing AndAlso Marshal.IsComObject(oArcFCursor) Then Marshal.FinalReleaseComObject(oArcFCursor)
             gm_dicProjectes.Clear()
             DeactivateTool(g_oGlobalsArcGis.oMxApp, False)
         End Try
