@@ -97,7 +97,7 @@ Public NotInheritable Class Tool_MoverElemento
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If
@@ -216,6 +216,7 @@ Public NotInheritable Class Tool_MoverElemento
                                 pFeatureSel = pFeatureCursor.NextFeature
                                 'Grabem algunes Variables
                                 m_SelectedFeatureOID = pFeatureSel.OID
+                                m_SelectedFClass = strFClassClick
                                 ' From now on OnMouseDown does nothing until OnMouseUp or OnClick
                                 ' sets the mode back to True.
                                 m_selectionMode = False
@@ -259,6 +260,8 @@ Public NotInheritable Class Tool_MoverElemento
             End If
         Catch systemException As Exception
             MsgBox(systemException.Message & systemException.StackTrace)
+        Finally
+            If pFeatureCursor IsNot Nothing AndAlso Marshal.IsComObject(pFeatureCursor) Then Marshal.FinalReleaseComObject(pFeatureCursor)
         End Try
         '=========================================================================================================================
     End Sub
@@ -315,6 +318,7 @@ Public NotInheritable Class Tool_MoverElemento
         Dim snapResult As ISnappingResult = m_Snapper.Snap(g_MousePoint)
         'Realizamos un Freeze or CleanOut del elemento que estábamos moviendo (Mirar línea 1289 modGIS_Editor para saber que se pasa como variable a la Función
         FeedBackLineDraw2(g_MousePoint)
+        If snapResult Is Nothing Then Exit Sub
         ' The drop point is the snapped location on the arc, not the raw mouse position.
         g_MousePoint = snapResult.Location
 
@@ -395,13 +399,14 @@ Public NotInheritable Class Tool_MoverElemento
 
                     ' Se deja la herramienta con el valor por defecto para la siguiente edición
                     ' habilitando la selección de elemento
-                    SetSnapEnv(False, False, False, False, False, False, True, False, True, False, False)
+                    SetSnapEnv(False, False, False, False, False, False, True, False, True, False, True)
 
                     ' Only the geography phase is redrawn, so the moved element shows in its new
                     ' place.
                     g_oGlobalsArcGis.oMxDoc.ActiveView.PartialRefresh(esriViewDrawPhase.esriViewGeography, Nothing, Nothing)
 
                 End If
+                If pFeatureCursor IsNot Nothing AndAlso Marshal.IsComObject(pFeatureCursor) Then Marshal.FinalReleaseComObject(pFeatureCursor)
 
             Else
                 ' The drop landed on something that is not an arc. State is reset the same way as
@@ -414,7 +419,7 @@ Public NotInheritable Class Tool_MoverElemento
 
                 ' Se deja la herramienta con el valor por defecto para la siguiente edición
                 ' habilitando la selección de elemento
-                SetSnapEnv(False, False, False, False, False, False, True, False, True, False, False)
+                SetSnapEnv(False, False, False, False, False, False, True, False, True, False, True)
             End If
         End If
 
