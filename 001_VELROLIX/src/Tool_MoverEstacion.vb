@@ -112,15 +112,15 @@ Imports ESRI.ArcGIS.Display
 
 
     ''' <summary>
-    ''' The base enabled state is passed through when a connection string is set and inverted when
-    ''' there is none.
+    ''' The base enabled state is passed through when a connection string is set; without one the
+    ''' tool is disabled.
     ''' </summary>
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             'Determine if this tool should be enabled based upon the application's state
             'The App checks other conditions       
             If (g_oGlobals.sConnString Is Nothing) Then
-                Enabled = Not MyBase.Enabled
+                Enabled = False
             Else
                 Enabled = MyBase.Enabled
             End If
@@ -235,6 +235,7 @@ Imports ESRI.ArcGIS.Display
                             ' point.
                             pFeatureCursor = SearchFeature(pEstacionesFeatureClass, g_MousePoint, "", "", -1)
                             pFeature = pFeatureCursor.NextFeature
+                            If System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
 
                             m_ClickedRed = pFeature.Value(pFeature.Fields.FindField("RED"))
                             m_SelectedFClass = sFClass
@@ -312,9 +313,10 @@ Imports ESRI.ArcGIS.Display
 
         ' The move happens only when Shift is held alone. Adding Ctrl or Alt changes the value and
         ' the release does nothing.
-        If Shift = 1 Then
+        If Shift = 1 And Not m_selectionMode Then
             Dim aReds As New List(Of String)
             Dim pSnappingResult As ISnappingResult = m_Snapper.Snap(g_MousePoint)
+            If pSnappingResult Is Nothing Then Exit Sub
             FeedBackLineDraw2(g_MousePoint)
             g_MousePoint = pSnappingResult.Location()
             Dim iDescr As Integer
@@ -334,6 +336,7 @@ Imports ESRI.ArcGIS.Display
                     pFeatureClass = g_oGlobalsArcGis.oArcFClass
                     ArcosFCursor = SearchFeature(pFeatureClass, g_MousePoint, "", "", -1)
                     pFeature = ArcosFCursor.NextFeature
+                    If System.Runtime.InteropServices.Marshal.IsComObject(ArcosFCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(ArcosFCursor)
                     If pFeature Is Nothing Then
                         Exit Sub
                     End If
