@@ -99,7 +99,7 @@ Public NotInheritable Class Tool_ParcelaBorrra
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If
@@ -156,6 +156,7 @@ Public NotInheritable Class Tool_ParcelaBorrra
                 sOid &= oArcFeat.Value(oArcFeat.Fields.FindField("OBJECTID")) & ","
                 oArcFeat = oFcursor.NextFeature
             Loop
+            If System.Runtime.InteropServices.Marshal.IsComObject(oFcursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcursor)
 
             ' This drops the trailing comma, so "12,15," becomes "12,15". The nonzero selection
             ' count guarantees at least one id.
