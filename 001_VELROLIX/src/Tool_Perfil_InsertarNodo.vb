@@ -91,7 +91,7 @@ Public NotInheritable Class Tool_Perfil_InsertarNodo
         Get
             ' Return false if you want your tool to be disabled.
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If
@@ -178,11 +178,11 @@ Public NotInheritable Class Tool_Perfil_InsertarNodo
     Public Overrides Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
         'Seleccionar el RAMAL que corresponde al punto seleccionado y
         'mostrar su corte longitudinal sobre la vista.
+        Dim FeatureCursor As IFeatureCursor = Nothing
         Try
             Dim IDRamal As String
             Dim m_oLayer As ILayer
             Dim oFeature As IFeature
-            Dim FeatureCursor As IFeatureCursor
             Dim lpk As Double = -1
             Dim aRedname As String
             Dim m_oProjecte As cProjecte
@@ -296,6 +296,7 @@ Public NotInheritable Class Tool_Perfil_InsertarNodo
                 End If
             End If
         Catch ex As Exception
+            If FeatureCursor IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(FeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(FeatureCursor)
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
             ' Any error clears the project cache so the next click rebuilds projects from the
             ' database, and the tool is deactivated.
