@@ -192,15 +192,17 @@ Public NotInheritable Class Tool_RI_MallaPuntoSlope
         ' clicked point with the angle already in the text box. This happens whatever the current
         ' phase, and the next click selects a parcel again.
         If Shift = 1 Then
+            Dim slopeDeg As Double
+            If Not Double.TryParse(theRI_MallaForm.txtslope.Text, slopeDeg) Then Exit Sub
             m_DynEditPhase = 1
             m_dynSlopepoint1 = New PointClass
             m_dynSlopepoint1.X = g_MousePoint.X
             m_dynSlopepoint1.Y = g_MousePoint.Y
             theRI_MallaForm.txtX.Text = m_dynSlopepoint1.X
             theRI_MallaForm.txtY.Text = m_dynSlopepoint1.Y
-            ' The text box holds degrees, and its text is converted implicitly. For example, "90"
-            ' becomes π/2 ≈ 1.5708. Empty or non-numeric text throws here.
-            Dim alpha As Double = Math.PI * theRI_MallaForm.txtslope.Text / 180
+            ' The text box holds degrees, and its text is parsed above. For example, "90"
+            ' becomes π/2 ≈ 1.5708. Empty or non-numeric text leaves the click ignored.
+            Dim alpha As Double = Math.PI * slopeDeg / 180
 
             theRI_MallaForm.PintaMallaGraphicos(m_dynSlopepoint1, alpha)
             m_DynEditPhase = 1
