@@ -49,6 +49,7 @@ Public Class cEstaciones
     Friend Function GetEstaciones(ByVal aRed As String, Optional ByVal lVent As List(Of cVentosas) = Nothing, Optional ByVal lDes As List(Of cDesagues) = Nothing, Optional ByVal lSec As List(Of cSeccionament) = Nothing) As List(Of cEstaciones)
         Dim Estacion As cEstaciones
         Dim Estaciones As New List(Of cEstaciones)
+        Dim pFeatureCursor As IFeatureCursor = Nothing
         Dim sSQLWhere As String
         If aRed = "" Then
             sSQLWhere = System.String.Empty
@@ -68,7 +69,6 @@ Public Class cEstaciones
             pQueryFilter.WhereClause = sSQLWhere
             oEstaciones = g_oGlobalsArcGis.GetFClassFromGeoDataBase(sGeoPath, "Estaciones", True)
             'Execute the query using a search cursor.
-            Dim pFeatureCursor As IFeatureCursor
             ' Recycling is False, so each NextFeature call returns its own feature object. This
             ' keeps the Shape stored on each station valid after the cursor moves on.
             pFeatureCursor = oEstaciones.Search(pQueryFilter, False)
@@ -146,6 +146,7 @@ Public Class cEstaciones
             'Clean up.
             If System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
         Catch ex As Exception
+            If pFeatureCursor IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
             ' On any error, including a field missing from the class, the caller gets Nothing
             ' rather than the stations read so far.
             MessageBox.Show("Could not GetEstacioness " & ex.Message & ex.StackTrace, "SIGOPRAM")
@@ -163,6 +164,7 @@ Public Class cEstaciones
     ''' </summary>
     Friend Function GetListOfEstaciones(ByVal sRed As String) As List(Of cEstaciones)
         Dim lEstaciones As New List(Of cEstaciones), Estacion As cEstaciones
+        Dim ifc As IFeatureCursor = Nothing
         Try
             Dim qf As IQueryFilter = New QueryFilterClass
             If sRed = "" Then
@@ -171,7 +173,7 @@ Public Class cEstaciones
                 qf.WhereClause = "RED = '" & Replace(sRed, "'", "''") & "'"
             End If
             Dim fc = g_oGlobalsArcGis.GetFClassFromGeoDataBase(g_oGlobals.sGeoPath, "Estaciones", True)
-            Dim ifc = fc.Search(qf, False)
+            ifc = fc.Search(qf, False)
             Dim feat = ifc.NextFeature
             While Not IsNothing(feat)
                 Estacion = New cEstaciones
@@ -221,6 +223,7 @@ Public Class cEstaciones
             End While
             If System.Runtime.InteropServices.Marshal.IsComObject(ifc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(ifc)
         Catch ex As Exception
+            If ifc IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(ifc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(ifc)
             Estacion = Nothing
             ' As in GetEstaciones, a failure returns Nothing, so callers must check for it before
             ' using the list.
