@@ -80,6 +80,8 @@ Partial Public Class cGlobalsArcMap
             ' run before any arc is adjusted.
             If Not (Len(sExplotacio) = 11 And InStr(sExplotacio, ":") = 8) Then
                 MsgBox("Capa Ejes_3rias con campo [Explotacio] invalido!" & vbCrLf & "Elemento OID= " & oFeature.OID, MsgBoxStyle.Critical, "SIGOPRAM")
+                If System.Runtime.InteropServices.Marshal.IsComObject(oFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
+                g_oGlobalsArcGis.oStatusBar.HideProgressBar()
                 Return False
             End If
 
@@ -124,8 +126,9 @@ Partial Public Class cGlobalsArcMap
             Dim pF As IFeature = pcs.NextFeature
             Dim sErrorCode As String
             ' Keeps the message as it was before this feature's parcels. A parcel with the same
-            ' code restores it and sets ErrorFound to False.
+            ' code restores it and ErrorFound as they were.
             sErrorCode = sErrorInici
+            Dim bErrorPrevio As Boolean = ErrorFound
             If Not pF Is Nothing Then
                 Do While Not pF Is Nothing
                     'verificamos codigo explotacio parcela
@@ -139,7 +142,7 @@ Partial Public Class cGlobalsArcMap
                         ErrorFound = True
                     Else
                         sErrorInici = sErrorCode
-                        ErrorFound = False
+                        ErrorFound = bErrorPrevio
                     End If
                     pF = pcs.NextFeature
                 Loop
@@ -272,12 +275,14 @@ Partial Public Class cGlobalsArcMap
             End If
             oFeature = oFeatCursor.NextFeature
         Loop
+        If System.Runtime.InteropServices.Marshal.IsComObject(oFeatCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCursor)
 
         MsgBox("Proceso de ajuste de terciarias completado! " & If(sErrorInvertida = "", "", " Se han invertido y/o movido nodo inicial de las acometidas: " & sErrorInvertida), MsgBoxStyle.OkOnly, "SIGOPRAM")
 
         g_oGlobalsArcGis.oStatusBar.HideProgressBar()
 
 
+        bRes = True
         Return bRes
     End Function
 
@@ -316,6 +321,7 @@ Partial Public Class cGlobalsArcMap
         ' Cancel or an empty entry gives an empty string and leaves without changes.
         If strLimit = "" Then Exit Function
 
+        If Not IsNumeric(strLimit) Then Exit Function
         Dim ProfundidadMax As Double = CDbl(strLimit)
         ' Zero is accepted, but no distance is below it, so every move is refused with a message.
         If ProfundidadMax < 0 Then Exit Function
