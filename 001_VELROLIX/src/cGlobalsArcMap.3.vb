@@ -82,6 +82,9 @@ Partial Public Class cGlobalsArcMap
             'Validamos el identificador de la acom.
             If Len(sACom) <> 7 Then 'Si las acometidas no tienen 7 caracteres--> Error crítico
                 MsgBox("Capa Ejes_Acometidas con campo [Agrupacio] invalido!" & vbNewLine & "Elemento OID= " & CStr(oFeat.OID), MsgBoxStyle.Critical, "SIGOPRAM")
+                If System.Runtime.InteropServices.Marshal.IsComObject(oFeatCur) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatCur)
+                g_oGlobalsArcGis.oStatusBar.HideProgressBar()
+                g_oGlobalsArcGis.oStatusBar.HideProgressAnimation()
                 Return False
             End If
             Dim pFinPolyLineACome As IPoint
@@ -140,7 +143,7 @@ Partial Public Class cGlobalsArcMap
                 'Obtenemos las polilineas mas cercanas al punto.
                 Dim distanciaMinima As Double
                 GetClosestPolylineFromPoint(pFinPolyLineACome, lEjesZM, distanciaMinima, puntMinimo) 'Busca la polilinea de frontera mas cercana a la parcela.
-                puntMinimo.Z = z
+                If Not puntMinimo Is Nothing Then puntMinimo.Z = z
                 'Actualizamos el punto en las polilineas y actualizamos la geometria.
                 If distanciaMinima <= 1 And distanciaMinima > 0 Then
                     Dim g As IGeometry = oPolyline
@@ -301,6 +304,7 @@ Partial Public Class cGlobalsArcMap
             g_oGlobalsArcGis.oStatusBar.HideProgressBar()
             g_oGlobalsArcGis.oStatusBar.HideProgressAnimation()
             MsgBox("Proceso de ajuste de acometidas completado! " + If(mensajeInvert = "", "", " Se han invertido y/o movido nodo inicial de las acometidas: " & mensajeInvert), MsgBoxStyle.OkOnly, "SIGOPRAM")
+            Return True
 
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & ex.StackTrace)
@@ -359,6 +363,7 @@ Partial Public Class cGlobalsArcMap
 
             oFeat = FeatCur.NextFeature
         End While
+        If System.Runtime.InteropServices.Marshal.IsComObject(FeatCur) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(FeatCur)
 
         If listaErrores.Count > 0 Then
             Dim mensajeError As String = "Polilíneas con errores:" & vbNewLine
