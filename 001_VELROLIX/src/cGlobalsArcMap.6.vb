@@ -185,7 +185,6 @@ Partial Public Class cGlobalsArcMap
 
             Dim oTableBuffer As IRowBuffer
 
-            oTable.Insert(True)
 
             For Each oTabRamal As cTab_Ramals In lTabRamal
                 oTableBuffer = oTable.CreateRowBuffer()
