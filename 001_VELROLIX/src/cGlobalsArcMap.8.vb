@@ -105,6 +105,7 @@ Partial Public Class cGlobalsArcMap
             m_LastRamalID = InputBox("Numero de ramal ", "SIGOPRAM", m_LastRamalID)
             ' Cancel or any non-numeric entry leaves without changes.
             If IsNumeric(m_LastRamalID) = False Then
+                If Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
                 Exit Sub
             End If
             ' CInt rounds a decimal entry to a whole branch number.
@@ -120,6 +121,7 @@ Partial Public Class cGlobalsArcMap
                 Dim Msg As MsgBoxResult
                 Msg = MsgBox("Ya existe un nodo generador del IDramal  =" & Me.oGlobals.dUltimoRamal & "." & vbCrLf & "Quiere borrar el existente y sustituirlo por el nuevo?", MsgBoxStyle.OkCancel, "SIGOPRAM")
                 If Msg = MsgBoxResult.Cancel Then
+                    If Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
                     Exit Sub
                 End If
                 ' After confirmation, the previous generator nodes for this id stop being flags
@@ -249,10 +251,10 @@ Partial Public Class cGlobalsArcMap
         If Not oFeature Is Nothing Then
             Dim existeEspesorLisoCambio As Boolean
             existeEspesorLisoCambio = CBool(oFeature.Value(oFeature.Fields.FindField("UnionCambioArcoTramoRed")))
-
+            If Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
             Return existeEspesorLisoCambio
         Else
-
+            If Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
             Return False
         End If
 
@@ -403,6 +405,7 @@ Partial Public Class cGlobalsArcMap
             oFeatCursorTemp = oFClassTemp.Search(oFilterTemp, False)
             Dim PerfFeature As IFeature
             PerfFeature = oFeatCursorTemp.NextFeature
+            If Marshal.IsComObject(oFeatCursorTemp) Then Marshal.FinalReleaseComObject(oFeatCursorTemp)
             If Not PerfFeature Is Nothing Then
                 Dim oPerfil As New cPerfilesL(oProj)
                 GetArcosVerticesSegments(oProj, Nothing, "", CStr(FinalIRamal), False)
@@ -413,11 +416,11 @@ Partial Public Class cGlobalsArcMap
                     vertC = oProj.GetPointFromRamalPK(FinalIRamal, newPK)
                     ' From here on the PK is the pkIn of the branch vertex, not the value measured
                     ' on the arc. Both the profile point and its pk field use this value.
+                    If vertC Is Nothing Then Exit Sub
                     newPK = vertC.pkIn
 
                     vertC.Z = oPerfil.InterpolaZporPK2(newPK)
 
-                    If vertC Is Nothing Then Exit Sub
                     Dim PtMove As IPoint
                     Dim lstPoint As List(Of cArcosVertices) = oPerfil.GetBoundaryAv1Av2fromPK(oPerfil.lTuberiaAV, newPK)
                     'interpolamos las coordendas xPerfilSection e yPeerfilsection en 
@@ -522,6 +525,7 @@ Partial Public Class cGlobalsArcMap
 
         GetArcosVerticesSegments(oProjecte, Nothing, "", CStr(IRamalGID), False)
         Dim newVert As cArcosVertices = oProjecte.GetPointFromRamalPK(IRamalGID, PK)
+        If newVert Is Nothing Then Exit Sub
 
 
 
@@ -532,7 +536,6 @@ Partial Public Class cGlobalsArcMap
             'Añadir inserción del elemento en perfil longitudinal
             PK = newVert.pkIn
             newVert.Z = lPerfiles.InterpolaZporPK2(PK)
-            If newVert Is Nothing Then Exit Sub
             oFClass = GetFClassFromGeoDataBase(g_oGlobals.sGeoPath, "Perfiles_pt", True)
             oFeat = oFClass.CreateFeature
             'interpolamos las coordendas xPerfilSection e yPeerfilsection en 
