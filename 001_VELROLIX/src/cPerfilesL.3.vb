@@ -139,6 +139,7 @@ Partial Public Class cPerfilesL
                         If aProp = AVProperty.PiezoDinamica Then aZ = AV.PiezoDin
                         If aProp = AVProperty.PiezoEstatica Then aZ = AV.PiezoEst
                         If aProp = AVProperty.Zuser Then aZ = AV.ZUser
+                        If aProp = AVProperty.PiezoSubEstatica Then aZ = AV.PiezoSubEst
 
                         pPoint.Y = OrigenY + (aZ + dZ - MinZvalue) * FactorExagera
                         pPoint.Z = 0
@@ -247,7 +248,7 @@ Partial Public Class cPerfilesL
                         For Each arcsFill In larcsFills
                             If arcsFill.TIPUS = "E" Then
                                 Dim ola As cParcelas = oProjecte.lParceles.Find(Function(f) f.ID = arcsFill.IDParcela)
-                                sLabel = "Hidrante" & vbNewLine & ola.AGRUPACIO
+                                sLabel = "Hidrante" & vbNewLine & If(ola Is Nothing, "?", ola.AGRUPACIO)
                                 oPE.bDerivacioHidrante = True
                             ElseIf arcsFill.TIPUS = "R" Then
                                 If arcsFill.iRamalId <> aRamlid Then
