@@ -81,7 +81,7 @@ Partial Public Class cPerfilesL
         oMinProfPerfilPoly = GetPolylinePerfilFromPoints(lMDTRamalVertices.FindAll(Function(w) w.iRamal = aRamlID), cPerfilesL.AVProperty.Z, -ProfMin, 0, dOrigenZ, MinZAxis, FactorEjeY, False)
         oMaxProfPerfilPoly = GetPolylinePerfilFromPoints(lMDTRamalVertices.FindAll(Function(w) w.iRamal = aRamlID), cPerfilesL.AVProperty.Z, -ProfMax, 0, dOrigenZ, MinZAxis, FactorEjeY, False)
 
-        oRedPerfilPoly = GetPolylinePerfilFromPoints(lpoligonalAv.FindAll(Function(w) w.iRamal = aRamlID), cPerfilesL.AVProperty.Z, dOrigenZ, 0, MinZAxis, 0, FactorEjeY, False)
+        oRedPerfilPoly = GetPolylinePerfilFromPoints(lpoligonalAv.FindAll(Function(w) w.iRamal = aRamlID), cPerfilesL.AVProperty.Z, 0, 0, dOrigenZ, MinZAxis, FactorEjeY, False)
 
 
         '****************************************************************************************************
@@ -465,8 +465,8 @@ Partial Public Class cPerfilesL
                         Dim m1 As Double = lpendientes(p - 1)
                         ' The arc's own chord slope is skipped: the slope before the arc is
                         ' compared with the slope of the segment after it. An arc as the last
-                        ' segment would put lpendientes(p + 1) out of range.
-                        Dim m2 As Double = lpendientes(p + 1)
+                        ' segment is compared with its own chord slope instead.
+                        Dim m2 As Double = If(p + 1 < lpendientes.Count, lpendientes(p + 1), lpendientes(p))
                         anguloVertice = Math.Atan(m1) * 180 / Math.PI
                         anguloVertice2 = Math.Atan(m2) * 180 / Math.PI
 
