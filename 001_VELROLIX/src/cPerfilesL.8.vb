@@ -22,9 +22,9 @@ Partial Public Class cPerfilesL
         Dim lSegmentos As New List(Of cArcosSegmentos)
 
         Dim listTubMaterial As List(Of String)
-            ' String = in the filters ignores case under Option Compare Text, while Distinct does
-            ' not.
-            listTubMaterial = lRamalAv.FindAll(Function(x) x.oArco IsNot Nothing).Select(Function(w) w.oArco.TUB_Material).Distinct.ToList
+            ' String = in the filters ignores case under Option Compare Text, so Distinct ignores
+            ' case too.
+            listTubMaterial = lRamalAv.FindAll(Function(x) x.oArco IsNot Nothing).Select(Function(w) w.oArco.TUB_Material).Distinct(StringComparer.CurrentCultureIgnoreCase).ToList
 
 
             For Each material As String In listTubMaterial
@@ -81,7 +81,7 @@ Partial Public Class cPerfilesL
 
         Dim listTubMaterial As List(Of String)
 
-        listTubMaterial = lRamalAv.FindAll(Function(x) x.oArco IsNot Nothing).Select(Function(w) w.oArco.TUB_Material).Distinct.ToList
+        listTubMaterial = lRamalAv.FindAll(Function(x) x.oArco IsNot Nothing).Select(Function(w) w.oArco.TUB_Material).Distinct(StringComparer.CurrentCultureIgnoreCase).ToList
 
 
         For Each material As String In listTubMaterial
