@@ -296,10 +296,10 @@ Partial Public Class cProjecte
             lNodes = [ON].GetListOfNodes(lParceles, lPatronsReg, lNodosRED, sRedName, False, DicNodos, False)
             Dim OA As New cArcos(ModVar.g_oGlobals.sGeoPath)
             Dim bFounErrors As Boolean
-            Dim lArcosAux As List(Of cArcos) = OA.GetListOfArcs(DicNodos, sRedName, bFounErrors, Nothing, False, False, "")
+            Dim lArcosAux As List(Of cArcos) = OA.GetListOfArcs(DicNodos, sRedName, False, DicArcos, bFounErrors, False, "")
             If bFounErrors Then
-                oValidador.lArcosWarnings.AddRange(lArcosAux.FindAll(Function(w) w.bValidat = False))
-                oValidador.bValidat = False
+                Valid.lArcosWarnings.AddRange(lArcosAux.FindAll(Function(w) w.bValidat = False))
+                Valid.bValidat = False
             Else
                 ' Ahora dejamos los ramales separados entre normales y malla
                 lArcos = lArcosAux.FindAll(Function(w) w.TIPUS <> "M")
