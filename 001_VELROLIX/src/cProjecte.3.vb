@@ -60,8 +60,8 @@ Partial Public Class cProjecte
             Next
 
             Dim lArcBra As List(Of cArcos) = New List(Of cArcos)
-            lArcBra = lArcos
-            lArcBra.AddRange(lArcos.FindAll(Function(w As cArcos) w.TIPUS = "M"))
+            lArcBra.AddRange(lArcos)
+            lArcBra.AddRange(lArcosMalla.FindAll(Function(w As cArcos) w.TIPUS = "M" AndAlso Not lArcBra.Contains(w)))
 
             Dim lIdNodes As List(Of String) = New List(Of String)
             ' Mesh arcs are collected for each endpoint, with each node listed once. Every
