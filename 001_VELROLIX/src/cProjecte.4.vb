@@ -294,8 +294,8 @@ Partial Public Class cProjecte
                     bToma = True
                 End If
                 If bToma = True Then
-                    ' iMes = -1 runs index 0 and then 1 to 12. Any other value computes the
-                    ' opening probability with -1.
+                    ' iMes = -1 runs index 0 and then 1 to 12. Any other value computes only
+                    ' that month.
                     If iMes = -1 Then
 
                         CalcularProbabilitatAbertura2(oArco.lNodosAvall, 0)
@@ -306,8 +306,8 @@ Partial Public Class cProjecte
                         Next
 
                     Else
-                        CalcularProbabilitatAbertura2(oArco.lNodosAvall, -1)
-                        CalcularCaudalDisenyToma2(oArco, oHC, iTipoProj, -1)
+                        CalcularProbabilitatAbertura2(oArco.lNodosAvall, CShort(iMes))
+                        CalcularCaudalDisenyToma2(oArco, oHC, iTipoProj, iMes)
                     End If
                 Else
                     'hid
