@@ -44,6 +44,7 @@ Partial Public Class cProjecte
 
         'A partir de una parcela JALVOTRO iniciamos la ordenación de todo sobre ella
         Dim oArcToma As cArcos = Me.lArcos.Find(Function(a) a.L > oSourceNode.L And a.R < oSourceNode.R And a.TIPUS = "T" And a.iRamalId >= 0)
+        If oArcToma Is Nothing Then Exit Sub
         cont = oArcToma.lNodesArc(0).L
 
         'Creamos los hidrantes pare e hijos
