@@ -159,7 +159,7 @@ Partial Public Class cProjecte
                     oNodofnal = oArco.lNodesArc(1)
                     If oNodofnal IsNot Nothing Then
                         ' el nodo final aguas arriba
-                        oNodofnal.lNodosAmunt = lNods.FindAll(Function(w) w.R <= oNodofnal.R).OrderBy(Function(w) w.R).ToList
+                        oNodofnal.lNodosAmunt = lNods.FindAll(Function(w) w.L < oNodofnal.L And w.R > oNodofnal.R).OrderBy(Function(w) w.R).ToList
                         ' el nodo inicial aguas abajo
                         oNodofnal.lNodosAvall = lNods.FindAll(Function(w) w.L > oNodofnal.L).OrderBy(Function(w) w.L).ToList
                         ' si hay nodo final entonces el padre es el oArco
@@ -331,7 +331,7 @@ Partial Public Class cProjecte
         For Each oarc As cArcos In lCon
             ' Each arc is tagged before the recursion, so it is visited once. This stops loops in
             ' meshed networks.
-            If oarc.SysTag = 0 Then
+            If oarc.SysTag = 0 AndAlso (oarc.NINI = aStartNode.IDNode Or oarc.NFIN = aStartNode.IDNode) Then
                 If oarc.NINI = aStartNode.IDNode Then
                     oarc.SysTag = 1 'ESTAN SON UPPER STREAM
                 Else
@@ -371,7 +371,7 @@ Partial Public Class cProjecte
                     oArco.NINI = oArco.lNodesArc(0).IDNode
                     oArco.NFIN = oArco.lNodesArc(1).IDNode
                     oArco.lNodesAmunt = GetNodo(oArco.NINI).lNodosAmunt
-                    oArco.lNodesArc(0).oArcPare = oArco
+                    oArco.lNodesArc(1).oArcPare = oArco
                     oArco.lNodesArc(1).lNodosAmunt = oArco.lNodesAmunt
                     lArcos.Add(oArco)
             End Select
