@@ -118,7 +118,7 @@ Partial Public Class cSDO
                                 sdoVentosa.des_rac = iDesague.rac
                                 sdoVentosa.des_rac_fab = iDesague.rac_fab
                                 sdoVentosa.des_rac_dn = iDesague.rac_dn
-                                sdoVentosa.obs = sdoVentosa.obs & "Desague:" & iDesague.obs_equip
+                                If oVentosaEquip Is lVentEquipsThisStation(lVentEquipsThisStation.Count - 1) Then sdoVentosa.obs = sdoVentosa.obs & "Desague:" & iDesague.obs_equip & vbCrLf
                             Else
                                 sdoVentosa.des = "NO"
                             End If
@@ -249,6 +249,7 @@ Partial Public Class cSDO
         Dim oTabRow As IRow = oTabCursor.NextRow
         Dim oDensidadPPI As cSDO_DensidadPPIs
         Dim lDensidadPPIs As New List(Of cSDO_DensidadPPIs)
+        Try
         While Not oTabRow Is Nothing
             oDensidadPPI = New cSDO_DensidadPPIs
             oDensidadPPI.Material = CStr(oTabRow.Value(oTabRow.Fields.FindField("Material")))
@@ -258,6 +259,9 @@ Partial Public Class cSDO
 
             oTabRow = oTabCursor.NextRow
         End While
+        Finally
+            If Marshal.IsComObject(oTabCursor) Then Marshal.ReleaseComObject(oTabCursor)
+        End Try
         ' Sorting by material and then DNMax is required for the DNMin derivation below.
         lDensidadPPIs = (From item In lDensidadPPIs Order By item.Material, item.DNMax).ToList
         Dim DN_Anterior As Integer = 0
