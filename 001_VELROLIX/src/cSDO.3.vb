@@ -450,7 +450,7 @@ Partial Public Class cSDO
             End If
         Next
 
-        appendFClass_Acometidas_SDO(lAcometidasSDO)
+        appendFClass_Acometidas_SDO(lAcomtsSDO)
 
     End Sub
 
