@@ -37,8 +37,12 @@ Partial Public Class cSDO
                 MODGIS_F.AddField(oFc, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
             End If
         Catch
+            If Not oFc Is Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(oFc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
+                Return False
+            End If
             ' Any exception in the Try block lands here, not only a failed open. If AddField
-            ' throws after some fields were already added, this copy step still runs. The
+            ' throws after the class was opened, it is released and False is returned. The
             ' string holds three pipe-separated parts: the template class under
             ' sDatosPath\SDO\SDO.gdb\GEO, the GEO dataset inside sPathSDOgdb as target, and
             ' the output name. The class name appears in both the source path and the output
@@ -55,7 +59,7 @@ Partial Public Class cSDO
         ' used after this line.
         If Not oFc Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
 
-        ' Always True, so a caller cannot tell a schema update from a template copy or a
+        ' True here, so a caller cannot tell a schema update from a template copy or a
         ' failed copy.
         Return True
     End Function
@@ -280,8 +284,13 @@ Partial Public Class cSDO
                 MODGIS_F.AddField(oFc, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
             End If
         Catch
+            If Not oFc Is Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(oFc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
+                Return False
+            End If
             ' Reached on any exception in the Try above, including one from a later AddField.
-            ' It copies Tomas_Lin_SDO from the template into the GEO dataset of sPathSDOgdb
+            ' If the class was opened, it is released and False is returned. Otherwise it
+            ' copies Tomas_Lin_SDO from the template into the GEO dataset of sPathSDOgdb
             ' under the same name.
             Dim sInputFeatures As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Tomas_Lin_SDO|" & sPathSDOgdb & "/GEO|Tomas_Lin_SDO"
             g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sInputFeatures)
@@ -501,7 +510,12 @@ Partial Public Class cSDO
                 MODGIS_F.AddField(oFc, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
             End If
         Catch
-            ' Reached on any exception in the Try above. It copies Hidrantes_SDO from the
+            If Not oFc Is Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(oFc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
+                Return False
+            End If
+            ' Reached on any exception in the Try above. If the class could not be opened, it
+            ' copies Hidrantes_SDO from the
             ' template into the GEO dataset of sPathSDOgdb under the same name.
             Dim sInputFeatures As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Hidrantes_SDO|" & sPathSDOgdb & "/GEO|Hidrantes_SDO"
             g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sInputFeatures)
@@ -615,7 +629,12 @@ Partial Public Class cSDO
                 MODGIS_F.AddField(oFc, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
             End If
         Catch
-            ' Reached on any exception in the Try above. It copies Desagues_SDO from the
+            If Not oFc Is Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(oFc) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFc)
+                Return False
+            End If
+            ' Reached on any exception in the Try above. If the class could not be opened, it
+            ' copies Desagues_SDO from the
             ' template into the GEO dataset of sPathSDOgdb under the same name.
             Dim sInputFeatures As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Desagues_SDO|" & sPathSDOgdb & "/GEO|Desagues_SDO"
             g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sInputFeatures)
