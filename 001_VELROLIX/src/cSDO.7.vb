@@ -423,9 +423,17 @@ Partial Public Class cSDO
         ' The featureclass, buffer and cursor are created before the Try. A failure opening
         ' Tomas_Lin_SDO therefore reaches the caller instead of the message box.
         Dim oFC As IFeatureClass = oSDOFWS.OpenFeatureClass("Tomas_Lin_SDO")
-        Dim dictFields As Dictionary(Of String, Integer) = GetFieldIndexDictionary(oFC, "*", True)
-        Dim fBuffer As IFeatureBuffer = oFC.CreateFeatureBuffer
-        Dim oCursor As IFeatureCursor = oFC.Insert(True)
+        Dim dictFields As Dictionary(Of String, Integer) = Nothing
+        Dim fBuffer As IFeatureBuffer = Nothing
+        Dim oCursor As IFeatureCursor = Nothing
+        Try
+            dictFields = GetFieldIndexDictionary(oFC, "*", True)
+            fBuffer = oFC.CreateFeatureBuffer
+            oCursor = oFC.Insert(True)
+        Catch
+            If Runtime.InteropServices.Marshal.IsComObject(oFC) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
+            Throw
+        End Try
         Try
 
             For Each otoma As cSdo_Tomas_Lin In lsdoTomas
