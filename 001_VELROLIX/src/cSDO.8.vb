@@ -381,11 +381,14 @@ Partial Public Class cSDO
 
                 oFBuffer.Shape = eje.Shape
 
-                ' Every eje.IDRamal is expected to have an entry in dicTabRamals, because pkini is
-                ' read from the result with no check.
+                ' An eje whose IDRamal has no entry in dicTabRamals is skipped, because pkini is
+                ' needed to recalculate M.
                 Dim oRamal As cTab_Ramals
                 'Modificamos la geometría. asignamos PK inicial
                 oProjecte.dicTabRamals.TryGetValue(eje.IDRamal, oRamal)
+                If (oRamal Is Nothing) Then
+                    Continue For
+                End If
 
                 'Recalcular ZM respecto al origen.
                 ModVar.g_oGlobalsArcGis.SetMAsDistance(oFBuffer.Shape, oRamal.pkini)
