@@ -261,6 +261,7 @@ Partial Public Class cSDO
                     ' fields and obs keep whatever a fresh cSdo_Desagues holds.
                     If arjGet IsNot Nothing Then
                         arjEstacion.vc_fab = arjGet.vc_fab
+                        arjEstacion.vc_dn = arjGet.vc_dn
                         arjEstacion.vc_pn = arjGet.vc_pn
                         arjEstacion.vc_indica = arjGet.vc_indica
 
