@@ -55,6 +55,7 @@ Public Class cSeccionament
         Dim lSeccionament As List(Of cSeccionament)
         lSeccionament = New List(Of cSeccionament)
 
+        Dim oFeatCursor As IFeatureCursor = Nothing
         Try
             Dim oQF As IQueryFilter = New QueryFilter
             ' Apostrophes in aRed are doubled so the value stays one SQL string literal, e.g. O'K
@@ -63,7 +64,7 @@ Public Class cSeccionament
 
             ' Recycling is False, so each NextFeature call returns its own feature object, which
             ' is then read field by field.
-            Dim oFeatCursor As IFeatureCursor = g_oGlobalsArcGis.oSecFClass.Search(oQF, False)
+            oFeatCursor = g_oGlobalsArcGis.oSecFClass.Search(oQF, False)
             Dim oFeature As IFeature = oFeatCursor.NextFeature
             lSeccionament.Clear()
             Do While Not oFeature Is Nothing
@@ -95,6 +96,7 @@ Public Class cSeccionament
             If IsComObject(oFeatCursor) Then FinalReleaseComObject(oFeatCursor)
 
         Catch ex As Exception
+            If oFeatCursor IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(oFeatCursor) Then FinalReleaseComObject(oFeatCursor)
             oSeccionament = Nothing
             lSeccionament = Nothing
             MessageBox.Show("Could not recover the Seccionamientos list: " & ex.Message & ex.StackTrace, "SIGOPRAM")
