@@ -119,7 +119,7 @@ Partial Public Class cSimulador
                 ' Runs = NIter × (number of percent steps) × turns. For example, NIter 5, 10% to
                 ' 50% in steps of 20: Int(40 / 20) + 1 = 3 steps, and with 4 turns that gives 60.
                 theProvNumIter = NIter *
-                    ((Microsoft.VisualBasic.Int((theToOpenPercent - theFromOpenPercent) / theStepPercent)) + 1) * NumeroDeTurnos
+                    ((Microsoft.VisualBasic.Int((CInt(theToOpenPercent) - CInt(theFromOpenPercent)) / CInt(theStepPercent))) + 1) * NumeroDeTurnos
                 '*****************************************************************
                 'Inicixa el Form Progress
                 If oProjecte.oGlobals.theProgressForm Is Nothing Then
@@ -238,11 +238,14 @@ Partial Public Class cSimulador
                             Dim ENTime As Long
                             Dim tstep As Long = 1
                             [error] = clsEPANET.ENinitH(0) 'Initialize and save the hydraulics to file
+                            If [error] >= 100 Then Throw New Exception("EPANET Network Error!")
                             ' ENnextH sets tstep to 0 once the simulation duration is reached,
                             ' which ends the loop. Each call overwrites [error].
                             Do Until tstep <= 0
                                 [error] = clsEPANET.ENrunH(ENTime) 'Run hydraulic analysis at time t
+                                If [error] >= 100 Then Throw New Exception("EPANET Network Error!")
                                 [error] = clsEPANET.ENnextH(tstep) 'Advancing to the next hydraulic period
+                                If [error] >= 100 Then Throw New Exception("EPANET Network Error!")
                             Loop
                             '*****************************Counter****************************
                             theUniqueIDCounter = theUniqueIDCounter + 1
@@ -272,20 +275,22 @@ Partial Public Class cSimulador
                 ENetIsBusy = False
                 Return [error]
             Else
+                ENetIsBusy = False
                 clsEPANET.ENcloseH()
                 clsEPANET.ENclose()
                 GC.Collect()
                 Return [error]
             End If
         Catch ex As Exception
-            ' Any exception ends the whole run. The last stored EPANET code is returned, which may
-            ' be 0.
+            ' Any exception ends the whole run. The last stored EPANET code is returned, or -1
+            ' when that code is 0.
             MsgBox(ex.Message)
             ENetIsBusy = False
             clsEPANET.ENclose()
             clsEPANET.ENcloseH()
             If Not oProjecte.oGlobals.theProgressForm Is Nothing Then oProjecte.oGlobals.theProgressForm.Close()
             GC.Collect()
+            If [error] = 0 Then [error] = -1
             Return [error]
         End Try
     End Function
@@ -408,9 +413,10 @@ Partial Public Class cSimulador
                 TurnosCount = theTurnoList.Count
                 If theTurnoList.Count = 0 Then
                     MsgBox("o turnos")
+                    Continue For
                 End If
-                ' Picks one turno per hydrant. A hydrant with no turnos shows the message and then
-                ' still reaches this pick.
+                ' Picks one turno per hydrant. A hydrant with no turnos shows the message and is
+                ' skipped.
                 Dim theRandomNumTurno As Integer = RandomNumber(TurnosCount - 1, 0)
                 Dim theIDString As Integer = theTurnoList.Item(theRandomNumTurno)
                 'End check demand
@@ -437,7 +443,7 @@ Partial Public Class cSimulador
         Dim NewValue As Double = 1
         Dim IDNode As String
         Dim Index As String
-        For Each nodo As cNodos In oProjecte.lNodes.FindAll(Function(w) w.TIPUS = "TOM")
+        For Each nodo As cNodos In oProjecte.lNodes.FindAll(Function(w) w.TIPUS = "TOM" Or w.TIPUS = "EMI")
             IDNode = nodo.IDNode
             NewValue = nodo.EN_STATUS
             clsEPANET.ENgetnodeindex(IDNode, Index)
@@ -465,7 +471,7 @@ Partial Public Class cSimulador
         Dim IDNode As String
         Dim Index As String
         Dim theTurno100Demand As Double = 0
-        For Each nodo As cNodos In oProjecte.lNodes.FindAll(Function(w) w.TIPUS = "TOM")
+        For Each nodo As cNodos In oProjecte.lNodes.FindAll(Function(w) w.TIPUS = "TOM" Or w.TIPUS = "EMI")
             IDNode = nodo.IDNode
             NewValue = nodo.EN_STATUS
             clsEPANET.ENgetnodeindex(IDNode, Index)
