@@ -465,6 +465,7 @@ Partial Public Class cSimulador
 
 
                 'now lateral drips
+                CVExpr = "Open"
                 For Each oArc In vResArcos.FindAll(Function(w As cArcos) w.TIPUS = "L")
                     For Each oDripLink As cDripLinks In oArc.lLateralLinks
                         strBDY.AppendLine(oDripLink.Label & vbTab & oDripLink.Node1 & vbTab & oDripLink.Node2 & vbTab & Replace(oDripLink.Length, ",", ".") & vbTab & Replace(oDripLink.Diameter, ",", ".") & vbTab &
