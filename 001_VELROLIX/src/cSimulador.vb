@@ -144,6 +144,7 @@ Partial Public Class cSimulador
             ' Any failure, including a node ID not found in lNodes, ends the loop, so the
             ' collections hold only the nodes before it.
             MsgBox(oEx.Message)
+            Throw
         End Try
 
     End Sub
