@@ -98,7 +98,7 @@ Public Class cTAB_Turnos_Balsas
             End If
 
             ' Runs only once, guarded by disposedValue, whatever the disposing flag is.
-            vsql.closeConnection()
+            If vsql IsNot Nothing Then vsql.closeConnection()
 
         End If
         Me.disposedValue = True
@@ -174,6 +174,7 @@ Public Class cTAB_Turnos_Balsas
                 If bSQL._tipoBD = TipoBaseDatos.SQLSERVER Then
                     listOfFields.Add("objectid")
                     Dim mObjid = GetNextObjectID("TAB_Turnos_Balsas")
+                    If mObjid = -1 Then Return False
                     listOfValues.Add(mObjid)
                 Else
                     'es Access
