@@ -124,8 +124,8 @@ Public Class cTab_PerfilesConfig
         Dim oElement As cTab_PerfilesConfig
         Dim lstElements As New List(Of cTab_PerfilesConfig)
 
+        Dim oCursor As ESRI.ArcGIS.Geodatabase.ICursor = Nothing
         Try
-            Dim oCursor As ESRI.ArcGIS.Geodatabase.ICursor
             ' The table is opened from the global path g_oGlobals.sGeoPath, not from this
             ' instance's sGeoPath. The results are therefore the same whichever constructor built
             ' the caller.
@@ -243,9 +243,12 @@ Public Class cTab_PerfilesConfig
             Loop
 
             ' The cursor is a COM object and holds a reference on the table until it is released.
-            ' This release runs only when the loop finishes without an exception.
+            ' If the loop throws, the catch block releases it instead.
             If Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
         Catch ex As Exception
+            If oCursor IsNot Nothing Then
+                If Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+            End If
             ' Clearing the list makes the function return Nothing rather than the rows gathered
             ' before the failure.
             oElement = Nothing
