@@ -164,9 +164,9 @@ Public Class cTab_Programas_RI
 
         End Try
 
-        ' Reached only after an exception, so the caller gets the ungrouped rows read before the
-        ' failure instead of Nothing.
-        Return oListOfBD
+        ' Reached only after an exception (shown above), so the caller gets an empty list rather
+        ' than the ungrouped rows read before the failure.
+        Return New List(Of cTab_Programas_RI)
 
 
     End Function
@@ -181,7 +181,7 @@ Public Class cTab_Programas_RI
             End If
 
             ' Runs only on the first Dispose call, whatever the value of disposing.
-            Me.vsql.closeConnection()
+            If Me.vsql IsNot Nothing Then Me.vsql.closeConnection()
         End If
         Me.disposedValue = True
     End Sub
