@@ -172,7 +172,9 @@ Public Class cTab_Ramals
             If disposing Then
             End If
 
-            vsql.closeConnection()
+            If vsql IsNot Nothing Then
+                vsql.closeConnection()
+            End If
 
         End If
         Me.disposedValue = True
@@ -254,6 +256,10 @@ Public Class cTab_Ramals
                 If bSQL._tipoBD = 1 Then
                     vCriteria.Add("objectid")
                     Dim nextObjID As Long = GetNextObjectID("TAB_Ramals")
+                    If nextObjID = -1 Then
+                        SaveAll = False
+                        Exit Function
+                    End If
                     vValues.Add(nextObjID)
                 Else
                     vCriteria.Add("objectid")
