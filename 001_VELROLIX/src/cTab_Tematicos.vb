@@ -271,8 +271,8 @@ Public Class cTab_Tematicos
     Public Sub Dispose() Implements IDisposable.Dispose
         Me.Dispose(True)
         GC.SuppressFinalize(Me)
-        ' This closes the connection opened by the path constructor, on every call to Dispose.
-        vsql.closeConnection()
+        ' This closes the connection opened by the path constructor, when there is one, on every call to Dispose.
+        If vsql IsNot Nothing Then vsql.closeConnection()
     End Sub
 #End Region
 End Class
