@@ -99,7 +99,7 @@ Public Class cTab_ventosas
             End If
 
             ' Closes only once, guarded by disposedValue, whatever the disposing flag is.
-            vsql.closeConnection()
+            If vsql IsNot Nothing Then vsql.closeConnection()
 
         End If
         Me.disposedValue = True
@@ -172,6 +172,7 @@ Public Class cTab_ventosas
                 If bSQL._tipoBD = TipoBaseDatos.SQLSERVER Then
                     listOfFields.Add("objectid")
                     Dim mObjid = GetNextObjectID("TAB_Ventosas")
+                    If mObjid = -1 Then Return False
                     listOfValues.Add(mObjid)
                 Else
                     'es Access
