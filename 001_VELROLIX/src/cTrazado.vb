@@ -468,6 +468,7 @@ Public Class cTrazado
 
         Dim dicNewPoints As Dictionary(Of String, IPoint) = New Dictionary(Of String, IPoint)
         Dim AllnewpointsMPoint As IPointCollection = New Multipoint
+        Dim dicOldXY As Dictionary(Of VELROLIX.cNodos, Double()) = New Dictionary(Of VELROLIX.cNodos, Double())
 
         While (oFeature IsNot Nothing)
 
@@ -490,6 +491,11 @@ Public Class cTrazado
                 If dDistance > dTolerancia Then
                     MsgBox("Distancia entre Arcos y Eje de Ramal demasiado elevada! Por Seguridad se abortá el proceso de ajuste." & vbCrLf & "Verifique que los ramales estén bien clasificado o aumente tolerancia.", MsgBoxStyle.Exclamation, "SIGOPRAM")
                     oGAM.oTransaction.AbortTransaction()
+                    For Each kvpOld As KeyValuePair(Of VELROLIX.cNodos, Double()) In dicOldXY
+                        kvpOld.Key.X = kvpOld.Value(0)
+                        kvpOld.Key.Y = kvpOld.Value(1)
+                    Next
+                    If System.Runtime.InteropServices.Marshal.IsComObject(oFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFeatureCursor)
                     Exit Sub
                 End If
 
@@ -500,6 +506,7 @@ Public Class cTrazado
 
                 If doupdate Then
 
+                    If Not dicOldXY.ContainsKey(oCurrentNodo) Then dicOldXY.Add(oCurrentNodo, New Double() {oCurrentNodo.X, oCurrentNodo.Y})
                     oCurrentNodo.X = oNewPoint.X
                     oCurrentNodo.Y = oNewPoint.Y
 
