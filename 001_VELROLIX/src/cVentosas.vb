@@ -268,7 +268,7 @@ Public Class cVentosas
                     pkminDesagues = -999999999
                     Exit For
                 Else
-                    pkminDesagues = desagueAtras.pK
+                    pkminDesagues = desagueAdelante.pK
                     pkmaxDesagues = 999999999
                 End If
             Next
@@ -376,7 +376,12 @@ Public Class cVentosas
                 factorEmp = dFactorReduccionQVentosa
             End If
 
-            Me.Tub_HW = lgamaTuberias.Find(Function(w) w.Referencia = sMat).C_HW
+            Dim oTuberia = lgamaTuberias.Find(Function(w) w.Referencia = sMat)
+            If oTuberia Is Nothing Then
+                Me.lSelVentosas = Nothing
+                Exit Sub
+            End If
+            Me.Tub_HW = oTuberia.C_HW
 
             ' Dint is converted from millimetres to inches before the fifth power. For example,
             ' with Dint 254 mm (10 in), mMax 0.01, C_HW 100 and factorEmp 1: sqrt(0.01 × 10^5) =
