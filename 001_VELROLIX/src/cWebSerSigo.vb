@@ -8,7 +8,7 @@ Imports RestSharp
 Public Class WebSerSigo(Of T)
 
     ''' <summary>
-    ''' Nothing on the first call if it throws; a reused instance keeps the previous reply then.
+    ''' Nothing if the call throws, including on a reused instance.
     ''' </summary>
     Public respWS As RespuestaWS(Of T)
 
@@ -54,6 +54,7 @@ Public Class WebSerSigo(Of T)
         Catch ex As Exception
             ' An empty or non-JSON body makes deserializing or reading responseStatus throw,
             ' ending here.
+            respWS = Nothing
             MsgBox("Error de conexión con WebServices de SIGOPRAM!" & vbNewLine & ex.Message, vbCritical + vbOKOnly, "SIGOPRAM webService)")
         End Try
 
