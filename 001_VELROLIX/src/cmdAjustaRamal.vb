@@ -122,16 +122,16 @@ Public NotInheritable Class cmdAjustaRamal
         ' The selected network reaches the form only when it is created; later clicks do not
         ' pass it on.
         Dim s As String = getSelectedTextFromCombo(theRedesListCtrl.cbxSimuls, True)
-        ' Clicks alternate: one with no stored form creates and shows it, the next only sets
-        ' theAjustaTrazadoForm to Nothing.
-        If theAjustaTrazadoForm Is Nothing Then
+        ' A click with no open form creates and shows it; otherwise the open form is brought
+        ' to the front.
+        If theAjustaTrazadoForm Is Nothing OrElse theAjustaTrazadoForm.IsDisposed Then
             theAjustaTrazadoForm = New frmAjustaTrazado
             theAjustaTrazadoForm.sRed = s
             theAjustaTrazadoForm.Show(New Win32HWNDWrapper(g_App.hWnd))
             ' Setting ArcMap as Win32 owner keeps the form above the ArcMap window.
             SetWindowLong(theAjustaTrazadoForm.Handle.ToInt32(), GWL_HWNDPARENT, m_application.hWnd)
         Else
-            theAjustaTrazadoForm = Nothing
+            theAjustaTrazadoForm.Activate()
         End If
     End Sub
 End Class
