@@ -122,15 +122,16 @@ Public NotInheritable Class cmdCreaPK
 
     Public Overrides Sub OnClick()
         ' No network selection and no feature class reload are needed to open this form.
-        If theFrmCreapKForm Is Nothing Then
+        If theFrmCreapKForm Is Nothing OrElse theFrmCreapKForm.IsDisposed Then
             theFrmCreapKForm = New frmCreaPK
-            ' The first click creates and shows a shared form; the next click only clears the
-            ' reference.
+            ' The first click creates and shows a shared form; the next click closes it and
+            ' clears the reference.
             theFrmCreapKForm.Show(New Win32HWNDWrapper(g_App.hWnd))
             ' Gives the form ArcMap as Win32 owner, so it stays above ArcMap and is minimised
             ' with it.
             SetWindowLong(theFrmCreapKForm.Handle.ToInt32(), GWL_HWNDPARENT, g_App.hWnd)
         Else
+            theFrmCreapKForm.Close()
             theFrmCreapKForm = Nothing
         End If
 
