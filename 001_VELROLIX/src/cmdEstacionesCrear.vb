@@ -110,17 +110,18 @@ Public NotInheritable Class cmdEstacionesCrear
             If result = vbYes Then Tagvalue = True
             If result = vbNo Then Tagvalue = False
             g_oGlobalsArcGis.CrearCapaEstaciones(sProjecte, cGlobalsArcMap.tipoAgregaEstacion.Distancia, distancia, deleteAllElements)
+            If Not Tagvalue Then Return
         Else
             ' In TAG mode the distance argument is fixed at 0.1.
             g_oGlobalsArcGis.CrearCapaEstaciones(sProjecte, cGlobalsArcMap.tipoAgregaEstacion.TAG, 0.1, deleteAllElements)
         End If
-        ' Runs after either mode, with TAG_OBRA as the field name.
+        ' Runs after either mode, unless No was answered in distance mode, with TAG_OBRA as the field name.
         g_oGlobalsArcGis.UpdateEquiposTAG(sProjecte, "TAG_OBRA")
     End Sub
 
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
-            If g_oGlobals.sConnString Is Nothing Then Return Not MyBase.Enabled
+            If g_oGlobals.sConnString Is Nothing Then Return False
             Return MyBase.Enabled
         End Get
     End Property
