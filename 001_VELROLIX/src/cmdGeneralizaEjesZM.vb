@@ -89,9 +89,9 @@ Public NotInheritable Class cmdGeneralizaEjesZM
 
     Public Overrides Sub OnClick()
 
-        ' A typed period becomes a comma, so "0.1" reads as 0,1 under a comma-decimal culture.
+        ' A typed period becomes the current culture's decimal separator, so "0.1" reads as a tenth.
         ' The 0.1 default is also formatted by the current culture.
-        Dim sTolerancia As String = Replace(InputBox("Indique tolerancia de generalización (m)", "SIGOPRAM", 0.1), ".", ",")
+        Dim sTolerancia As String = Replace(InputBox("Indique tolerancia de generalización (m)", "SIGOPRAM", 0.1), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         If IsNumeric(sTolerancia) Then
             Dim tolerancia As Double = CDbl(sTolerancia)
             g_oGlobalsArcGis.GeneralizaEjesM(tolerancia)
