@@ -65,9 +65,9 @@ Imports ESRI.ArcGIS.Geodatabase
         MyBase.m_name = "" 'unique id, non-localizable 
 
         Try
-            ' The caption is looked up under the key for cmdTab_SeccionTipo. The message and
+            ' The caption is looked up under the key for cmdPerfilesTrans. The message and
             ' tooltip always keep their default text.
-            Dim sControlName = "VELROLIX.cmdTab_SeccionTipo"
+            Dim sControlName = "VELROLIX.cmdPerfilesTrans"
             If g_oRegional.dControlTextDic.ContainsKey(UCase(sControlName)) Then MyBase.m_caption = g_oRegional.dControlTextDic(UCase(sControlName))
 
             'To incorporate a bitmap:
