@@ -102,6 +102,7 @@ Public NotInheritable Class cmdTab_Desagues
             ' window stays above ArcMap and minimizes with it.
             SetWindowLong(theTab_DesaguesForm.Handle.ToInt32, -8, m_application.hWnd)
         Else
+            theTab_DesaguesForm.Close()
             theTab_DesaguesForm = Nothing
         End If
     End Sub
