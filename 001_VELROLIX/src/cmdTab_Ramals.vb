@@ -106,8 +106,10 @@ Public NotInheritable Class cmdTab_Ramals
             ' -8 is GWL_HWNDPARENT. It makes the application window the native owner, so the
             ' table stays above it and minimizes with it.
             SetWindowLong(theTab_RamalsForm.Handle.ToInt32, -8, m_application.hWnd)
-        Else
+        ElseIf theTab_RamalsForm.IsDisposed Then
             theTab_RamalsForm = Nothing
+        Else
+            theTab_RamalsForm.Activate()
 
         End If
 
