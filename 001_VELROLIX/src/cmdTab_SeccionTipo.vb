@@ -109,16 +109,16 @@ Public NotInheritable Class cmdTab_SeccionTipo
             ' with ArcMap.
             ModGenerals.SetWindowLong(theSeccionesTipoForm.Handle.ToInt32, GWL_HWNDPARENT, m_application.hWnd)
         Else
+            theSeccionesTipoForm.Close()
             theSeccionesTipoForm = Nothing
         End If
     End Sub
 
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
-            ' With no connection string the base value is inverted, so inside ArcMap, where the
-            ' base is enabled, the command is greyed out.
+            ' With no connection string the command is greyed out.
             If g_oGlobals.sConnString Is Nothing Then
-                Enabled = Not MyBase.Enabled
+                Enabled = False
             Else : Enabled = MyBase.Enabled
             End If
 
