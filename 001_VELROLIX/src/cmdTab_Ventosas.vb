@@ -109,6 +109,7 @@ Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand
             ' window.
             SetWindowLong(theTab_VentosasForm.Handle.ToInt32, -8, m_application.hWnd)
         Else
+            theTab_VentosasForm.Close()
             theTab_VentosasForm = Nothing
 
         End If
