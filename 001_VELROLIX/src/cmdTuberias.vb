@@ -102,8 +102,8 @@ Public NotInheritable Class cmdTuberias
     Public Overrides Sub OnClick()
 
         ' The first click creates and shows the form, then makes the main application window its
-        ' owner (SetWindowLong index -8) so it stays with that window. A later click only drops
-        ' the reference without closing the form, and the click after that creates a new one.
+        ' owner (SetWindowLong index -8) so it stays with that window. A later click closes the
+        ' form and drops the reference, and the click after that creates a new one.
         If theTuberiasForm Is Nothing Then
             theTuberiasForm = New frmTuberias()
             theTuberiasForm.Show()
@@ -115,6 +115,7 @@ Public NotInheritable Class cmdTuberias
             '
             SetWindowLong(theTuberiasForm.Handle.ToInt32, -8, m_application.hWnd)
         Else
+            theTuberiasForm.Close()
             theTuberiasForm = Nothing
         End If
 
