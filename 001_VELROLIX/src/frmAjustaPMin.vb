@@ -83,6 +83,7 @@ Public Class frmAjustaPMin
     ''' so the dictionary may be left partly filled.
     ''' </summary>
     Private Sub CreaConosPiezometricos(ByVal bReadPixelZ As Boolean)
+        Dim ff As System.IO.StreamReader = Nothing
         Try
             m_DicTomaPiezoPts.Clear()
             Dim iniT As Date = Now
@@ -111,7 +112,6 @@ Public Class frmAjustaPMin
                 oRow = oCursor.NextRow
             Loop
 
-            Dim ff As System.IO.StreamReader
             ff = System.IO.File.OpenText(g_oGlobals.sSimulPath & "\" & g_oGlobals.sSimulName & "\Temp\idpar.Txt")
             Dim sStr As String = Nothing
             Dim cont As New List(Of Object)
@@ -227,6 +227,7 @@ Public Class frmAjustaPMin
 
             Dim fnTime As Date = Now
         Catch ex As Exception
+            If ff IsNot Nothing Then ff.Close()
             MsgBox(ex.Message, MsgBoxStyle.Critical, "SIGOPRAM")
         End Try
     End Sub
@@ -307,10 +308,12 @@ Public Class frmAjustaPMin
             DataGridView1.Rows.Clear()
             DataGridView2.Rows.Clear()
 
-            ' Both boxes must hold numbers, parsed in the current culture. CDbl and CInt throw on
-            ' any other text, and there is no handler here.
-            Dim dPMin As Double = CDbl(txtdPMin.Text)
-            Dim NIterationMax As Integer = CInt(NIter.Text)
+            ' Both boxes must hold numbers, parsed in the current culture. Any other text ends
+            ' the run here.
+            Dim dPMin As Double
+            Dim dIter As Double
+            If Not Double.TryParse(txtdPMin.Text, dPMin) OrElse Not Double.TryParse(NIter.Text, dIter) Then GoTo FINAL_PRO
+            Dim NIterationMax As Integer = CInt(dIter)
 
             Chart.Series(0).Points.Clear()
             Chart.Series(1).Points.Clear()
@@ -342,6 +345,7 @@ Public Class frmAjustaPMin
             ' The source head is set from the reservoir's PMin before the LP model is built from
             ' it.
             m_oResNode.PL_SourceHead = m_oResNode.PMin
+            If m_oPL IsNot Nothing Then lpsolve55.delete_lp(m_oPL.ilpHandler) : m_oPL = Nothing
             m_oPL = New cPLDimensionamiento(m_oProjecte, m_oResNode, True, iTurn, False)
             m_oPL.booShowMsgAlertas = False
             m_oPL.SETUPPLFromResNode(m_oResNode)
@@ -403,7 +407,7 @@ Public Class frmAjustaPMin
                         ' and solve the same handle again.
                         m_oPL.creaLPMat(m_oResNode, 1, False, 0, False, False)
                     End If
-                    m_oPL.SolveLP(m_oResNode, False)
+                    ires = m_oPL.SolveLP(m_oResNode, False)
                 Else
                     ires = m_oPL.LPSoveExecuteCabeceraConocida(m_oResNode, iIter, False, 0, False, False)
 
@@ -690,7 +694,6 @@ FINAL_PRO:
         Dim oRowBufer As IRowBuffer
         Dim oCursor As ICursor = oTabTemp.Insert(True)
 
-        oTabTemp.Insert(True)
         Dim iPMINField As Integer = oTabTemp.Fields.FindField("PMin")
         Dim iNodeField As Integer = oTabTemp.Fields.FindField("IDNode")
         Dim msg As Object = "Cambiando Presiones de consigna"
