@@ -63,6 +63,7 @@ Public Class frmBuscarPK
 
     Private Sub cmdBuscar_Click(sender As Object, e As EventArgs) Handles cmdBuscar.Click
         Dim oRamal As cTab_Ramals = cbxRamals.SelectedItem
+        If oRamal Is Nothing OrElse Not IsNumeric(txtPK.Text) Then Exit Sub
         Dim iRamal As Integer = oRamal.IDRamal
         Dim iPK As Double = CDbl(txtPK.Text)
 
@@ -87,7 +88,7 @@ Public Class frmBuscarPK
     End Sub
 
     Private Sub txtPK_TextChanged(sender As Object, e As EventArgs) Handles txtPK.TextChanged
-
+        cmdBuscar.Enabled = IsNumeric(txtPK.Text)
     End Sub
 
     Private Sub txtPK_KeyUp(sender As Object, e As KeyEventArgs) Handles txtPK.KeyUp
@@ -96,6 +97,7 @@ Public Class frmBuscarPK
             If cmdBuscar.Enabled = True Then
 
                 Dim oRamal As cTab_Ramals = cbxRamals.SelectedItem
+                If oRamal Is Nothing OrElse Not IsNumeric(txtPK.Text) Then Exit Sub
                 Dim iRamal As Integer = oRamal.IDRamal
                 Dim iPK As Double = CDbl(txtPK.Text)
 
