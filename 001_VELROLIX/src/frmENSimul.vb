@@ -90,6 +90,7 @@ Partial Public Class frmENSimul
                     Next
                 Else
                     'Carga los resultados para todas las iteraciones 
+                    thePercentFile = thePercent
                     g_ENResultsDic.TryGetValue(thePercent, theresultcollecExtra)
                     For Each Iter As String In theresultcollecExtra.Keys
                         theresultcollecExtra.TryGetValue(Iter, theresultcollec)
@@ -269,6 +270,7 @@ Partial Public Class frmENSimul
                         AccumH = 0
                         Qmax = 0
                         NumberH = 0
+                        HmaxNode = Nothing
                         For Each theNodeID In theResultsList.Keys
                             theResultsList.TryGetValue(theNodeID, theIFINList)
                             intVol = theIFINList(1)
@@ -381,7 +383,7 @@ Partial Public Class frmENSimul
             MsgBox(Err.Description)
 
             ' Also closed on failure, so the progress form does not stay open after an error.
-            theProgressForm.Close()
+            If theProgressForm IsNot Nothing Then theProgressForm.Close()
         End Try
     End Sub
 
