@@ -53,6 +53,7 @@ Public Class frmHidrantes
                 i = i + 1
             Loop
         End With
+        If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
     End Sub
 
     Private Sub frmDNTomas_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -93,7 +94,7 @@ Public Class frmHidrantes
             If UCase(filedName) = "TIPO2" Or UCase(filedName) = "DN_CUELLO" Then
                 g_workspace.ExecuteSQL("Update Tab_Hidrantes Set " & filedName & "='" & Replace(m_OutCellVal, "'", "''") & "' Where OBJECTID=" & rowObjectId)
             ElseIf IsNumeric(m_OutCellVal) Then
-                g_workspace.ExecuteSQL("Update Tab_Hidrantes Set " & filedName & "=" & m_OutCellVal & " Where OBJECTID=" & rowObjectId)
+                g_workspace.ExecuteSQL("Update Tab_Hidrantes Set " & filedName & "=" & CDbl(m_OutCellVal).ToString(System.Globalization.CultureInfo.InvariantCulture) & " Where OBJECTID=" & rowObjectId)
             End If
         End If
     End Sub
