@@ -58,7 +58,7 @@ Partial Public Class frmPanelControl
                 If CheckBox1.Checked = True Then
                     ' Each selected item is converted to String when assigned to Red.
                     For Each Red In ListBox1.SelectedItems
-                        Call Actualiza_Puntos_X_Y_Z("Nodos", " AND Nodos.RED='" & Red & "'", False)
+                        Call Actualiza_Puntos_X_Y_Z("Nodos", " AND Nodos.RED='" & Replace(Red, "'", "''") & "'", False)
                     Next
                 End If
 
@@ -90,12 +90,12 @@ Partial Public Class frmPanelControl
                 If CheckBox6.Checked = True Then Call MarcaAbastecidas(g_ParQueryDef & " OR Parcelas.Red='?' " & " OR Parcelas.Red=''", g_NodosQueryDef)
                 If CheckBox7.Checked = True Then
                     For Each Red In ListBox1.SelectedItems
-                        Call Actualiza_Puntos_X_Y_Z("Puntos_L", " AND Nodos.RED='" & Red & "'", False)
+                        Call Actualiza_Puntos_X_Y_Z("Puntos_L", " AND Nodos.RED='" & Replace(Red, "'", "''") & "'", False)
                     Next
                 End If
                 If CheckBox8.Checked = True Then
                     For Each Red In ListBox1.SelectedItems
-                        Call ActualizaPuntosZ(("RED='" & Red & "'"))
+                        Call ActualizaPuntosZ(("RED='" & Replace(Red, "'", "''") & "'"))
                     Next
                 End If
                 If CheckBox9.Checked = True Then Call CreaAgrupaciones("")
@@ -120,9 +120,9 @@ Partial Public Class frmPanelControl
                         Toma_Cent = GetMetaRedInfo("Toma_Cent", Red, True)
                         ' Toma_Cent, read per network from its metadata, decides how the intakes
                         ' are drawn.
-                        Call dibujatomas("RED='" & Red & "'", Toma_Cent)
+                        Call dibujatomas("RED='" & Replace(Red, "'", "''") & "'", Toma_Cent)
 
-                        Call DimensionaHidrantesTipo2("RED='" & Red & "'")
+                        Call DimensionaHidrantesTipo2("RED='" & Replace(Red, "'", "''") & "'")
                     Next
                     CloseGeoCon()
                 End If
@@ -135,11 +135,11 @@ Partial Public Class frmPanelControl
                             ' The question is asked once per selected network. Answering No skips
                             ' only that network.
                             Resp = MsgBox("Se borraran las actuales pressiones de consigna! Desea continuar?", MsgBoxStyle.YesNo, "SIGOPRAM")
-                            If Resp = MsgBoxResult.Yes Then SetFieldToPMinAuto("TIPUS = 'TOM' AND RED ='" & Red & "'", "PMin", Red)
+                            If Resp = MsgBoxResult.Yes Then SetFieldToPMinAuto("TIPUS = 'TOM' AND RED ='" & Replace(Red, "'", "''") & "'", "PMin", Red)
                         Next
                     ElseIf optSetPminAuto.Checked = True Then
                         For Each Red In ListBox1.SelectedItems
-                            SetFieldToPMinAuto("TIPUS = 'TOM' AND RED ='" & Red & "'", "PMinAuto", Red)
+                            SetFieldToPMinAuto("TIPUS = 'TOM' AND RED ='" & Replace(Red, "'", "''") & "'", "PMinAuto", Red)
                         Next
                     End If
 
@@ -149,13 +149,13 @@ Partial Public Class frmPanelControl
                     For Each Red In ListBox1.SelectedItems
                         ' The text is converted on every pass, so a non-numeric value aborts at
                         ' the first network.
-                        Call AjustarPMinNodosCriticos("(TIPUS = 'HID' OR TIPUS ='NOD' OR TIPUS = 'TOM') AND RED ='" & Red & "'", CDbl(txtdZBassa.Text), Red)
+                        Call AjustarPMinNodosCriticos("(TIPUS = 'HID' OR TIPUS ='NOD' OR TIPUS = 'TOM') AND RED ='" & Replace(Red, "'", "''") & "'", CDbl(txtdZBassa.Text), Red)
                     Next
                 End If
 
                 If CheckBox15.Checked = True Then
                     For Each Red In ListBox1.SelectedItems
-                        Call Actualiza_Puntos_X_Y_Z("Hidrantes", " AND Nodos.RED='" & Red & "'", False)
+                        Call Actualiza_Puntos_X_Y_Z("Hidrantes", " AND Nodos.RED='" & Replace(Red, "'", "''") & "'", False)
                     Next
                 End If
 
@@ -180,9 +180,9 @@ Partial Public Class frmPanelControl
                         ' Existence is checked on each pass, so a class created in an earlier pass
                         ' leads to appending in later ones.
                         If GetFClassFromGeoDataBase(g_GeoPath, "Hidrantes") Is Nothing Then
-                            CreaCapaHidrantes("Nodos.RED='" & Red & "'")
+                            CreaCapaHidrantes("Nodos.RED='" & Replace(Red, "'", "''") & "'")
                         Else
-                            AppendCapaHidrantes("Nodos.RED='" & Red & "'")
+                            AppendCapaHidrantes("Nodos.RED='" & Replace(Red, "'", "''") & "'")
                         End If
                     Next
                 End If
@@ -192,11 +192,13 @@ Partial Public Class frmPanelControl
                     Dim Resp As MsgBoxResult
                     Resp = MsgBox("Desea actualizar la capa de presiones disponibles segun PMin?", MsgBoxStyle.YesNo, "SIGOPRAM")
                     If Resp = MsgBoxResult.Yes Then
-                        Call ZonaRegable("PMIN", "PMin", Red, "")
+                        For Each Red In ListBox1.SelectedItems
+                            Call ZonaRegable("PMIN", "PMin", Red, "")
+                        Next
                     End If
                     If CreaPuntosZ(True, g_ParQueryDef) Then 'Añado True para que elimine todas las actuales filas antes de añadir los nuevos nodos.
                         For Each Red In ListBox1.SelectedItems
-                            Call Actualiza_Puntos_X_Y_Z("Puntos_Z", " AND Nodos.RED='" & Red & "'", False)
+                            Call Actualiza_Puntos_X_Y_Z("Puntos_Z", " AND Nodos.RED='" & Replace(Red, "'", "''") & "'", False)
                         Next
                     End If
                     g_StatusBar.Message(0) = "Puntos Z creados con éxito"
@@ -237,7 +239,7 @@ Partial Public Class frmPanelControl
                         If g_workspace.Type = esriWorkspaceType.esriLocalDatabaseWorkspace Then
                             ' The table name starts with a digit, so it is bracketed here; the
                             ' other branch reads the V51_ view instead.
-                            g_workspace.ExecuteSQL("UPDATE Nodos INNER JOIN 51_Arcos_VRP_LEQ ON Nodos.IDNode = [51_Arcos_VRP_LEQ].IDNode SET Nodos.dH = newLeq where nodos.red='" & RedSql & "';")
+                            g_workspace.ExecuteSQL("UPDATE Nodos INNER JOIN [51_Arcos_VRP_LEQ] ON Nodos.IDNode = [51_Arcos_VRP_LEQ].IDNode SET Nodos.dH = newLeq where nodos.red='" & RedSql & "';")
                         Else
                             g_workspace.ExecuteSQL("UPDATE Nodos SET Nodos.dH = newLeq FROM Nodos INNER JOIN V51_Arcos_VRP_LEQ ON Nodos.IDNode = V51_Arcos_VRP_LEQ.IDNode where nodos.red='" & RedSql & "';")
                         End If
