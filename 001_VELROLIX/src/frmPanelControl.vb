@@ -588,7 +588,7 @@ Partial Public Class frmPanelControl
                     ' with the table name bracketed because it starts with a digit. Other
                     ' workspaces use UPDATE ... FROM against the V51 view.
                     If g_oGlobalsArcGis.oWorkspace.Type = esriWorkspaceType.esriLocalDatabaseWorkspace Then
-                        g_oGlobalsArcGis.oWorkspace.ExecuteSQL("UPDATE Nodos INNER JOIN 51_Arcos_VRP_LEQ ON Nodos.IDNode = [51_Arcos_VRP_LEQ].IDNode SET Nodos.dH = newLeq where nodos.red='" & sRed.Replace("'", "''") & "';")
+                        g_oGlobalsArcGis.oWorkspace.ExecuteSQL("UPDATE Nodos INNER JOIN [51_Arcos_VRP_LEQ] ON Nodos.IDNode = [51_Arcos_VRP_LEQ].IDNode SET Nodos.dH = newLeq where nodos.red='" & sRed.Replace("'", "''") & "';")
                     Else
                         g_oGlobalsArcGis.oWorkspace.ExecuteSQL("UPDATE Nodos SET Nodos.dH = newLeq FROM Nodos INNER JOIN V51_Arcos_VRP_LEQ ON Nodos.IDNode = V51_Arcos_VRP_LEQ.IDNode where nodos.red='" & sRed.Replace("'", "''") & "';")
                     End If
