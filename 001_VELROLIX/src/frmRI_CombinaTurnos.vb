@@ -153,6 +153,7 @@ Public Class frmRI_CombinaTurnos
         '
         Dim aSTSql As String = ""
         GetENEscenarioFromGrid(aSTSql)
+        If Me.DataGridView1.SelectedRows.Count = 0 Then Exit Sub
         If aSTSql <> "" Then
             ' Drops the trailing comma: "2,5," becomes "2,5". "1=2" is a condition that is never
             ' true, used when nothing is ticked.
@@ -358,6 +359,9 @@ Public Class frmRI_CombinaTurnos
                 oCursor.InsertRow(oFeatBuf)
             Next
         Next
+        oCursor.Flush()
+        If Runtime.InteropServices.Marshal.IsComObject(oCursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oCursor)
+        If Runtime.InteropServices.Marshal.IsComObject(pfeature) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(pfeature)
         '
         Return True  ' not cancel
     End Function
@@ -382,6 +386,8 @@ Public Class frmRI_CombinaTurnos
         g_oProjecte.lNodes.FindAll(Function(w) w.TIPUS = "CRC").ForEach(Sub(s) s.EN_Setting = s.HMax)
         g_oProjecte.lNodes.FindAll(Function(w) w.TIPUS = "VSP").ForEach(Sub(s) s.EN_Setting = s.HMax)
         ' Emitters closed in this scenario get coefficient 0, so they draw no flow in the model.
+        Dim lCEmi As New List(Of KeyValuePair(Of cNodos, Object))
+        g_oProjecte.lNodes.FindAll(Function(w) w.TIPUS = "EMI" And w.EN_STATUS = 0).ForEach(Sub(x) lCEmi.Add(New KeyValuePair(Of cNodos, Object)(x, x.C)))
         g_oProjecte.lNodes.FindAll(Function(w) w.TIPUS = "EMI" And w.EN_STATUS = 0).ForEach(Sub(x) x.C = 0)
 
         Dim strHeadLoss As String = g_oProjecte.sHeadLossformula
@@ -393,6 +399,12 @@ Public Class frmRI_CombinaTurnos
             ' focus.
             Shell(g_oGlobals.sEpanetPath & " """ & g_oGlobals.sENNetFile & """", 2)
         End If
+        For Each aPar As KeyValuePair(Of cNodos, Object) In lCEmi
+            aPar.Key.C = aPar.Value
+        Next
+        For Each aNod As cNodos In m_oprojecte.lNodes.FindAll(Function(w) w.TIPUS = "RED")
+            aNod.EN_STATUS = m_NodosRedEnStatusOrdic.Item(aNod.IDNode)
+        Next
     End Sub
     '
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -432,7 +444,11 @@ Public Class frmRI_CombinaTurnos
         '
         ' cargamos el proyecto    "TURNO" nodos del Tipo "DEM" o "EMI" y si Sectorización sus consumos se reasignan a ID_SECTOR
         ' esto viene del estudio hidraulico
-        m_oprojecte = New cProjecte(g_oGlobals.sConnString, m_aRed, g_oGlobals, 1, True, False, False, True, False, Nothing, False, False)
+        If IsRedCompleja(m_aRed) Then
+            m_oprojecte = New cProjecte(g_oGlobals.sConnString, m_aRed, g_oGlobals, 3, True, False, False, True, False, Nothing, False, False)
+        Else
+            m_oprojecte = New cProjecte(g_oGlobals.sConnString, m_aRed, g_oGlobals, 1, True, False, False, True, False, Nothing, False, False)
+        End If
         '
         ' Formatea grid
         Call FormataGrid(optSectores.Checked)
