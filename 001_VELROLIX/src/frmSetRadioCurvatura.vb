@@ -73,7 +73,8 @@ Public Class frmSetRadioCurvatura
         End If
 
         ' CInt rounds the text to a whole number, so each wheel notch moves one unit from the
-        ' rounded value whatever the size of e.Delta. Text that is not numeric throws here.
+        ' rounded value whatever the size of e.Delta. Text that is not numeric is ignored.
+        If Not IsNumeric(TextBox1.Text) Then Exit Sub
         Radio = CInt(TextBox1.Text) + increm
         oAC.DibujaAcuerdoCircular(Radio)
 
@@ -99,8 +100,9 @@ Public Class frmSetRadioCurvatura
             ' focus map, not only the preview, and draws the straight line between oPT1 and oPT2
             ' instead of a curve.
             If Not TextBox1.Text = "R" Then
-                ' The text converts implicitly to Double, so it must parse as a number in the
-                ' current culture.
+                ' The text converts implicitly to Double; text that does not parse as a number in
+                ' the current culture is ignored.
+                If Not IsNumeric(TextBox1.Text) Then Exit Sub
                 R = TextBox1.Text
                 oAC.DibujaAcuerdoCircular(R)
                 TextBox1.Text = oAC.RadioCurva
