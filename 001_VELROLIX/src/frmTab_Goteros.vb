@@ -177,6 +177,8 @@ Public Class frmTab_Goteros
             Return True
         Catch ex As Exception
             theTab_GoterosClass.vsql.rollbackTransaction()
+            theTab_GoterosClass.vsql.closeConnection()
+            theTab_GoterosClass.Dispose()
             ' Si hay error lo mostramos
             MsgBox(ex.Message & ex.StackTrace)
             Return False
@@ -207,6 +209,7 @@ Public Class frmTab_Goteros
             ' Max
             If ObJectIDList.Count > 0 Then ObJectIDMax = ObJectIDList.Max Else ObJectIDMax = 0
             If IDList.Count > 0 Then IDMax = IDList.Max Else IDMax = 0
+            Dim sDecimal As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
 
             With Me.DataGridView1
                 For Row As Integer = 0 To .RowCount - 2
@@ -229,29 +232,29 @@ Public Class frmTab_Goteros
                         theGotLin.ID = IDMax
                     End If
                     theGotLin.Modelo = CStr(.Rows(Row).Cells("Modelo").Value)
-                    ' Autocompensante, C and Exp are hidden columns and are not read back. Every
-                    ' saved row gets these fixed values.
-                    theGotLin.Autocompensante = True
-                    ' A typed point becomes a comma before CDbl, so "2.5" is read as 2.5 only
-                    ' where the decimal separator is a comma. An empty cell makes CDbl throw.
-                    theGotLin.QnLH = CDbl(Replace(CStr(.Rows(Row).Cells("Qn").Value), ".", ","))
+                    ' Autocompensante, C and Exp are hidden columns and are read back. New rows
+                    ' get these fixed values.
+                    theGotLin.Autocompensante = If(IsDBNull(.Rows(Row).Cells("Autocompensante").Value), True, CBool(.Rows(Row).Cells("Autocompensante").Value))
+                    ' A typed point becomes the system decimal separator before CDbl, so "2.5" is
+                    ' read as 2.5. An empty cell makes CDbl throw.
+                    theGotLin.QnLH = CDbl(Replace(CStr(.Rows(Row).Cells("Qn").Value), ".", sDecimal))
                     theGotLin.Material = CStr(.Rows(Row).Cells("Material").Value)
                     ' The grid shows millimetres and the record holds metres: 16 in the grid is
                     ' stored as 0.016.
-                    theGotLin.Dint = CDbl(Replace(CStr(.Rows(Row).Cells("Dinterior").Value), ".", ",")) / 1000
+                    theGotLin.Dint = CDbl(Replace(CStr(.Rows(Row).Cells("Dinterior").Value), ".", sDecimal)) / 1000
                     theGotLin.Fabricante = CStr(.Rows(Row).Cells("Fabricante").Value)
-                    theGotLin.Ks = CDbl(Replace(CStr(.Rows(Row).Cells("Ks").Value), ".", ","))
+                    theGotLin.Ks = CDbl(Replace(CStr(.Rows(Row).Cells("Ks").Value), ".", sDecimal))
                     theGotLin.DN = CStr(.Rows(Row).Cells("DN").Value)
                     ' PN is stored as text, but it is parsed as a number first, so non-numeric
                     ' input throws.
-                    theGotLin.PN = CStr(CDbl(Replace(CStr(.Rows(Row).Cells("PN").Value), ".", ",")))
-                    theGotLin.PMin = CDbl(Replace(CStr(.Rows(Row).Cells("PMin").Value), ".", ","))
-                    theGotLin.PMax = CDbl(Replace(CStr(.Rows(Row).Cells("PMax").Value), ".", ","))
-                    theGotLin.C = 1
-                    theGotLin.Exp = 0
-                    theGotLin.Rugosidad = CDbl(Replace(CStr(.Rows(Row).Cells("Rugosidad").Value), ".", ",")) / 1000
+                    theGotLin.PN = CStr(CDbl(Replace(CStr(.Rows(Row).Cells("PN").Value), ".", sDecimal)))
+                    theGotLin.PMin = CDbl(Replace(CStr(.Rows(Row).Cells("PMin").Value), ".", sDecimal))
+                    theGotLin.PMax = CDbl(Replace(CStr(.Rows(Row).Cells("PMax").Value), ".", sDecimal))
+                    theGotLin.C = If(IsDBNull(.Rows(Row).Cells("C").Value), 1, CDbl(Replace(CStr(.Rows(Row).Cells("C").Value), ".", sDecimal)))
+                    theGotLin.Exp = If(IsDBNull(.Rows(Row).Cells("Exp").Value), 0, CDbl(Replace(CStr(.Rows(Row).Cells("Exp").Value), ".", sDecimal)))
+                    theGotLin.Rugosidad = CDbl(Replace(CStr(.Rows(Row).Cells("Rugosidad").Value), ".", sDecimal)) / 1000
                     ' CInt rounds half to even: 140.5 becomes 140 and 141.5 becomes 142.
-                    theGotLin.C_HW = CInt(CDbl(Replace(CStr(.Rows(Row).Cells("C_HW").Value), ".", ",")))
+                    theGotLin.C_HW = CInt(CDbl(Replace(CStr(.Rows(Row).Cells("C_HW").Value), ".", sDecimal)))
                     ' El gotero
                     lTab_Goteros.Add(theGotLin)
                 Next
