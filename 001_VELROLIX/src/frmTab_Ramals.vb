@@ -80,7 +80,10 @@ Public Class frmTab_Ramals
         rTabRamals = ReadTabRamals(m_sRed)
         FillDGrid(rTabRamals)
 
-
+        m_dicAuxIdRamalPkIni.Clear()
+        For Each theram As cTab_Ramals In rTabRamals
+            m_dicAuxIdRamalPkIni(theram.IDRamal) = theram.pkini
+        Next
     End Sub
 
     Private Sub MapAddedFlagNode(sender As Object, msg As String, NewIdFlag As String)
@@ -106,6 +109,8 @@ Public Class frmTab_Ramals
                 _oramal.contratista = .Rows(icounter).Cells("contratista").Value
                 _oramal.NomRamal_obra = .Rows(icounter).Cells("Ramal_obra").Value
                 _oramal.NomRamal_Explota = .Rows(icounter).Cells("Ramal_explota").Value
+                _oramal.Projecte = If(.Rows(icounter).Cells("Projecte").Value = True, "SI", "NO")
+                _oramal.Obra = If(.Rows(icounter).Cells("Obra").Value = True, "SI", "NO")
                 rTabRamals.Add(_oramal)
             Next
         End With
@@ -201,6 +206,7 @@ Public Class frmTab_Ramals
             ' The branches as they are in the network now (the flag tool may have changed them since Load).
             m_oProjecte = New cProjecte(g_oGlobals.sConnString, m_sRed, g_oGlobals, 2, True, False, False, True, False, Nothing, False, False)
             Dim rlIdRamalsNewPK As New List(Of Integer)
+            Dim dicNewPkIni As New Dictionary(Of Integer, Double)
             Dim oListTab_Ramals As New List(Of cTab_Ramals)
             With DataGridView1
                 For icounter As Integer = 0 To .RowCount - 1
@@ -240,9 +246,9 @@ Public Class frmTab_Ramals
                         'si l'he de posar tots
                         If (dPKiniBD <> _oramal.pkini) Or bUpdataAllBD = True Then
                             rlIdRamalsNewPK.Add(_oramal.IDRamal)
-                            ' The new start becomes the baseline, so the next Save does not list
-                            ' this branch again unless it changes.
-                            m_dicAuxIdRamalPkIni(_oramal.IDRamal) = _oramal.pkini
+                            ' The new start becomes the baseline once its marker layer is rebuilt,
+                            ' so the next Save does not list this branch again unless it changes.
+                            dicNewPkIni(_oramal.IDRamal) = _oramal.pkini
                         End If
                     End If
                 Next
@@ -311,6 +317,9 @@ Public Class frmTab_Ramals
                 g_oGlobalsArcGis.CrearCapaPk(m_oProjecte, m_oProjecte.sRED, m_oProjecte.lTab_Ramals.FindAll(Function(w) w.IDRamal = _IdRamal), g_PKMinTickdL, g_PKMajTickdL, g_PKMinTickL, g_PKMajTickL, True)
                 ProgressBar1.Value = ProgressBar1.Value + 1
             Next
+            For Each kvPk As KeyValuePair(Of Integer, Double) In dicNewPkIni
+                m_dicAuxIdRamalPkIni(kvPk.Key) = kvPk.Value
+            Next
             g_oGlobalsArcGis.oMxDoc.ActivatedView.Refresh()
             cGlobalEvents.CambiaRamalPKOrigen(Me, "Cambio de origen pk ramales")
 
@@ -357,7 +366,7 @@ Public Class frmTab_Ramals
         If m_GridHasLoaded = False Then Exit Sub
         Dim sColumnname As String
 
-        sColumnname = DataGridView1.Columns(DataGridView1.CurrentCell.ColumnIndex).Name
+        sColumnname = DataGridView1.Columns(e.ColumnIndex).Name
 
         If UCase(sColumnname = "RAMAL") Or _
             UCase(sColumnname) = "CLAVE_OBRA" Or _
