@@ -16,6 +16,7 @@ Public Class frmTab_Ventosas
             formRegional.m_FormName = Name  ' the active form name
             formRegional.m_theForm = Me
             formRegional.ShowDialog(g_oGlobalsArcGis.ArcMapOwner)
+            formRegional.Dispose()
         End If
     End Sub
 
@@ -85,6 +86,8 @@ Public Class frmTab_Ventosas
             Return True
         Catch ex As Exception
             oTabventosas.vsql.rollbackTransaction
+            oTabventosas.vsql.closeConnection
+            oTabventosas.Dispose
             Dim sMsg As String = ex.Message() + ex.StackTrace()
             MsgBox(sMsg)
             Return False
