@@ -75,6 +75,10 @@ Public Class frmTuberias
                 .Width = 73
             End With
 
+            With .Columns("Dext")
+                .Visible = False
+            End With
+
             With .Columns("Material")
                 .HeaderText = "Material"
                 .Name = "Material"
@@ -193,6 +197,7 @@ Public Class frmTuberias
         dgtable.Columns.Add("DN")
         dgtable.Columns.Add("PN")
         dgtable.Columns.Add("Dint")
+        dgtable.Columns.Add("Dext")
         dgtable.Columns.Add("Rugosidad")
         dgtable.Columns.Add("Coste")
         dgtable.Columns.Add("Espesor")
@@ -206,6 +211,7 @@ Public Class frmTuberias
         Dim pFeat As IRow
         'sin orden e igual por defecto es por la columna OBJECTID en ESTE caso
         pCur = getTabCursorFromGeodatabase(g_GeoPath, "TAB_Tuberias", strWhereClause, False, "", "", "")
+        Try
         pFeat = pCur.NextRow
 
 
@@ -234,6 +240,7 @@ Public Class frmTuberias
             ' Dint is rounded to 4 decimals, Rugosidad to 5 and Coste to 2 before display. Saving
             ' writes these rounded values back.
             datarowData("Dint") = System.Math.Round(pFeat.Value(pFeat.Fields.FindField("Dint")), 4)
+            datarowData("Dext") = pFeat.Value(pFeat.Fields.FindField("Dext"))
             datarowData("Rugosidad") = System.Math.Round(pFeat.Value(pFeat.Fields.FindField("Rugosidad")), 5)
             datarowData("Espesor") = pFeat.Value(pFeat.Fields.FindField("Espesor"))
             datarowData("PTrabajo") = pFeat.Value(pFeat.Fields.FindField("PTrabajo"))
@@ -263,6 +270,10 @@ Public Class frmTuberias
             i = i + 1
 
         End While
+        Catch
+            If System.Runtime.InteropServices.Marshal.IsComObject(pCur) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCur)
+            Throw
+        End Try
         '// Asignamos el datatable que tiene los datos a un datasource
         DataGridView1.DataSource = dgtable
 
@@ -355,7 +366,7 @@ Public Class frmTuberias
                     End If
 
                     pfeature.Value(pfeature.Fields.FindField("DN")) = DataGridView1.Rows(i).Cells("DN").Value
-                    pfeature.Value(pfeature.Fields.FindField("Dext")) = 99
+                    pfeature.Value(pfeature.Fields.FindField("Dext")) = DataGridView1.Rows(i).Cells("Dext").Value
                     pfeature.Value(pfeature.Fields.FindField("Dint")) = DataGridView1.Rows(i).Cells("Dint").Value
                     pfeature.Value(pfeature.Fields.FindField("Rugosidad")) = DataGridView1.Rows(i).Cells("Rugosidad").Value
                     pfeature.Value(pfeature.Fields.FindField("Espesor")) = DataGridView1.Rows(i).Cells("Espesor").Value
@@ -410,6 +421,7 @@ Public Class frmTuberias
         ' placeholder (left there by Tab or Return) through a new source, with the cells of the Utilisar column alone.
         DataGridView1.Columns.Clear()
         FillTuberiasForm(strwhereclause, False)
+        chkMat_SelectedIndexChanged(sender, e)
     End Sub
 
     Private Sub DataGridView1_CellBeginEdit(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles DataGridView1.CellBeginEdit
