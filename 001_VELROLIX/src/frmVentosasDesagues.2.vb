@@ -123,10 +123,11 @@ Partial Public Class frmVentosasDesagues
         End If
 
         '4) Cargamos el MDT '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-        If oTab_PerfilConfig_Ventosa.sMDT Is Nothing Or oTab_PerfilConfig_Ventosa.sMDT = "" Then
-            oTab_PerfilConfig_Ventosa.oMDT_ = g_oGlobalsArcGis.oMDT
+        If oTab_PerfilConfig.sMDT Is Nothing Or oTab_PerfilConfig.sMDT = "" Then
+            oTab_PerfilConfig.oMDT_ = g_oGlobalsArcGis.oMDT
         Else
-            oTab_PerfilConfig_Ventosa.oMDT_ = CType(g_oGlobalsArcGis.GetRasterDataset(oTab_PerfilConfig_Ventosa.sMDT), IRaster2)
+            Dim oRasterDataset = g_oGlobalsArcGis.GetRasterDataset(oTab_PerfilConfig.sMDT)
+            If Not oRasterDataset Is Nothing Then oTab_PerfilConfig.oMDT_ = oRasterDataset.CreateDefaultRaster
         End If
         '5) Ponemos los elementos ya definidos'''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         updateform()
