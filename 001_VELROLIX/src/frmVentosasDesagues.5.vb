@@ -279,6 +279,7 @@ Partial Public Class frmVentosasDesagues
 
                     Dim lineBuffer As IFeatureBuffer = oPipeRefFClass.CreateFeatureBuffer
 
+                    If Marshal.IsComObject(pIFeatCursor) Then Marshal.FinalReleaseComObject(pIFeatCursor)
                     pIFeatCursor = oPipeRefFClass.Insert(True)
 
                     ptFeat = lineBuffer
@@ -524,6 +525,7 @@ Partial Public Class frmVentosasDesagues
         Dim pFeat As IFeature
         pFeat = PFeatCursor.NextFeature
         If Not pFeat Is Nothing Then g_oGlobalsArcGis.ZoomToFeature(pFeat, 100)
+        If Marshal.IsComObject(PFeatCursor) Then Marshal.FinalReleaseComObject(PFeatCursor)
 
         If lstRamales.SelectedItems.Count = 1 Then
 
