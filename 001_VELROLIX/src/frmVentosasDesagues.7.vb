@@ -33,13 +33,13 @@ Partial Public Class frmVentosasDesagues
             iTipoTub = 2
         End If
 
-        ' A dot is turned into a comma before the implicit conversion to Double, so "2.5" and
-        ' "2,5" both read as 2.5 under the culture set above.
-        dDensidadTerreno = Replace(txtDensidad.Text, ".", ",")
-        dCoeficienteSeguridad = Replace(txtCoefSegur.Text, ".", ",")
-        dMargenPresion = Replace(txtMargeP.Text, ".", ",")
-
         Try
+            ' A dot is turned into a comma before the implicit conversion to Double, so "2.5" and
+            ' "2,5" both read as 2.5 under the culture set above.
+            dDensidadTerreno = Replace(txtDensidad.Text, ".", ",")
+            dCoeficienteSeguridad = Replace(txtCoefSegur.Text, ".", ",")
+            dMargenPresion = Replace(txtMargeP.Text, ".", ",")
+
             Dim oMacizos As New cMacizosV(g_oGlobals.sGeoPath)
             Dim bListTotalAdd As List(Of cMacizosV) = oMacizos.GetListOfMacizosV(m_oProjecte.sRED)
 
