@@ -81,7 +81,7 @@ Partial Module modGIS_Editor
             geoTopIsSimple = CType(NewLineGeometry, ITopologicalOperator)
             ' Only lines with more than two vertices are simplified. A two-point line is left as
             ' drawn.
-            If Not geoTopIsSimple.IsKnownSimple Then
+            If Not NewLineGeometry Is Nothing AndAlso Not geoTopIsSimple.IsKnownSimple Then
                 numGETopPts = CType(NewLineGeometry, IPointCollection4)
                 If numGETopPts.PointCount > 2 Then
                     geoTopIsSimple.Simplify()
@@ -161,6 +161,7 @@ Partial Module modGIS_Editor
                     If Not NodFeature Is Nothing Then
                         sAgrupacio = CStr(NodFeature.Value(NodFeature.Fields.FindField("AGRUPACIO")))
                         sExplotacio = CStr(NodFeature.Value(NodFeature.Fields.FindField("EXPLOTACIO")))
+                        If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
                         pFeatureCursor = Nothing
                     End If
                     If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
@@ -245,6 +246,8 @@ Partial Module modGIS_Editor
                         ' nothing under the start point the function stops without creating
                         ' anything.
                         If Tipus_Node = "HID" Or Tipus_Node = "TOM" Then
+                            If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+                            bres = False
                             GoTo isnull
                         Else
                             TipusNode = 0
@@ -258,7 +261,13 @@ Partial Module modGIS_Editor
                                 sNomRed = UCase(InputBox(g_oRegional.GetRegionalText("spmsg133", "", "", "", ""), "SIGOPRAM", sNomRed))
                                 ID_NumNumNODN2 = sNomRed
                                 g_Tipo_proj = TipoProj.Reg_Demanda
-                                If sNomRed = "" Then GoTo isnull
+                                If sNomRed = "" Then
+                                    If Not pFeatureCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursor)
+                                    g_pNewlinefeedback = Nothing
+                                    g_hasMouseMoved = False
+                                    bres = False
+                                    GoTo isnull
+                                End If
                                 If Len(sNomRed) > 10 Then
                                     MsgBox("Network name has more than 10 digits!", MsgBoxStyle.Exclamation, "SIGOPRAM")
                                 Else
@@ -653,6 +662,9 @@ Partial Module modGIS_Editor
             TerminarTramo_ = bres
 
         Catch ex As Exception
+            g_pNewlinefeedback = Nothing
+            g_hasMouseMoved = False
+            bres = False
             MsgBox(ex.Message & ex.StackTrace)
         End Try
 ' Every early stop jumps here. Only some of those paths reset the line feedback and the mouse flag
