@@ -411,7 +411,6 @@ Public Class frmPerfilesTrans
             Dim lRowBuffer As IRowBuffer
 
             lFeatureCursor = lTable.Insert(True)
-            lTable.Insert(True)
             For Each pk In lpks
                 lRowBuffer = lTable.CreateRowBuffer
                 lRowBuffer.Value(lRowBuffer.Fields.FindField("RED")) = aRed
