@@ -92,7 +92,7 @@ Public NotInheritable Class ToolBuscaPK
 
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If

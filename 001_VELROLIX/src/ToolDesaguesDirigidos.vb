@@ -86,7 +86,7 @@ Public NotInheritable Class ToolDesaguesDirigidos
         Get
             ''si está llena la conexión a la gdb
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If

@@ -93,7 +93,7 @@ Public NotInheritable Class ToolParqueSolar
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If (g_oGlobals.sConnString Is Nothing) Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If

@@ -101,7 +101,7 @@ Public NotInheritable Class Tool_Ramal
 
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
-            If g_oGlobals.sConnString Is Nothing Then Return Not MyBase.Enabled
+            If g_oGlobals.sConnString Is Nothing Then Return False
 
             Return MyBase.Enabled
 

@@ -83,7 +83,7 @@ Public NotInheritable Class Tool_Ventosa
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Enabled = Not MyBase.Enabled
+                Enabled = False
             Else : Enabled = MyBase.Enabled
             End If
         End Get

@@ -103,7 +103,7 @@ Public NotInheritable Class cmdAjustar3rias
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not (MyBase.Enabled)
+                Return False
             End If
             Return MyBase.Enabled
         End Get

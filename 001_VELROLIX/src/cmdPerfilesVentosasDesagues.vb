@@ -129,7 +129,7 @@ Public NotInheritable Class cmdPerfilesVentosasDesagues
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If

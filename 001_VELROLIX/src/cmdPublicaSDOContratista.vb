@@ -92,7 +92,7 @@ Public NotInheritable Class cmdPublicaSDOContratista
         Get
             '17/2/2010
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not (MyBase.Enabled)
+                Return False
             Else
                 Return MyBase.Enabled
             End If

@@ -72,7 +72,7 @@ Public NotInheritable Class cmdReport
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If (g_oGlobals.sConnString Is Nothing) Then
-                Return Not (MyBase.Enabled)
+                Return False
             Else
                 Return MyBase.Enabled
             End If

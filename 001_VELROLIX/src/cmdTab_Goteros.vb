@@ -80,7 +80,7 @@ Imports ESRI.ArcGIS.Carto
             'The App checks other conditions 
             If (g_oGlobals.sConnString Is Nothing) Then
                 'Gets the application's enabled state
-                Enabled = Not MyBase.Enabled
+                Enabled = False
             Else
                 'Gets the application's enabled state
                 Enabled = MyBase.Enabled
