@@ -118,6 +118,7 @@ Public NotInheritable Class cmdPerfilesVentosasDesagues
                 ' it to the ArcMap window.
                 SetWindowLong(theVentosasDesaguesForm.Handle.ToInt32, GWL_HWNDPARENT, m_application.hWnd)
             Else
+                theVentosasDesaguesForm.Close()
                 theVentosasDesaguesForm = Nothing
             End If
         End If
