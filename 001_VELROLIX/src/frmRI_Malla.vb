@@ -46,6 +46,7 @@ Public Class frmRI_Malla
         If pFClass Is Nothing Then Exit Sub
         Dim pCursor As IFeatureCursor = SearchFeature(pFClass, pPoint, "")
         Dim pFeat As IFeature = pCursor.NextFeature
+        If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
         If pFeat Is Nothing Then
             lblParcela.Text = "Sin parcela en el punto"
             Exit Sub
