@@ -99,6 +99,22 @@ Public Class CatalogueJobsTests
     End Sub
 
     <Fact>
+    Public Sub J49_drippers_catalogue_save_keeps_the_hidden_flow_law()
+        Dim oHost = New TestHost("INSERT INTO TAB_Goteros (OBJECTID, ID, Fabricante, Modelo, Autocompensante, QnLH, Material, Dint, Ks, DN, PN, PMin, PMax, C, Exp, Rugosidad, C_HW) VALUES " &
+                            "(5, 3, 'F', 'M1', 0, 2, 'PE', 0.016, 1, '16', '10', 5, 40, 0.9, 0.5, 0.00001, 140);")
+        Using oDlg As New Dialogs()
+            Try
+                oHost.Command("VELROLIX.cmdTab_Goteros").OnClick()
+                TestHost.Pulsa(theTab_GoterosForm, "cmdGuardar")
+                ' The hidden columns (not self-compensating, C, exponent) are written back as they were stored.
+                Assert.Equal("0:0.9:0.5", CStr(oHost.Scalar("SELECT Autocompensante || ':' || C || ':' || Exp FROM TAB_Goteros WHERE OBJECTID=5")))
+            Finally
+                TestHost.CerrarFormularios()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J50_air_valve_catalogue_is_replaced_by_the_grid()
         Dim oHost = New TestHost("INSERT INTO TAB_VENTOSAS (OBJECTID, DVentosa, QinMin_m3h, QinMax_m3h, Tipo) VALUES (7, '1', 0, 10, 'V');")
         Using oDlg As New Dialogs()
@@ -166,6 +182,22 @@ Public Class CatalogueJobsTests
                 Assert.Equal(3L, CLng(oHost.Scalar("SELECT COUNT(*) FROM TAB_TUBERIAS")))
                 Assert.Equal(1L, CLng(oHost.Scalar("SELECT Utilisar FROM TAB_TUBERIAS WHERE Referencia='160_(PE-6)' AND ORDEN=2 AND Dint=150")))
                 Assert.Equal(0L, CLng(oHost.Scalar("SELECT Utilisar FROM TAB_TUBERIAS WHERE Referencia='125_(PVC-16)' AND ORDEN=3 AND PMaxima=190")))
+            Finally
+                TestHost.CerrarFormularios()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J51_pipe_catalogue_save_keeps_the_outer_diameters()
+        Dim oHost = New TestHost("INSERT INTO TAB_TUBERIAS (OBJECTID, Referencia, Material, DN, PN, Dint, Dext, Rugosidad, Coste, Espesor, PTrabajo, PMaxima, Peso, Utilisar) VALUES " &
+                            "(10, '110_(PVC-10)', 'PVC', 110, 10, 100, 110.5, 0, 5, 2, 100, 120, 3, 1);")
+        Using oDlg As New Dialogs()
+            Try
+                oHost.Command("VELROLIX.cmdTuberias").OnClick()
+                TestHost.Pulsa(theTuberiasForm, "Button1")
+                ' The outer diameter, not shown in the grid, is written back as it was stored.
+                Assert.Equal(110.5, CDbl(oHost.Scalar("SELECT Dext FROM TAB_TUBERIAS WHERE Referencia='110_(PVC-10)'")))
             Finally
                 TestHost.CerrarFormularios()
             End Try
