@@ -209,6 +209,7 @@ Public Class cPerfilsPT
 
         Dim oPerfP As cPerfilsPT
         Dim oList As New List(Of cPerfilsPT)
+        Dim oCursor As IFeatureCursor = Nothing
 
         Try
 
@@ -219,7 +220,7 @@ Public Class cPerfilsPT
 
             ' Relies on g_oGlobalsArcGis.oPerfilPT already being open; this method does not open
             ' it.
-            Dim oCursor As IFeatureCursor = g_oGlobalsArcGis.oPerfilPT.Search(oQfilter, False)
+            oCursor = g_oGlobalsArcGis.oPerfilPT.Search(oQfilter, False)
             Dim oFeat As IFeature = oCursor.NextFeature
             oList.Clear()
             Do While Not oFeat Is Nothing
@@ -294,11 +295,11 @@ Public Class cPerfilsPT
                 oList.Add(oPerfP)
             Loop
 
-            ' Released only on success. The Catch branch below does not release this cursor.
             If Marshal.IsComObject(oCursor) Then Marshal.FinalReleaseComObject(oCursor)
 
 
         Catch ex As Exception
+            If oCursor IsNot Nothing AndAlso Marshal.IsComObject(oCursor) Then Marshal.FinalReleaseComObject(oCursor)
 
             oPerfP = Nothing
             oList = Nothing

@@ -146,7 +146,7 @@ Public NotInheritable Class Tool_MacizoV
     ''' </summary>
     Public Overrides Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
         Dim sAut As String
-        Dim oArcFCursor As IFeatureCursor
+        Dim oArcFCursor As IFeatureCursor = Nothing
         Dim oArcFeat As IFeature
         Dim bNewProjecte As Boolean = False
         Dim oProj As cProjecte
@@ -232,6 +232,7 @@ Public NotInheritable Class Tool_MacizoV
             ' Any failure empties the project cache, so projects are rebuilt on the next click,
             ' and deactivates the tool.
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
+            If oArcFCursor IsNot Nothing AndAlso Marshal.IsComObject(oArcFCursor) Then Marshal.FinalReleaseComObject(oArcFCursor)
             gm_dicProjectes.Clear()
             DeactivateTool(g_oGlobalsArcGis.oMxApp, False)
         End Try

@@ -121,6 +121,7 @@ Public NotInheritable Class Tool_Ventosa
     End Sub
 
     Public Overrides Sub OnMouseDown(ByVal Button As Integer, ByVal shift As Integer, ByVal X As Integer, ByVal Y As Integer)
+        Dim oFeatCursor As IFeatureCursor = Nothing
         Try
             Dim oNomTramos As List(Of String)
             Dim arcoid As String
@@ -131,7 +132,6 @@ Public NotInheritable Class Tool_Ventosa
             If Button = 1 Then
                 Dim ramal As String
                 Dim oSnapResults As ISnappingResult
-                Dim oFeatCursor As IFeatureCursor
                 Dim oFeat As IFeature
                 Dim bFlagSelRamal As Boolean = False
                 Dim oRamal As cProjecte
@@ -226,6 +226,7 @@ Public NotInheritable Class Tool_Ventosa
             End If
         Catch ex As Exception
             MsgBox(ex.Message + vbNewLine + ex.StackTrace)
+            If oFeatCursor IsNot Nothing AndAlso Marshal.IsComObject(oFeatCursor) Then Marshal.FinalReleaseComObject(oFeatCursor)
             ' After any error the whole cache is dropped, so the next click rebuilds each
             ' cProjecte from the database.
             gm_dicProjectes.Clear()
