@@ -163,12 +163,23 @@ Public Class MenuJobsTests
         Dim h = Host()
         h.Execute("INSERT INTO Ventosas (SHAPE, ID, RED, IDRamal, pk, X, Y, Tag_Obra) VALUES ('POINT ZM (50 0 0 0)', 1, 'R1', 1, 50, 50, 0, ''), ('POINT ZM (100 45 0 0)', 2, 'R1', 2, 45, 100, 45, NULL);" &
                   "INSERT INTO Desagues (SHAPE, ID, RED, IDRamal, pk, X, Y) VALUES ('POINT ZM (60 0 0 0)', 1, 'R1', 1, 60, 60, 0)")
-        Using d As New Dialogs(DialogResult.Yes, DialogResult.Yes, "20", DialogResult.No)
+        Using d As New Dialogs(DialogResult.Yes, DialogResult.Yes, "20", DialogResult.Yes)
             h.Command("VELROLIX.cmdEstacionesCrear").OnClick()
         End Using
         ' The air valve and the drain 10 m apart make one station at their mean PK; the other air valve its own.
         Assert.Equal("1:2:55.0:55.0;2:1:45.0:100.0", h.Scalar("SELECT group_concat(IDRamal || ':' || NEquips || ':' || pk || ':' || X, ';') FROM (SELECT * FROM Estaciones ORDER BY IDRamal)"))
         Assert.Equal(h.Scalar("SELECT tag_obra FROM Estaciones WHERE IDRamal=1"), h.Scalar("SELECT Tag_Obra FROM Desagues"))
+    End Sub
+
+    <Fact>
+    Public Sub J12_answering_No_to_the_move_keeps_the_equipment_TAG_OBRA()
+        Dim h = Host()
+        h.Execute("INSERT INTO Desagues (SHAPE, ID, RED, IDRamal, pk, X, Y, Tag_Obra) VALUES ('POINT ZM (60 0 0 0)', 1, 'R1', 1, 60, 60, 0, 'D1')")
+        Using d As New Dialogs(DialogResult.Yes, DialogResult.Yes, "20", DialogResult.No)
+            h.Command("VELROLIX.cmdEstacionesCrear").OnClick()
+        End Using
+        Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM Estaciones"))
+        Assert.Equal("D1", h.Scalar("SELECT Tag_Obra FROM Desagues"))
     End Sub
 
     Private Const EjesZM As String =
