@@ -294,6 +294,18 @@ UPDATE Ventosas SET IDEstacion = 7;", MDT)
     End Sub
 
     <Fact>
+    Public Sub Tool_MoverEstacion_Shift_release_where_nothing_snaps_keeps_the_station_held()
+        Dim h = Muestra(ELEMENTOS & "INSERT INTO Estaciones (SHAPE, ID, RED, IDRamal, pk, X, Y) VALUES ('POINT (150 0)', 7, 'R1', 1, 150, 150, 0);", MDT)
+        Using d As New Dialogs()
+            Dim t = Activa(h, "VELROLIX.Tool_MoverEstacion")
+            Clic(h, t, 150, 0.5)
+            Clic(h, t, 60, 60, 1)
+            Clic(h, t, 50, 0.5, 1)
+        End Using
+        Assert.InRange(CDbl(h.Scalar("SELECT X FROM Estaciones")), 49, 51)
+    End Sub
+
+    <Fact>
     Public Sub PK_of_a_point_beside_an_arc_is_its_projection_along_the_branch()
         Dim h = Muestra()
         Dim oProj As New cProjecte(g_oGlobals.sConnString, "R1", g_oGlobals)
