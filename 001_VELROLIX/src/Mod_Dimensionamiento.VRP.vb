@@ -115,6 +115,7 @@ Partial Module Mod_Dimensionamiento
                 oFeat.Value(oFeat.Fields.FindField("HMAX")) = oNd.EN_Setting
                 oCursor.UpdateFeature(oFeat)
             End If
+            If System.Runtime.InteropServices.Marshal.IsComObject(oCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(oCursor)
             If oTabEquips Is Nothing Then Continue For
             oQF.WhereClause = "Node_ID='" & Replace(sID, "'", "''") & "'"
             If oTabEquips.Search(oQF, False).NextRow Is Nothing Then
@@ -126,6 +127,7 @@ Partial Module Mod_Dimensionamiento
                 oBuf.Value(oBuf.Fields.FindField("CURVA_ID")) = -1
                 oIns.InsertRow(oBuf)
                 oIns.Flush()
+                If System.Runtime.InteropServices.Marshal.IsComObject(oIns) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(oIns)
             End If
         Next
     End Sub
