@@ -214,6 +214,10 @@ Public Class HydraulicJobsTests
                 Assert.Empty(oDlg.Seen)
                 Assert.Equal(0.375, CDbl(oForm.DataGridView1.Rows(1).Cells(5).Value), 2)
                 Assert.Equal(2006.0, CDbl(oForm.DataGridView1.Rows(1).Cells(6).Value), 0)
+                ' An emptied step box ends the run quietly.
+                oForm.txtdPMin.Text = ""
+                TestHost.Pulsa(oForm, "cmdOK")
+                Assert.Empty(oDlg.Seen)
             Finally
                 TestHost.CerrarFormularios()
             End Try

@@ -347,6 +347,10 @@ INSERT INTO Parcelas (SHAPE, ID_PAR, RED) VALUES ('POLYGON ((10 65, 10 100, 100 
             Clic(h, t, 50, 30)
             ' The default margin shrinks the plot's outline by 0.5 m; a Shift click starts again with no margin.
             Assert.Equal(0.5, theRI_MallaForm.m_theParcelBuffer.Geometry.Envelope.XMin, 6)
+            ' With the angle box emptied a Shift click is ignored.
+            f.Controls.Find("txtslope", True).Single().Text = ""
+            Clic(h, t, 50, 30, 1)
+            f.Controls.Find("txtslope", True).Single().Text = "0"
             Clic(h, t, 50, 30, 1)
             f.Controls.Find("txtMargen", True).Single().Text = "0"
             Clic(h, t, 50, 30)
