@@ -114,7 +114,7 @@ Public NotInheritable Class Tool_RI_MallaPuntoSlope
 
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             End If
             Return MyBase.Enabled
         End Get
