@@ -245,6 +245,7 @@ Public Class cMacizosV
             Dim Tuberia As cTuberias = lTab_Tuberias.Find(Function(w As cTuberias) w.Referencia = oArcoMacizo.TUB_Material)
             If Tuberia Is Nothing Then
                 MsgBox("Macizo vertical asociado a un tipo de tuberia  (" & oArcoMacizo.TUB_Material & ") no existente en la gama de tuberias")
+                Exit Sub
             End If
             pmax = Tuberia.PMaxima
         End If
