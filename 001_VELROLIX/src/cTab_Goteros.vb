@@ -165,7 +165,9 @@ Public Class cTab_Goteros
 
                 listOfFields.Add("OBJECTID")
                 If bSQL._tipoBD = TipoBaseDatos.SQLSERVER Then
-                    listOfValues.Add(GetNextObjectID("TAB_Goteros"))
+                    Dim mObjid = GetNextObjectID("TAB_Goteros")
+                    If mObjid = -1 Then Return False
+                    listOfValues.Add(mObjid)
                 Else
                     listOfValues.Add(elem.OBJECTID)
                 End If
