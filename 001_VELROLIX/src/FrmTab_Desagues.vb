@@ -63,6 +63,7 @@ Public Class FrmTab_Desagues
         frm.m_FormName = Me.Name
         frm.m_theForm = Me
         frm.ShowDialog(g_oGlobalsArcGis.ArcMapOwner)
+        frm.Dispose()
         ' ---------------------------------------
     End Sub
 
