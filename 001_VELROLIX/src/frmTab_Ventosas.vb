@@ -104,10 +104,10 @@ Public Class frmTab_Ventosas
                 For i = 0 To (.RowCount - 2)
                     Dim oTabventosas As cTab_ventosas = New cTab_ventosas()
                     oTabventosas.OBJECTID = .Rows(i).Cells("ObJectID").Value
-                    ' A decimal point is turned into a comma, so "2.5" and "2,5" are stored the
-                    ' same way.
-                    oTabventosas.Qmin = Replace(CStr(.Rows(i).Cells("QMin").Value), ".", ",")
-                    oTabventosas.QMax = Replace(CStr(.Rows(i).Cells("QMax").Value), ".", ",")
+                    ' A decimal point is turned into the current culture's decimal separator, so
+                    ' "2.5" and "2,5" are stored the same way where that separator is a comma.
+                    oTabventosas.Qmin = Replace(CStr(.Rows(i).Cells("QMin").Value), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
+                    oTabventosas.QMax = Replace(CStr(.Rows(i).Cells("QMax").Value), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
                     oTabventosas.DVentosa = CStr(.Rows(i).Cells("DN").Value)
                     oTabventosas.Tipo = CStr(.Rows(i).Cells("Tipo").Value)
                     lTabVentosass.Add(oTabventosas)
