@@ -488,9 +488,9 @@ Public Class frmAjustaTrazado
     End Sub
 
     Private Sub Button1_Click_1(sender As Object, e As EventArgs)
-        ' Dots are turned into commas before CDbl, so "0.05" parses where the comma is the decimal
-        ' separator.
-        Dim dTolerancia As Double = CDbl(Replace(InputBox("Tolerancia (m)", "", "", -1, -1), ".", ","))
+        ' Dots are turned into the current culture's decimal separator before CDbl, so "0.05"
+        ' parses whatever that separator is.
+        Dim dTolerancia As Double = CDbl(Replace(InputBox("Tolerancia (m)", "", "", -1, -1), ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
         g_oGlobalsArcGis.GeneralizaEjesM(dTolerancia)
     End Sub
 
