@@ -19,7 +19,13 @@ Partial Public Class frmVentosasDesagues
         End If
         ' The settings are stored before any confirmation, so a user who cancels a prompt or a
         ' dialog still keeps the changed settings.
-        ActualizaPerfilConfig(oTab_PerfilConfig)
+        Try
+            ActualizaPerfilConfig(oTab_PerfilConfig)
+        Catch ex As Exception
+            ' An empty or non-numeric box stops the drawing here, before anything is stored.
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "SIGOPRAM")
+            Exit Sub
+        End Try
         oTab_PerfilConfig.GuardarConfiguracion()
         System.Threading.Thread.CurrentThread.CurrentCulture = oCultureInfo
 
