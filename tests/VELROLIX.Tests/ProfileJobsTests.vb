@@ -287,6 +287,20 @@ Public Class ProfileJobsTests
     End Sub
 
     <Fact>
+    Public Sub A_valve_past_two_drains_takes_its_slopes_from_the_nearer_drain_on()
+        Dim h As New TestHost(Sample)
+        Dim oPerfil As New cPerfilesL(New cProjecte(g_oGlobals.sConnString, "R1", g_oGlobals))
+        ' Grade 0.5 from pk 20 to 30, 0.01 elsewhere; drains at pk 10 and 60, the valve at 150, radius 200.
+        oPerfil.lTuberiaAV = Enumerable.Range(0, 21).Select(Function(i) New cArcosVertices With {.pkIn = i * 10, .Z = 100 + 0.1 * i + If(i >= 3, 5, 0), .iRamal = 1, .IDArc = "1"}).ToList()
+        Dim oVentosa As New cVentosas With {.pK = 150, .IDRamal = 1}
+        oVentosa.CalculaPendientes(oPerfil, New List(Of cVentosas) From {oVentosa},
+                                   New List(Of cDesagues) From {New cDesagues With {.pK = 10}, New cDesagues With {.pK = 60}}, 200)
+        ' The window behind starts at the drain at 60, so the steep stretch before it does not count.
+        Assert.Equal(0.01, oVentosa.m1, 6)
+        Assert.Equal(0.01, oVentosa.m2, 6)
+    End Sub
+
+    <Fact>
     Public Sub A_valve_flow_no_catalogue_valve_holds_takes_an_air_valve_plus_the_first_valve_that_covers_the_rest()
         Dim oArco As New cArcos With {.IDArc = "1", .TUB_Material = "PE200", .TUB_DInt = 176}
         Dim oVentosa As New cVentosas With {.IDArc = "1", .m1 = 0.1, .m2 = -0.2}
