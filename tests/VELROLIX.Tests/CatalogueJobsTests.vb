@@ -58,6 +58,24 @@ Public Class CatalogueJobsTests
     End Sub
 
     <Fact>
+    Public Sub J48_drains_catalogue_keeps_a_typed_decimal_point_under_a_point_decimal_culture()
+        Dim oCultura = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Dim oHost = New TestHost()
+        Using oDlg As New Dialogs()
+            Try
+                oHost.Command("VELROLIX.cmdTab_Desagues").OnClick()
+                AddRow(theTab_DesaguesForm.DataGridView1, "DN", "50", "Tub_DintMax", "52.4")
+                TestHost.Pulsa(theTab_DesaguesForm, "cmdGuardar")
+                Assert.Equal(52.4, CDbl(oHost.Scalar("SELECT Tub_DintMax FROM Tab_Desagues WHERE DN=50")))
+            Finally
+                TestHost.CerrarFormularios()
+                Threading.Thread.CurrentThread.CurrentCulture = oCultura
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J49_drippers_catalogue_gives_new_rows_the_next_ids_and_stores_metres()
         Dim oHost = New TestHost("INSERT INTO TAB_Goteros (OBJECTID, ID, Fabricante, Modelo, QnLH, Material, Dint, Ks, DN, PN, PMin, PMax, Rugosidad, C_HW) VALUES " &
                             "(5, 3, 'F', 'M1', 2, 'PE', 0.016, 1, '16', '10', 5, 40, 0.00001, 140);")
