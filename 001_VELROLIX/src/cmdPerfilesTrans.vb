@@ -115,11 +115,10 @@ Imports ESRI.ArcGIS.Geodatabase
     ''' </summary>
     Public Overrides Sub OnClick()
 
-        ' The chosen network is read on every click, including clicks that only clear the form
-        ' reference.
+        ' The chosen network is read on every click, including clicks that close the form.
         Dim aRed = getSelectedTextFromCombo(theRedesListCtrl.cbxSimuls, True)
-        ' A click while a form is referenced only drops the reference. The next click then creates
-        ' and shows a new form.
+        ' A click while a form is referenced closes it and drops the reference. The next click then
+        ' creates and shows a new form.
         If thePerfilesTransForm Is Nothing Then
             thePerfilesTransForm = New frmPerfilesTrans
             ' The network is set before Show because the form's Load event runs during Show.
@@ -129,6 +128,7 @@ Imports ESRI.ArcGIS.Geodatabase
             ' Makes the ArcMap window the owner at the Win32 level, so the form stays above it.
             SetWindowLong(thePerfilesTransForm.Handle.ToInt32, ModGenerals.GWL_HWNDPARENT, m_application.hWnd)
         Else
+            thePerfilesTransForm.Close()
             thePerfilesTransForm = Nothing
         End If
     End Sub
