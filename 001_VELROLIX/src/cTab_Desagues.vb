@@ -79,6 +79,9 @@ Public Class cTab_Desagues
             End While
             If Marshal.IsComObject(pCursor) Then Marshal.FinalReleaseComObject(pCursor)
         Catch ex As Exception
+            If Not pCursor Is Nothing Then
+                If Marshal.IsComObject(pCursor) Then Marshal.FinalReleaseComObject(pCursor)
+            End If
             oTub = Nothing
             lDesagues = Nothing
             MessageBox.Show("Could not recover the Tab_Desagues List: " & ex.Message & ex.StackTrace, "SIGOPRAM")

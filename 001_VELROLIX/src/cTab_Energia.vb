@@ -16,10 +16,10 @@ Public Class cTab_Energia
 
     Public Function GetTabEnergia() As VELROLIX.cTab_Energia
         Dim oTab_Energia As cTab_Energia
+        Dim cursor As ICursor = Nothing
         Try
 
 
-            Dim cursor As ICursor
             cursor = g_oGlobalsArcGis.getTabCursorFromGeodatabase2(g_oGlobals.sGeoPath, "Tab_Energia", "", "")
             Dim fila As IRow
             fila = cursor.NextRow()
@@ -59,6 +59,9 @@ Public Class cTab_Energia
             ' the geodatabase table held open.
             If Runtime.InteropServices.Marshal.IsComObject(cursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(cursor)
         Catch ex As Exception
+            If cursor IsNot Nothing Then
+                If Runtime.InteropServices.Marshal.IsComObject(cursor) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(cursor)
+            End If
             ' On any failure the caller gets Nothing after the message, never partly filled
             ' values.
             oTab_Energia = Nothing

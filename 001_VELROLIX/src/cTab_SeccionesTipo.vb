@@ -803,8 +803,9 @@ Public Class cTab_SeccionesTipo
     Public Function GetListOfSeccionesTipo(Optional OrderByNom As Boolean = True) As List(Of cTab_SeccionesTipo)
 
         Dim myList As New List(Of cTab_SeccionesTipo)
+        Dim pFeatureCursorTramo As ICursor = Nothing
         Try
-            Dim pFeatureCursorTramo As ICursor = ModVar.g_oGlobalsArcGis.getTabCursorFromGeodatabase2(ModVar.g_oGlobals.sGeoPath, "Tab_SeccionesTipo", "", "")
+            pFeatureCursorTramo = ModVar.g_oGlobalsArcGis.getTabCursorFromGeodatabase2(ModVar.g_oGlobals.sGeoPath, "Tab_SeccionesTipo", "", "")
 
             Dim pFeatureTramo As IRow = pFeatureCursorTramo.NextRow
             myList.Clear()
@@ -909,6 +910,9 @@ Public Class cTab_SeccionesTipo
                 myList = myList.OrderBy(Function(x) x.ID).ToList
             End If
         Catch ex As Exception
+            If pFeatureCursorTramo IsNot Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursorTramo) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatureCursorTramo)
+            End If
             myList = Nothing
             MessageBox.Show("Could not recover the Tab_SeccionesTipo list: " & ex.Message & ex.StackTrace, "SIGOPRAM")
         End Try
