@@ -171,6 +171,7 @@ Public Class frmAjustaTrazado
         Dim oDictPts As New Dictionary(Of String, IPoint)
         ' Snapped positions are collected in cursor order and later used to split the Eje_M line.
         Dim oNodePath As IPointCollection = New Multipoint
+        Dim dicOldXY As New Dictionary(Of cNodos, Double())
         While Not oFeatureND Is Nothing
 
             Dim sIDNode As String = oFeatureND.Value(oFeatureND.Fields.FindField("idNode"))
@@ -238,6 +239,11 @@ Public Class frmAjustaTrazado
                     ' Branches adjusted earlier in the same click were committed in their own
                     ' transactions and stay changed.
                     g_oGlobalsArcGis.oTransaction.AbortTransaction()
+                    For Each kvpOld As KeyValuePair(Of cNodos, Double()) In dicOldXY
+                        kvpOld.Key.X = kvpOld.Value(0)
+                        kvpOld.Key.Y = kvpOld.Value(1)
+                    Next
+                    If System.Runtime.InteropServices.Marshal.IsComObject(oFCursorND) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursorND)
                     Return False
                 Else
                     oDictPts.Add(sIDNode, oNodePos)
@@ -257,6 +263,12 @@ Public Class frmAjustaTrazado
                                    "Verifique que los ramales estén bien clasificado o aumente tolerancia.", MsgBoxStyle.Exclamation, "SIGOPRAM")
                             CenterMapToPoint(oNodePos.X, oNodePos.Y, True, True, "Node=" & oRamNode.IDNode, Color.Yellow, Color.Red, 10)
                             g_oGlobalsArcGis.oTransaction.AbortTransaction()
+                            For Each kvpOld As KeyValuePair(Of cNodos, Double()) In dicOldXY
+                                kvpOld.Key.X = kvpOld.Value(0)
+                                kvpOld.Key.Y = kvpOld.Value(1)
+                            Next
+                            If System.Runtime.InteropServices.Marshal.IsComObject(oFCursorND) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursorND)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(oFCursorExist) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursorExist)
                             Return False
                         End If
                         If System.Runtime.InteropServices.Marshal.IsComObject(oFCursorExist) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFCursorExist)
@@ -264,6 +276,7 @@ Public Class frmAjustaTrazado
 
                         ' This keeps the in-memory node in step with the stored feature. oProjecte
                         ' is shared by every branch adjusted from this form.
+                        If Not dicOldXY.ContainsKey(oRamNode) Then dicOldXY.Add(oRamNode, New Double() {oRamNode.X, oRamNode.Y})
                         oRamNode.X = oNodePos.X
                         oRamNode.Y = oNodePos.Y
 
