@@ -152,6 +152,21 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
         End Using
     End Sub
 
+    <Fact>
+    Public Sub J23_ToolBuscaPK_search_with_no_PK_typed_searches_nothing()
+        Dim h = Muestra()
+        Using d As New Dialogs()
+            Activa(h, "VELROLIX.ToolBuscaPK")
+            Try
+                Dim c = Centro(h)
+                theBuscarPKForm.cmdBuscar.PerformClick()
+                Assert.Equal(c, Centro(h))
+            Finally
+                theBuscarPKForm?.Close()
+            End Try
+        End Using
+    End Sub
+
     ''' <summary>The centre of the map window.</summary>
     Private Shared Function Centro(h As TestHost) As Double()
         Dim e As IEnvelope = h.App.Display.DisplayTransformation.VisibleBounds
