@@ -222,6 +222,18 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
     End Sub
 
     <Fact>
+    Public Sub J26_Tool_Desagues_at_a_typed_PK_past_the_end_of_the_branch_places_nothing()
+        Dim h = Muestra(PERFIL)
+        Using d As New Dialogs("500")
+            Dim t = Activa(h, "VELROLIX.Tool_Desagues")
+            Clic(h, t, 50, -200.5, 1)
+            ' Branch 1 ends at PK 200: no error stops the tool.
+            Assert.Same(t, h.App.CurrentTool)
+        End Using
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Desagues"))
+    End Sub
+
+    <Fact>
     Public Sub J27_Tool_ElementPlanta_places_a_generic_element_with_its_two_properties()
         Dim h = Muestra(PERFIL)
         Using d As New Dialogs("Valvula|V1")
