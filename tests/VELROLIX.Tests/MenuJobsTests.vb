@@ -336,6 +336,21 @@ Public Class MenuJobsTests
     End Sub
 
     <Fact>
+    Public Sub J16_without_plan_axes_the_plot_node_still_follows_its_service_connection()
+        Dim h = Host()
+        h.Execute("INSERT INTO Hidrantes (SHAPE, AGRUPACIO, RED) VALUES ('POINT ZM (150 30 0 0)', 'P01H001', 'R1');" &
+                  "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z) VALUES ('POINT ZM (160 25 91 0)', 'N6', 'TOM', 'R1', 160, 25, 91);" &
+                  "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED, IDRamal, TUB_Coste, Shape_Length) VALUES ('MULTILINESTRING ZM ((200 0 90 0, 160 25 91 0))', 'A5', 'N3', 'N6', 'E', 'R1', 1, 94.34, 47.17);" &
+                  "INSERT INTO Parcelas (SHAPE, AGRUPACIO, IDNode, RED) VALUES ('MULTIPOLYGON ZM (((140 20 0 0, 140 40 0 0, 160 40 0 0, 160 20 0 0, 140 20 0 0)))', 'P01H001', 'N6', 'R1');" &
+                  "INSERT INTO Ejes_Acometidas (SHAPE, AGRUPACIO) VALUES ('MULTILINESTRING ZM ((150 0.5 95 0, 150 30 95 0))', 'P01H001')")
+        Using d As New Dialogs()
+            h.Command("VELROLIX.cmdAjustarAcometidas").OnClick()
+            Assert.Contains(d.Seen, Function(s) s.Contains("Proceso de ajuste de acometidas completado"))
+        End Using
+        Assert.Equal("150.0,30.0", h.Scalar("SELECT X || ',' || Y FROM Nodos WHERE IDNode='N6'"))
+    End Sub
+
+    <Fact>
     Public Sub J17_tertiaries_follow_their_axis_from_the_grouping_plot_to_the_farm_plot()
         Dim h = Host()
         h.Execute("INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, FlagNode, Explotacio) VALUES ('POINT ZM (160 25 91 0)', 'N6', 'HID', 'R1', 160, 25, 91, 1, 'P01H001:000'), ('POINT ZM (155 65 91 0)', 'N8', 'TOM', 'R1', 155, 65, 91, 1, 'P01H001:001');" &
