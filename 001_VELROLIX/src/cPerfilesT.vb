@@ -93,12 +93,13 @@ Public Class cPerfilesT
     Public Function GetListOfPerfilesT(ByVal aRed As String, ByVal IDRamal As Integer) As List(Of cPerfilesT)
         Dim oPerfT As cPerfilesT
         Dim oListPerfilesT As New List(Of cPerfilesT)
+        Dim pFC As IFeatureCursor = Nothing
         Try
             Dim pQf As IQueryFilter = New QueryFilterClass
             ' Doubling apostrophes keeps a network name that contains quotes inside the SQL
             ' string literal.
             pQf.WhereClause = " RED = '" & Replace(aRed, "'", "''") & "' and IDRamal = " & IDRamal.ToString
-            Dim pFC As IFeatureCursor = g_oGlobalsArcGis.oPerfilTrans.Search(pQf, False)
+            pFC = g_oGlobalsArcGis.oPerfilTrans.Search(pQf, False)
             Dim pF As IFeature = pFC.NextFeature
             oListPerfilesT.Clear()
             While Not pF Is Nothing
@@ -166,6 +167,7 @@ Public Class cPerfilesT
             ' garbage collection.
             If System.Runtime.InteropServices.Marshal.IsComObject(pFC) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFC)
         Catch ex As Exception
+            If pFC IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFC) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFC)
             oPerfT = Nothing
             oListPerfilesT = Nothing
             MessageBox.Show("Could not recover the PerfilesPT list: " & ex.Message & ex.StackTrace, "SIGOPRAM")
