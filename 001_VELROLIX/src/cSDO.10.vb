@@ -212,6 +212,7 @@ Partial Public Class cSDO
                 iSQL_DEsague.IDRamal = oDesague.IDRamal
                 iSQL_DEsague.pk = oDesague.pK
                 iSQL_DEsague.idEstacion = oDesague.IdEstacion
+                iSQL_DEsague.red = oDesague.Red
                 iSQL_DEsague.tag = oDesague.Tag
                 iSQL_DEsague.tag_obra = oDesague.Tag_Obra
 
