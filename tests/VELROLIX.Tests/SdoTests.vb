@@ -132,6 +132,17 @@ Partial Public Class SdoTests
     End Sub
 
     <Fact>
+    Public Sub J33_a_drain_station_takes_the_valve_of_its_drain()
+        Dim oHost As New TestHost(Sample)
+        ' Drain station E03-DES on branch 1 (pk 120) and its drain, a 4" valve of PN 16.
+        oHost.Execute("INSERT INTO Estaciones (SHAPE, ID, TAG, tag_obra, IDRamal, pk, RED, IDFuncion, NEquips, contratista, projecte, obra, X, Y) VALUES " &
+                      "('POINT ZM (120 0 100 NaN)', 3, 'E03-DES', 'OB01-E3', 1, 120, 'R1', 'DES', 1, 'CONTR1', 'SI', 'SI', 120, 0);" &
+                      "INSERT INTO Desagues (SHAPE, IDEstacion, IDRamal, pk, RED, TAG, Tag_Obra, DN, PN) VALUES ('POINT ZM (120 0 100 NaN)', 3, 1, 120, 'R1', 'E03-DES', 'OB01-E3', 4, 16)")
+        CreaBD(oHost)
+        Assert.Equal({"E03-DES|100|16"}, SdoRows(oHost, "SELECT tag, vc_dn, vc_pn FROM Desagues_SDO").ToArray())
+    End Sub
+
+    <Fact>
     Public Sub J33_with_a_selection_takes_only_the_selected_works_tags()
         Dim oHost As New TestHost(Sample)
         ' The user clicks station E01-VEN (TAG_OBRA OB01-E1) and Shift-clicks hydrant H1 (Agrupacio OB01-H1) with the
