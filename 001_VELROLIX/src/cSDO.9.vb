@@ -261,7 +261,7 @@ Partial Public Class cSDO
             End If
         Next
 
-        appendFClass_Ejes_Desagues_SDO(lsdoElements)
+        appendFClass_Ejes_Desagues_SDO(lEjesDesagues)
     End Sub
 
     Private Sub appendFClass_Ejes_Desagues_SDO(ByVal l As List(Of cSDO_Ejes_Desagues))
