@@ -20,7 +20,7 @@ Partial Public Class cSDO
 
     ''' <summary>
     ''' Brings every SDO feature class in oSDOfws up to the current field list. For each class it
-    ''' adds only the fields FindField cannot find, and if opening or extending the class throws, it
+    ''' adds only the fields FindField cannot find, and if opening the class throws, it
     ''' copies the class from the template SDO.gdb under sDatosPath into the GEO dataset of
     ''' sPathSDOgdb. Existing fields are never altered, renamed or removed, so a changed type or
     ''' length below reaches only classes that still lack that field. Classes are handled in a fixed
@@ -44,8 +44,8 @@ Partial Public Class cSDO
         Try
             Try
                 ' OpenFeatureClass throws when the class is not in the workspace, and that sends
-                ' control to the Catch that copies it from the template. The same Catch also runs
-                ' when any AddField below throws, even though the class exists.
+                ' control to the Catch that copies it from the template. When an AddField below
+                ' throws, the class exists and the Catch leaves it as it is.
                 oTest = oSDOfws.OpenFeatureClass("MovTerras_SDO")
                 'Old SDO is idOperacio instead idRamal -> change in the file gdb
                 If oTest.FindField("idRamal") = -1 Then AddField(oTest, "idRamal", esriFieldType.esriFieldTypeSmallInteger, 0, Nothing, Nothing)
@@ -73,6 +73,7 @@ Partial Public Class cSDO
                 If oTest.FindField("fase123") = -1 Then AddField(oTest, "fase123", esriFieldType.esriFieldTypeSmallInteger, 0, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 ' The copy argument is three parts joined by "|": template class, target dataset
                 ' and output name, for example
                 ' "<sDatosPath>\SDO\SDO.gdb\GEO\MovTerras_SDO|<sPathSDOgdb>/GEO|MovTerras_SDO".
@@ -86,6 +87,7 @@ Partial Public Class cSDO
             ' Releases the COM wrapper now rather than at garbage collection. This way the feature
             ' class is not held open while the next one is opened or copied.
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
             'Ahora cargamos todas las SDO a la geodatabase SDO
             'Primero Ejes_zm_SDO
@@ -115,6 +117,7 @@ Partial Public Class cSDO
                 If oTest.FindField("executat") = -1 Then AddField(oTest, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 ' The class name in the template path and the output name must match the name
                 ' passed to OpenFeatureClass above. Otherwise the next run will not find the copy
                 ' and will copy it again.
@@ -122,6 +125,7 @@ Partial Public Class cSDO
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Ejes_Desagues_SDO")
@@ -141,10 +145,12 @@ Partial Public Class cSDO
                 If oTest.FindField("executat") = -1 Then AddField(oTest, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Ejes_Desagues_SDO|" & sPathSDOgdb & "/GEO|" & "Ejes_Desagues_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("pk_SDO")
@@ -163,6 +169,7 @@ Partial Public Class cSDO
                 If oTest.FindField("publicar") = -1 Then AddField(oTest, "publicar", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
                 If oTest.FindField("contratista") = -1 Then AddField(oTest, "contratista", esriFieldType.esriFieldTypeString, 30, Nothing, Nothing)
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 ' Only this class wraps its template copy in its own Try. A failed copy here shows
                 ' a fixed message and the remaining classes are still checked. In every other
                 ' block a failed copy goes to the outer handler and ends the whole run.
@@ -174,6 +181,7 @@ Partial Public Class cSDO
                 End Try
             End Try
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
             Try
                 ' Keep this list in step with TramosTuberiasLin_SDO below. It gets the same fields
@@ -200,10 +208,12 @@ Partial Public Class cSDO
                 If oTest.FindField("executat") = -1 Then AddField(oTest, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\TramosTuberias_SDO|" & sPathSDOgdb & "/GEO|" & "TramosTuberias_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("TramosTuberiasLin_SDO")
@@ -226,11 +236,13 @@ Partial Public Class cSDO
                 If oTest.FindField("executat") = -1 Then AddField(oTest, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\TramosTuberiasLin_SDO|" & sPathSDOgdb & "/GEO|" & "TramosTuberiasLin_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
 
             End Try
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Terciarias_SDO")
@@ -253,11 +265,13 @@ Partial Public Class cSDO
                 If oTest.FindField("executat") = -1 Then AddField(oTest, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Terciarias_SDO|" & sPathSDOgdb & "/GEO|" & "Terciarias_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
 
             End Try
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("TerciariasPPIs_SDO")
@@ -282,10 +296,12 @@ Partial Public Class cSDO
                 If oTest.FindField("fase_obra") = -1 Then AddField(oTest, "fase_obra", esriFieldType.esriFieldTypeSmallInteger, 0, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\TerciariasPPIs_SDO|" & sPathSDOgdb & "/GEO|" & "TerciariasPPIs_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Acometidas_SDO")
@@ -308,10 +324,12 @@ Partial Public Class cSDO
                 If oTest.FindField("executat") = -1 Then AddField(oTest, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Acometidas_SDO|" & sPathSDOgdb & "/GEO|" & "Acometidas_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Estaciones_SDO")
@@ -344,10 +362,12 @@ Partial Public Class cSDO
                 If oTest.FindField("executat") = -1 Then AddField(oTest, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Estaciones_SDO|" & sPathSDOgdb & "/GEO|" & "Estaciones_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Seccionamientos_SDO")
@@ -368,10 +388,12 @@ Partial Public Class cSDO
                 If oTest.FindField("executat") = -1 Then AddField(oTest, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Seccionamientos_SDO|" & sPathSDOgdb & "/GEO|" & "Seccionamientos_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
             Try
                 oTest = oSDOfws.OpenFeatureClass("Parcelas_SDO")
@@ -404,6 +426,7 @@ Partial Public Class cSDO
                 If oTest.FindField("obra") = -1 Then AddField(oTest, "obra", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 ' Parcelas_SDO is the only class where a script runs before the copy. Each
                 ' argument is wrapped in quotes so a path with spaces stays one argument:
                 ' "<sPathSDOgdb>/GEO" "Parcelas_SDO" "POLYGON"
@@ -419,6 +442,7 @@ Partial Public Class cSDO
 
             End Try
             If oTest IsNot Nothing AndAlso Marshal.IsComObject(oTest) Then Marshal.FinalReleaseComObject(oTest)
+            oTest = Nothing
 
 
             Try
@@ -446,6 +470,7 @@ Partial Public Class cSDO
                 If oTest.FindField("executat") = -1 Then AddField(oTest, "executat", esriFieldType.esriFieldTypeString, 2, Nothing, Nothing)
 
             Catch
+                If oTest IsNot Nothing Then Exit Try
                 Dim sCamins As String = oProjecte.oGlobals.sDatosPath & "\SDO\SDO.gdb\GEO\Recintos_SDO|" & sPathSDOgdb & "/GEO|" & "Recintos_SDO"
                 g_oGlobalsArcGis.ExecuteGeoProcess("FeatureClassToFeatureClass", sCamins)
             End Try

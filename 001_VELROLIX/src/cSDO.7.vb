@@ -37,9 +37,9 @@ Partial Public Class cSDO
 
             Dim oFC As IFeatureClass
             Dim sSDOLayer As String = "Ventosas_SDO"
-            ' The Catch below names no exception type, so any failure in this block leads to the
-            ' copy from SDO.gdb under sDatosPath. That includes failing to open the featureclass
-            ' and failing to add a field. Fields added before such a failure stay in place.
+            ' The Catch below names no exception type. Failing to open the featureclass leads to
+            ' the copy from SDO.gdb under sDatosPath; failing to add a field releases the opened
+            ' class and gives False. Fields added before such a failure stay in place.
             Try
                 oFC = oSDOFWS.OpenFeatureClass("Ventosas_SDO")
                 ' FindField returns -1 when the field is absent, so only missing fields are added
@@ -96,6 +96,10 @@ Partial Public Class cSDO
                 End If
 
             Catch
+                If oFC IsNot Nothing Then
+                    If Runtime.InteropServices.Marshal.IsComObject(oFC) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
+                    Return False
+                End If
                 ' The string holds three parts separated by "|": the source featureclass, the
                 ' output location (the GEO dataset inside sPathSDOgdb) and the output name. These
                 ' match the in_features, out_path and out_name inputs of
@@ -110,8 +114,8 @@ Partial Public Class cSDO
             If oFC IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(oFC) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(oFC)
 
             ' True is also returned after the copy path, and the fields are not checked again
-            ' after the copy. Only an exception from the copy or the release reaches the outer
-            ' Catch and gives False.
+            ' after the copy. Only a failed AddField, or an exception from the copy or the
+            ' release, which reaches the outer Catch, gives False.
             Return True
 
         Catch ex As Exception
