@@ -69,6 +69,23 @@ Public Class MenuJobsTests
         Assert.Equal("Principal", h.Scalar("SELECT Ramal FROM Nodos WHERE IDNode='N3'"))
     End Sub
 
+    <Fact>
+    Public Sub J01_a_flag_node_added_while_the_table_is_open_keeps_the_flags_of_the_branches()
+        Dim h = Host()
+        h.Execute("UPDATE TAB_Ramals SET Projecte='SI', Obra='SI'")
+        Using d As New Dialogs()
+            Dim g = AbreTablaRamales(h)
+            Try
+                ' The flag tool adds branch 3 on the map; then the user edits a contractor.
+                cGlobalEvents.addFlagNode(Nothing, "", "3")
+                Escribe(g, 1, "contratista", "C9")
+            Finally
+                Cierra()
+            End Try
+        End Using
+        Assert.Equal("C9|SI|SI", h.Scalar("SELECT contratista || '|' || Projecte || '|' || Obra FROM TAB_Ramals WHERE IDRamal=1"))
+    End Sub
+
     Private Sub Pulsa(nombre As String)
         Dim b = CType(theTab_RamalsForm.Controls.Find(nombre, True)(0), Button)
         ' The mouse reaches it: it stands inside the form.
