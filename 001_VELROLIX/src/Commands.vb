@@ -112,7 +112,7 @@ Public NotInheritable Class cmdCheckSDOAsBuild
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If
@@ -248,7 +248,7 @@ Partial Public NotInheritable Class cmdCreaBD
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If
@@ -411,7 +411,7 @@ Partial Public NotInheritable Class cmdGridPublica
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If
@@ -479,7 +479,7 @@ Public NotInheritable Class cmdPublicaSDOAsBuilt
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
             End If

@@ -114,7 +114,7 @@ Public NotInheritable Class cmdGeneralizaEjesZM
         Get
 
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
 

@@ -140,8 +140,7 @@ Imports ESRI.ArcGIS.Geodatabase
             'Determine if this tool should be enabled based upon the application's state
             'The App checks other conditions 
             If (g_oGlobals.sConnString Is Nothing) Then
-                'Gets the application's enabled state
-                Enabled = Not MyBase.Enabled
+                Enabled = False
             Else
                 'Gets the application's enabled state
                 Enabled = MyBase.Enabled

@@ -69,7 +69,7 @@ Public NotInheritable Class cmdTab_Desagues
 
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
-            If g_oGlobals.sConnString Is Nothing Then Return Not MyBase.Enabled
+            If g_oGlobals.sConnString Is Nothing Then Return False
             Return MyBase.Enabled
         End Get
     End Property

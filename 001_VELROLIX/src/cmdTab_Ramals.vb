@@ -121,7 +121,7 @@ Public NotInheritable Class cmdTab_Ramals
 
 
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
 

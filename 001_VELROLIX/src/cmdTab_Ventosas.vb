@@ -72,7 +72,7 @@ Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand
 
 
             If g_oGlobals.sConnString Is Nothing Then
-                Return Not MyBase.Enabled
+                Return False
             Else
                 Return MyBase.Enabled
 
