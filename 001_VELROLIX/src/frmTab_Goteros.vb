@@ -22,6 +22,7 @@ Public Class frmTab_Goteros
             theForm.m_theForm = Me
 
             theForm.ShowDialog(g_oGlobalsArcGis.ArcMapOwner)
+            theForm.Dispose()
 
         End If
     End Sub

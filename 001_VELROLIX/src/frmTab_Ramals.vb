@@ -33,6 +33,7 @@ Public Class frmTab_Ramals
             frmReg.m_FormName = Me.Name
             frmReg.m_theForm = Me
             frmReg.ShowDialog(g_oGlobalsArcGis.ArcMapOwner)
+            frmReg.Dispose()
         End If
 
 
