@@ -4,7 +4,8 @@ Imports System.Text
 
 ' The state of cSimulador (its constructor, dictionaries and flags), its nested result types and
 ' the members of cSimulationsSet the simulation loop uses. The simulation steps themselves are in
-' cSimulador.vb, cSimulador.2.vb, CSimulador.3.vb, cSimulador.4.vb and cSimulador.5.vb.
+' cSimulador.vb, cSimulador.Escenarios.vb, cSimulador.WriteENetInputFile2.vb, cSimulador.WriteENetInputFile.vb
+' and cSimulador.ArcsStats.vb.
 Partial Public Class cSimulador
 
     ''' <summary>Which demands the network file carries.</summary>

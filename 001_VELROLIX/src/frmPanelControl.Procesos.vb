@@ -4,7 +4,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports System.Text.RegularExpressions
 
-' The jobs of the control panel's "Calcular" (frmPanelControl.4.vb) that the form calls by name. The
+' The jobs of the control panel's "Calcular" (frmPanelControl.Calcular.vb) that the form calls by name. The
 ' panel is a screen of another version that nothing opens; these work on this version's geodatabase
 ' (g_GeoPath): they read and write only the fields its classes have (a missing field is skipped).
 Partial Public Class frmPanelControl

@@ -22,7 +22,7 @@ Partial Public Class frmPanelControl
 
 
     ' Second version of cmdCalcular_Click, left out of the build: it reads check boxes (CheckBox21..36, chkExportKMZ,
-    ' optFlagNode, optRamlas*) that the form's Designer does not create; the copy in frmPanelControl.4.vb is built.
+    ' optFlagNode, optRamlas*) that the form's Designer does not create; the copy in frmPanelControl.Calcular.vb is built.
 #If False Then
     ''' <summary>
     ''' Runs every checked job for the networks picked in ListBox1, always in this fixed order. The

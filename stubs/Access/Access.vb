@@ -136,6 +136,6 @@ Namespace Microsoft.Office.Interop.Access
 
 End Namespace
 
-' Imported by the add-in (cPerfilesL.10.vb); nothing of it is used.
+' Imported by the add-in (cPerfilesL.Enums.vb); nothing of it is used.
 Namespace Microsoft.Office.Interop.Access.Dao
 End Namespace

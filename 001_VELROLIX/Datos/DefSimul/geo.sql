@@ -3,7 +3,7 @@
 -- the geodatabase (g_oGlobals.sGeoPath, e.g. Tab_Desagues, Tab_PerfilesConfig, TAB_SDO_Defaults), through
 -- SQLManager with the Jet connection string g_oGlobals.sConnString / cProjecte.sConStringGeo that names
 -- this geo.mdb (TAB_Ramals, TAB_VENTOSAS, TAB_Turnos_Balsas, TAB_Programas_RI, TAB_Goteros, Tab_Tematicos...),
--- and copies them from it (cGlobalsArcMap.6 ExportTabtoTab, cReporting "SELECT * INTO ... IN 'Reports.mdb'").
+-- and copies them from it (cGlobalsArcMap.ExportTabtoTab, cReporting "SELECT * INTO ... IN 'Reports.mdb'").
 --
 -- Storage: a .mdb is one SQLite file. Every class or table has OBJECTID INTEGER PRIMARY KEY; a feature
 -- class has a SHAPE column holding WKT with Z and M, declared POINT, POLYLINE or POLYGON for its shape type.
@@ -1341,7 +1341,7 @@ CREATE TABLE Tab_TiposRed (
     Nom TEXT COLLATE NOCASE
 );
 
--- read from the project geodatabase (cSDO.12: g_oGlobals.sGeoPath)
+-- read from the project geodatabase (cSDO.Clases: g_oGlobals.sGeoPath)
 CREATE TABLE TAB_SDO_Defaults (
     OBJECTID INTEGER PRIMARY KEY,
     tabla_SDO TEXT COLLATE NOCASE,

@@ -995,7 +995,7 @@ CREATE TABLE Ventosas_SDO (
     vv3_sp TEXT COLLATE NOCASE
 );
 
--- read from the project geodatabase (cSDO.12: g_oGlobals.sGeoPath)
+-- read from the project geodatabase (cSDO.Clases: g_oGlobals.sGeoPath)
 CREATE TABLE TAB_SDO_Defaults (
     OBJECTID INTEGER PRIMARY KEY,
     tabla_SDO TEXT COLLATE NOCASE,
