@@ -181,7 +181,7 @@ Public Class NetworkModelTests
     Private Function SchemaSql() As String
         Dim d As String = AppDomain.CurrentDomain.BaseDirectory
         While d IsNot Nothing
-            Dim f As String = Path.Combine(d, "001_VELROLIX", "Datos", "DefSimul", "geo.sql")
+            Dim f As String = Path.Combine(d, "VELROLIX", "Datos", "DefSimul", "geo.sql")
             If File.Exists(f) Then Return File.ReadAllText(f)
             d = Path.GetDirectoryName(d)
         End While
