@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The jobs of the menu "Perfiles y Ramales" (issue 15), each through its command or form as the host starts them,
+''' The jobs of the menu "Perfiles y Ramales", each through its command or form as the host starts them,
 ''' on a sample network R1:
 '''   N1 RES (0,0) --A1 (branch 1)--> N2 (100,0) --A2 (branch 1)--> N3 HID (200,0)
 '''                                    N2 --A3 (branch 2)--> N4 HID (100,50);  A4 N3 --> N5 (250,0) has no branch.
