@@ -402,7 +402,7 @@ Partial Public NotInheritable Class cmdGridPublica
         End If
         If theSDOPublicarForm Is Nothing Then
             theSDOPublicarForm = New frmSDOPublicar()
-            SetWindowLong(theSDOPublicarForm.Handle.ToInt32(), -8, m_application.hWnd)
+            SetWindowLong(theSDOPublicarForm.Handle.ToInt32(), GWL_HWNDPARENT, m_application.hWnd)
             theSDOPublicarForm.m_red = sRed
         End If
         ' The ArcMap main window is passed as the owner, so the form stays tied to ArcMap.

@@ -138,9 +138,9 @@ Public NotInheritable Class ToolBuscaPK
             theBuscarPKForm = New frmBuscarPK
             theBuscarPKForm.m_sRed = sRed
             theBuscarPKForm.Show(New Win32HWNDWrapper(g_App.hWnd))
-            ' Index -8 is GWL_HWNDPARENT, so this makes the ArcMap main window the form's
+            ' With GWL_HWNDPARENT this makes the ArcMap main window the form's
             ' owner and keeps the form above it.
-            Call SetWindowLong(theBuscarPKForm.Handle.ToInt32(), -8, m_application.hWnd)
+            Call SetWindowLong(theBuscarPKForm.Handle.ToInt32(), GWL_HWNDPARENT, m_application.hWnd)
         End If
 
 

@@ -125,9 +125,9 @@ Partial Public Class cSimulador
                 If oProjecte.oGlobals.theProgressForm Is Nothing Then
                     oProjecte.oGlobals.theProgressForm = New SplashProgress
                     oProjecte.oGlobals.theProgressForm.Show(ModVar.g_AppWindow)
-                    ' Index -8 is the Win32 parent/owner slot. This makes the ArcMap window own
+                    ' GWL_HWNDPARENT is the Win32 parent/owner slot. This makes the ArcMap window own
                     ' the progress form so it stays in front of it.
-                    SetWindowLong(oProjecte.oGlobals.theProgressForm.Handle.ToInt32(), -8, CInt(ModVar.g_oGlobalsArcGis.oMxApp.hWnd))
+                    SetWindowLong(oProjecte.oGlobals.theProgressForm.Handle.ToInt32(), GWL_HWNDPARENT, CInt(ModVar.g_oGlobalsArcGis.oMxApp.hWnd))
                 End If
                 ' Value is raised once per EPANET run, so Maximum must be at least the real number
                 ' of runs, or setting Value throws ArgumentOutOfRangeException.

@@ -98,9 +98,9 @@ Public NotInheritable Class cmdTab_Desagues
             ' Shown modeless, owned by ArcMap's window through the HWND wrapper, so ArcMap stays
             ' usable while the table is open.
             theTab_DesaguesForm.Show(New Win32HWNDWrapper(g_App.hWnd))
-            ' -8 is GWL_HWNDPARENT. This sets ArcMap as owner at Win32 level as well, so the
+            ' GWL_HWNDPARENT sets ArcMap as owner at Win32 level as well, so the
             ' window stays above ArcMap and minimizes with it.
-            SetWindowLong(theTab_DesaguesForm.Handle.ToInt32, -8, m_application.hWnd)
+            SetWindowLong(theTab_DesaguesForm.Handle.ToInt32, GWL_HWNDPARENT, m_application.hWnd)
         Else
             theTab_DesaguesForm.Close()
             theTab_DesaguesForm = Nothing

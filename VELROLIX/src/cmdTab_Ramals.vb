@@ -103,9 +103,9 @@ Public NotInheritable Class cmdTab_Ramals
             ' use the network.
             theTab_RamalsForm.m_sRed = sRedSelected
             theTab_RamalsForm.Show(New Win32HWNDWrapper(g_App.hWnd))
-            ' -8 is GWL_HWNDPARENT. It makes the application window the native owner, so the
+            ' GWL_HWNDPARENT makes the application window the native owner, so the
             ' table stays above it and minimizes with it.
-            SetWindowLong(theTab_RamalsForm.Handle.ToInt32, -8, m_application.hWnd)
+            SetWindowLong(theTab_RamalsForm.Handle.ToInt32, GWL_HWNDPARENT, m_application.hWnd)
         ElseIf theTab_RamalsForm.IsDisposed Then
             theTab_RamalsForm = Nothing
         Else

@@ -105,9 +105,9 @@ Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand
             ' window.
             theTab_VentosasForm.Show(New Win32HWNDWrapper(g_App.hWnd))
 
-            ' -8 is GWL_HWNDPARENT, which also sets the native owner to the application
+            ' GWL_HWNDPARENT also sets the native owner to the application
             ' window.
-            SetWindowLong(theTab_VentosasForm.Handle.ToInt32, -8, m_application.hWnd)
+            SetWindowLong(theTab_VentosasForm.Handle.ToInt32, GWL_HWNDPARENT, m_application.hWnd)
         Else
             theTab_VentosasForm.Close()
             theTab_VentosasForm = Nothing

@@ -102,7 +102,7 @@ Public NotInheritable Class cmdTuberias
     Public Overrides Sub OnClick()
 
         ' The first click creates and shows the form, then makes the main application window its
-        ' owner (SetWindowLong index -8) so it stays with that window. A later click closes the
+        ' owner (SetWindowLong GWL_HWNDPARENT) so it stays with that window. A later click closes the
         ' form and drops the reference, and the click after that creates a new one.
         If theTuberiasForm Is Nothing Then
             theTuberiasForm = New frmTuberias()
@@ -113,7 +113,7 @@ Public NotInheritable Class cmdTuberias
             ' gracias a esto no se mezclan 
             ' formas con el editor que el aplicativo
             '
-            SetWindowLong(theTuberiasForm.Handle.ToInt32, -8, m_application.hWnd)
+            SetWindowLong(theTuberiasForm.Handle.ToInt32, GWL_HWNDPARENT, m_application.hWnd)
         Else
             theTuberiasForm.Close()
             theTuberiasForm = Nothing

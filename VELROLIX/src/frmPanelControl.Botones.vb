@@ -24,7 +24,7 @@ Partial Public Class frmPanelControl
         If theAjustaTrazadoForm Is Nothing Then
             theAjustaTrazadoForm = New frmAjustaTrazado
             theAjustaTrazadoForm.Show(New Win32HWNDWrapper(g_App.hWnd))
-            Call SetWindowLong(theAjustaTrazadoForm.Handle.ToInt32, -8, m_application.hWnd)
+            Call SetWindowLong(theAjustaTrazadoForm.Handle.ToInt32, GWL_HWNDPARENT, m_application.hWnd)
         Else
             theAjustaTrazadoForm = Nothing
         End If
@@ -133,7 +133,7 @@ Partial Public Class frmPanelControl
             ' selections only show the same form again.
             If theSDOPublicarForm Is Nothing Then
                 theSDOPublicarForm = New frmSDOPublicar
-                Call SetWindowLong(theSDOPublicarForm.Handle.ToInt32, -8, m_application.hWnd)
+                Call SetWindowLong(theSDOPublicarForm.Handle.ToInt32, GWL_HWNDPARENT, m_application.hWnd)
                 theSDOPublicarForm.m_red = s
             End If
             theSDOPublicarForm.Show(New Win32HWNDWrapper(g_App.hWnd))
