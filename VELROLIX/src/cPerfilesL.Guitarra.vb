@@ -481,7 +481,7 @@ Partial Public Class cPerfilesL
 
                 Dim zz As Double = Me.InterpolaZporPK(lSeriePerfil, dx - OffsetXPK)
                 Dim lTuberiaPoint As cArcosVertices = Me.GetMapPointFromPerfilPK(lTuberiaAV, dx - OffsetXPK)
-                Dim zzbase = CType(lTuberiaPoint.Z, Object)
+                Dim zzbase As Double = lTuberiaPoint.Z
                 Dim ylabeltxt As Double = 0
                 Dim oArco As cArcos = oProjecte.GetArco2(lTuberiaPoint.IDArc)
                 Dim oTAB_SeccionesTipo As cTab_SeccionesTipo
