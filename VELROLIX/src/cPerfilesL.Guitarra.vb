@@ -482,16 +482,16 @@ Partial Public Class cPerfilesL
                 Dim zz As Double = Me.InterpolaZporPK(lSeriePerfil, dx - OffsetXPK)
                 Dim lTuberiaPoint As cArcosVertices = Me.GetMapPointFromPerfilPK(lTuberiaAV, dx - OffsetXPK)
                 Dim zzbase As Double = lTuberiaPoint.Z
-                Dim ylabeltxt As Double = 0
+                Dim dBaseCama As Double = 0
                 Dim oArco As cArcos = oProjecte.GetArco2(lTuberiaPoint.IDArc)
                 Dim oTAB_SeccionesTipo As cTab_SeccionesTipo
                 If lTipo.TryGetValue(oArco.ID_Seccion, oTAB_SeccionesTipo) Then
-                    ylabeltxt = oTAB_SeccionesTipo.BaseCama
+                    dBaseCama = oTAB_SeccionesTipo.BaseCama
                 End If
 
                 ' Excavation is ground minus trench base. For example, ground 105.00, pipe 102.35
                 ' and BaseCama 0.15 give 105.00 - 102.20 = 2.80.
-                Dim e As Double = zz - (zzbase - ylabeltxt)
+                Dim e As Double = zz - (zzbase - dBaseCama)
                 oFeatureBuffer.Value(oFeatureBuffer.Fields.FindField("label")) = If(dAlturaRect > 0, Math.Round(e, 2), "")
                 ' Every tick adds one excavation value, whether or not the band height blanks the
                 ' label.
