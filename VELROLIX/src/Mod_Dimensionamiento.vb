@@ -374,7 +374,7 @@ Module Mod_Dimensionamiento
         ModVar.g_workspace.ExecuteSQL("Update Nodos Set EN_Status=1 where Red='" & Replace(aRed, "'", "''") & "'")
 
         Dim ENET_Valida As Integer
-        Dim NumeroCicloTotal As Object
+        Dim NumeroCicloTotal As Integer
         Dim Continuar As Boolean = True
         Dim ENETrpt As String = g_SimulPath & "\" & g_Simul & "\ENet_report.txt"
         Dim FCursor As IFeatureCursor

@@ -183,9 +183,7 @@ Public NotInheritable Class ToolVSP
                         If System.Runtime.InteropServices.Marshal.IsComObject(oFcursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcursor)
                         Exit Sub
                     End If
-                    Dim vRed As Object = oArcFeat.Value(oArcFeat.Fields.FindField("RED"))
-                    Dim sNameRed As String = ""
-                    If vRed IsNot Nothing AndAlso Not IsDBNull(vRed) Then sNameRed = CStr(vRed)
+                    Dim sNameRed As String = oArcFeat.Value(oArcFeat.Fields.FindField("RED")) & ""
 
                     If System.Runtime.InteropServices.Marshal.IsComObject(oFcursor) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(oFcursor)
 
