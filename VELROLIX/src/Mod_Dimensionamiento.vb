@@ -485,9 +485,9 @@ Module Mod_Dimensionamiento
 
                         'nodos singulares con sus requisitos de presión
                         ModVar_NetWorkAnalysis.g_dicNodeUSSingularNodes.TryGetValue(key, ListaSpring)
+                        cota = 99999
+                        cotaMIN = 99999
                         If Not ListaSpring Is Nothing Then
-                            cota = 99999
-                            cotaMIN = 99999
                             ' The static head is the lowest of Z plus Hmax over the singular nodes
                             ' upstream. For example, a RES at Z 200 with Hmax 5 and PMin 10 gives
                             ' 210, and a VRP at Z 180 with Hmax 20 gives 200. The minimum is 200,
