@@ -164,7 +164,7 @@ Partial Public Class cProjecte
             End Select
 
             If oArco.inNodesTom > 0 Then
-                oCalc.CalcularCaudalAcumulado(iMes, iTurno)
+                oCalc.Calcula(oArco, iMes, iTurno, False)
                 oCalc.CalcularSuperficieAcumulada()
                 ' A user flow overrides the design flow only. Q_Ac and the monthly record still
                 ' hold the computed flow.
