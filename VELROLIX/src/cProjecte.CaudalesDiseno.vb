@@ -206,9 +206,9 @@ Partial Public Class cProjecte
     ''y Añadir el volumen anual necesitado
     Public Function CalcularVolumenRiegoAnual(ByVal aRed As String) As Double
         Dim dVolumenAnualTomaTotal As Double = 0
-        ' Parcels with ID_HID -1 are skipped. Each remaining parcel needs a pattern and an
-        ' allocation, or the With block fails.
-        For Each oParc As cParcelas In lParceles.FindAll(Function(w) w.ID_HID <> -1)
+        ' Parcels of other networks and with ID_HID -1 are skipped. Each remaining parcel needs
+        ' a pattern and an allocation, or the With block fails.
+        For Each oParc As cParcelas In lParceles.FindAll(Function(w) w.ID_HID <> -1 And w.RED = aRed)
 
             Dim oIP As cPatronesReg = lPatronsReg.Find(Function(w) w.ID_HID = oParc.ID_HID)
 

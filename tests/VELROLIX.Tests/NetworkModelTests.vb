@@ -329,4 +329,21 @@ Public Class NetworkModelTests
         Assert.Equal(20000.0, oP.GetArco("A1").Sup_Ac, 6)
     End Sub
 
+    <Fact>
+    Public Sub Annual_irrigation_volume_counts_only_the_plots_of_the_network_asked()
+        Dim oGlobals = NewSampleProject()
+        AddDemanda(oGlobals)
+        ' A 1 ha plot of another network, with the same allocation.
+        Using c As New SqliteConnection("Data Source=" & oGlobals.sGeoPath)
+            c.Open()
+            Using cmd = c.CreateCommand()
+                cmd.CommandText = "INSERT INTO Parcelas (SHAPE, ID_PAR, AGRUPACIO, IDNode, ID_HID, RED, Shape_Area) VALUES ('POLYGON ((0 0, 100 0, 100 100, 0 100, 0 0))', 'PR2', 'AR2', 'M1', '1', 'R2', 10000)"
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Dim oP As New cProjecte(oGlobals.sConnString, Red, oGlobals, cProjecte.Tabla.completa, True, True, True, True, False, Nothing, True, False)
+        ' The two 1 ha plots of R1 at 1080 m3/ha a year.
+        Assert.Equal(2160.0, oP.CalcularVolumenRiegoAnual(Red), 6)
+    End Sub
+
 End Class
