@@ -664,8 +664,8 @@ Public Class cTab_SeccionesTipo
     End Sub
 
     ''' <summary>
-    ''' Draws one polygon at the same origin as DibujaSeccionTipo; HPoints is shifted in place by
-    ''' OffsetPointsF.
+    ''' Draws one polygon at the same origin as DibujaSeccionTipo; OffsetPointsF shifts a copy, so
+    ''' the caller's HPoints stay as they were.
     ''' </summary>
     Public Sub DibujaCamada(HPoints() As PointF, aPictureBox As PictureBox)
 
@@ -697,10 +697,11 @@ Public Class cTab_SeccionesTipo
     End Sub
 
     ''' <summary>
-    ''' Shifts every point of HPoints by the offsets and returns the same array, not a copy, so the
-    ''' caller's array is moved too.
+    ''' Returns a copy of HPoints with every point shifted by the offsets; the caller's array is
+    ''' left as it was, so drawing again does not move the section.
     ''' </summary>
     Private Function OffsetPointsF(HPoints() As PointF, offSetX As Double, offsetY As Double) As PointF()
+        HPoints = CType(HPoints.Clone(), PointF())
         For j As Integer = 0 To UBound(HPoints)
             Dim np As PointF = HPoints(j)
             np.X = CSng(np.X + offSetX)

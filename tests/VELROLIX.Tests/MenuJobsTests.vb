@@ -305,6 +305,14 @@ Public Class MenuJobsTests
                 Teclea("txtDN", "250")
                 Pulsa("cmdGuardar")
                 Teclea("txtDN", "999")
+                ' A depth inside the topsoil keeps the section last built; each key redraws it in the same place,
+                ' its outline still in the section's own centimetres (trench base at 0).
+                Dim tipo = CType(g.DataSource, List(Of cTab_SeccionesTipo))(g.CurrentCell.RowIndex)
+                Dim contorno = tipo.SeccionGlobal.ToArray()
+                Teclea("txtProfTotal_Zanja", "0")
+                Teclea("txtProfTotal_Zanja", "0")
+                Assert.Equal(contorno, tipo.SeccionGlobal)
+                Assert.Equal(0.0F, tipo.SeccionGlobal(0).Y)
                 Pulsa("cmdCancelar")
                 Assert.Equal("300", Box("txtDN").Text)
                 Pulsa("cmdGuardar")
