@@ -232,6 +232,7 @@ Public Class cMacizosV
         Dim oArcoMacizo As cArcos = lArcos.Find(Function(w As cArcos) w.IDArc = IDArc)
         If oArcoMacizo Is Nothing Then
             MsgBox("Macizo vertical asociado a un IDArc (" & IDArc & ") no existente")
+            Exit Sub
         End If
         Dim pmax As Double
         ' This picks the steeper of the two side slopes.
