@@ -65,15 +65,15 @@ Partial Public Class frmVentosasDesagues
             m_oProjecte.Get_ListTabTuberias()
             m_oProjecte.GetTab_MacizosList()
 
-            ' This loop covers every block in the network, including those on branches that were
-            ' not selected. Slopes must already be computed and the tables loaded before it runs.
-            For Each oMac As cMacizosV In bListTotalAdd
+            ' This loop covers the blocks of the selected branches, whose slopes were computed
+            ' above. The tables must be loaded before it runs.
+            For Each oMac As cMacizosV In bListTotalAdd.FindAll(Function(F) lstRamales.SelectedItems.Cast(Of cTab_Ramals).Any(Function(R) R.IDRamal = F.IDRamal))
                 oMac.DimensionaMacizoV(m_oProjecte.lArcos, m_oProjecte.lTab_Tuberias, m_oProjecte.lTab_Macizos, dDensidadTerreno, dCoeficienteSeguridad, dMargenPresion, iTipoTub)
             Next
 
 
-            ' The whole network list is saved, not only the selected branches.
-            g_oGlobalsArcGis.SaveMacizosV(bListTotalAdd, m_oProjecte.sRED, m_lTabRamals, True)
+            ' Only the selected branches are saved; the blocks of the others keep their stored values.
+            g_oGlobalsArcGis.SaveMacizosV(bListTotalAdd, m_oProjecte.sRED, lstRamales.SelectedItems.Cast(Of cTab_Ramals).ToList, True)
             MsgBox("Dimensionamiento de macizos verticales concluido", MsgBoxStyle.Information, "SIGOPRAM")
 
         Catch ex As Exception

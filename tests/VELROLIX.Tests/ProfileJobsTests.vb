@@ -193,6 +193,31 @@ Public Class ProfileJobsTests
                      h.Scalar("SELECT TipoMacizo FROM MacizosV"))
     End Sub
 
+    <Fact>
+    Public Sub J08_leaves_a_block_on_an_unknown_arc_unsized_and_sizes_only_the_selected_branches()
+        ' Branch 1: a block on arc 2 and one on an arc that does not exist; branch 2: a block sized before.
+        Dim h As New TestHost(Sample & "UPDATE Arcos SET TUB_PEstatica = 60;" &
+            "INSERT INTO MacizosV (SHAPE, IDRamal, pk, IDArc, X, Y, Z, RED) VALUES ('POINT (150 0)', 1, 150, '2', 150, 0, 104.5, 'R1'), ('POINT (60 0)', 1, 60, '99', 60, 0, 95, 'R1');" &
+            "INSERT INTO MacizosV (SHAPE, IDRamal, pk, IDArc, X, Y, Z, RED, TipoMacizo, Vol) VALUES ('POINT (100 50)', 2, 50, '3', 100, 50, 101, 'R1', 'M3', 5);" &
+            "INSERT INTO Tab_Macizos (Tipo, VolMin, VolMax) VALUES ('M1', 0, 0.1), ('M2', 0.1, 1), ('M3', 1, 100);", Terreno())
+        Using d As New Dialogs()
+            Dim f = AbreFormulario(h)
+            Try
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                f.lstRamales.SetSelected(f.lstRamales.Items.Cast(Of cTab_Ramals)().ToList().FindIndex(Function(r) r.IDRamal = 2), False)
+                Pulsa(f, f.TabPage3, f.Button3)
+                Assert.Equal(2, d.Seen.Count)
+                Assert.EndsWith("IDArc (99) no existente", d.Seen(0))
+                Assert.Equal("SIGOPRAM: Dimensionamiento de macizos verticales concluido", d.Seen(1))
+            Finally
+                Cierra(f)
+            End Try
+        End Using
+        Assert.Equal("M2", h.Scalar("SELECT TipoMacizo FROM MacizosV WHERE IDArc = '2'"))
+        ' The block of the branch left unselected keeps its stored sizing.
+        Assert.Equal("M3|5.0", h.Scalar("SELECT TipoMacizo || '|' || Vol FROM MacizosV WHERE IDRamal = 2"))
+    End Sub
+
     ''' <summary>Chooses a file in the host's catalog dialog (its folder and name boxes), then OK.</summary>
     Private Class EligeEnCatalogo
         Implements IDisposable
