@@ -198,11 +198,14 @@ Partial Public Class frmVentosasDesagues
                     iIDRamal = pRow.Value(pRow.Fields.FindField("IDRamal"))
                 Else
                     'Assegura't que existeix en castellano!!!!!!!!!!
+                    sfieldname2 = "Ramal"
                     Dim sRamal As String = pRow.Value(pRow.Fields.FindField("Ramal"))
                     Dim oTabRamal As cTab_Ramals = m_lTabRamals.Find(Function(o) o.NomRamal = sRamal)
                     'Si som aquí és que el camp "Ramal" (no "IDRamal") és correcte, i l'ha d'invent? dins de la DB
 
                     'inexistent o no es troba
+                    ' An unknown name leaves oTabRamal Nothing, and the import stops here, reported under [Ramal].
+                    iIDRamal = oTabRamal.IDRamal
                 End If
 
                 ' Option Compare Text makes this test case-insensitive, so "v" and "d" also match.

@@ -343,9 +343,14 @@ Public Class ProfileJobsTests
 
     ''' <summary>A workbook (Office Open XML) with one sheet Hoja1 of the import format and these rows.</summary>
     Private Shared Sub EscribeLibro(sPath As String, ParamArray aFilas()() As Object)
+        EscribeLibro(sPath, {"IDRamal", "Ramal", "Red", "pk", "Tipo", "Obs", "DN", "PN", "PROP2", "PROP3", "PROP4"}, aFilas)
+    End Sub
+
+    ''' <summary>The same with these column names in the first row.</summary>
+    Private Shared Sub EscribeLibro(sPath As String, aColumnas() As String, aFilas()() As Object)
         Dim Celda = Function(v As Object) If(TypeOf v Is String, "<c t=""inlineStr""><is><t>" & CStr(v) & "</t></is></c>",
                                                "<c><v>" & Convert.ToString(v, CultureInfo.InvariantCulture) & "</v></c>")
-        Dim sFilas = String.Concat({New Object() {"IDRamal", "Ramal", "Red", "pk", "Tipo", "Obs", "DN", "PN", "PROP2", "PROP3", "PROP4"}}.Concat(aFilas).
+        Dim sFilas = String.Concat({CType(aColumnas, Object())}.Concat(aFilas).
             Select(Function(r) "<row>" & String.Concat(r.Select(Celda)) & "</row>"))
         Const M = "http://schemas.openxmlformats.org/spreadsheetml/2006/main"
         Using z = IO.Compression.ZipFile.Open(sPath, IO.Compression.ZipArchiveMode.Create)
@@ -385,6 +390,33 @@ Public Class ProfileJobsTests
         Assert.Equal(120.0, h.Scalar("SELECT X FROM Ventosas WHERE pk = 120 AND IDRamal = 1 AND DN = 'DN80'"))
         Assert.Equal(50.0, h.Scalar("SELECT X FROM Desagues WHERE pk = 50 AND IDRamal = 1"))
         Assert.InRange(CDbl(h.Scalar("SELECT Z FROM Desagues")), 92.0, 94.0)
+    End Sub
+
+    <Fact>
+    Public Sub J04_with_the_Excel_import_by_branch_name_places_each_element_on_its_named_branch()
+        Dim h As New TestHost(Sample, Terreno())
+        Dim sLibro = IO.Path.Combine(IO.Path.GetDirectoryName(h.GeoPath), "Elementos.xlsx")
+        ' No IDRamal column: each row names its branch.
+        EscribeLibro(sLibro, {"Ramal", "Red", "pk", "Tipo", "Obs", "DN", "PN", "PROP2", "PROP3", "PROP4"},
+                     {New Object() {"Principal", "R1", 120, "V", "", "DN80", "10", "", "", ""},
+                      New Object() {"Norte", "R1", 50, "D", "", "100", "10", "", "", ""}})
+        Dim f = AbreFormulario(h)
+        Try
+            f.TabControl1.SelectedTab = f.TabPage7
+            f.optUbicaVDSi.Checked = True
+            f.chkImportarExcel.Checked = True
+            Using New EligeEnCatalogo(sLibro, "Hoja1")
+                f.cmdSelectXls.PerformClick()
+            End Using
+            Using d As New Dialogs(DialogResult.OK)
+                f.cmdOK.PerformClick()
+                Assert.Single(d.Seen)
+            End Using
+        Finally
+            Cierra(f)
+        End Try
+        Assert.Equal("1 120.0 0.0", h.Scalar("SELECT IDRamal || ' ' || X || ' ' || Y FROM Ventosas WHERE pk = 120"))
+        Assert.Equal("2 100.0 50.0", h.Scalar("SELECT IDRamal || ' ' || X || ' ' || Y FROM Desagues WHERE pk = 50"))
     End Sub
 
 End Class
