@@ -397,7 +397,7 @@ Partial Public Class frmVentosasDesagues
                         ' a comma decimal separator, so "0.8" and "0,8" both read as 0.8.
                         Dim dQredDI As Double = CDbl(Replace(txtDIntReduccionQ.Text, ".", ","))
                         Dim dcaudal As Double = CDbl(Replace(txtFCaudal.Text, ".", ","))
-                        For Each oVentosa As cVentosas In VentosasList.FindAll(Function(w) w.IDRamal = sArcRamalID)
+                        For Each oVentosa As cVentosas In VentosasNewList.FindAll(Function(w) w.IDRamal = sArcRamalID)
                             oVentosa.CalculaPendientes(oPerfilL, VentosasNewList, lDesagues, dLRadioVentosa)
                             oVentosa.CalculaQAduccion(m_oprojecte.lArcos, m_oprojecte.lTab_Tuberias, m_oprojecte.lTab_Ventosas, dQredDI, dcaudal)
                         Next

@@ -153,6 +153,26 @@ Public Class ProfileJobsTests
     End Sub
 
     <Fact>
+    Public Sub J05_with_sizing_on_sizes_the_valves_it_places()
+        ' An older valve on branch 1 is replaced by the placed ones.
+        Dim h As New TestHost(Sample & Catalogo & "INSERT INTO Ventosas (SHAPE, IDRamal, pk, IDArc, X, Y, Z, RED) VALUES ('POINT (80 0)', 1, 80, '1', 80, 0, 97, 'R1');", Terreno())
+        Using d As New Dialogs()
+            Dim f = AbreFormulario(h)
+            Try
+                f.chkDimensionaVentDes.Checked = True
+                DibujaYUbica(f)
+                Assert.Empty(d.Seen)
+            Finally
+                Cierra(f)
+            End Try
+        End Using
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Ventosas WHERE pk = 80"))
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Ventosas WHERE NOT Qm3h > 0"))
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Ventosas v WHERE NOT EXISTS (SELECT 1 FROM TAB_VENTOSAS t " &
+                                  "WHERE t.Tipo = 'V' AND v.Qm3h >= t.QinMin_m3h AND v.Qm3h < t.QinMax_m3h AND t.DVentosa = v.DN)"))
+    End Sub
+
+    <Fact>
     Public Sub J07_sizes_the_drains_from_the_pipe_bore()
         Dim h As New TestHost(Sample & "UPDATE Arcos SET PN = 10; INSERT INTO Tab_Desagues (ID, DN, Tub_DintMin, Tub_DintMax) VALUES (1, 50, 0, 150), (2, 80, 150, 300), (3, 100, 300, 600);", Terreno())
         Using d As New Dialogs()
