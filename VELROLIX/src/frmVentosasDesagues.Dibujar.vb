@@ -464,8 +464,7 @@ Partial Public Class frmVentosasDesagues
                     g_oGlobalsArcGis.SaveVentosas(VentosasNewList, m_oprojecte.sRED, oTabRam, IsEVDEPref)
                     g_oGlobalsArcGis.SaveDesagues(lDesagues, m_oprojecte.sRED, oTabRam, IsEVDEPref)
                     g_oGlobalsArcGis.saveElementosGenericos(ElementoGenericoListFiltro, m_oprojecte.sRED, oTabRam, True)
-                    ' Sectionings are passed as the full network list, not the branch subset.
-                    g_oGlobalsArcGis.SaveSeccionamentos(seccionamentList, m_oprojecte.sRED, oTabRam, IsEVDEPref)
+                    g_oGlobalsArcGis.SaveSeccionamentos(ListSeccionamientoRamal, m_oprojecte.sRED, oTabRam, IsEVDEPref)
                     If chkExportExcel.Checked Then
                         ' One row per terrain vertex. The depth limits are elevations: terrain 250
                         ' and minimum depth 1.2 give MDT_Zmin 248.8.

@@ -173,6 +173,22 @@ Public Class ProfileJobsTests
     End Sub
 
     <Fact>
+    Public Sub J04_keeps_each_sectioning_valve_on_its_own_branch()
+        Dim h As New TestHost(Sample & "INSERT INTO Seccionamientos (SHAPE, IDRamal, pk, IDArc, X, Y, Z, RED) VALUES " &
+                              "('POINT (60 0)', 1, 60, '1', 60, 0, 97, 'R1'), ('POINT (100 50)', 2, 50, '3', 100, 50, 99, 'R1');", Terreno())
+        Using d As New Dialogs()
+            Dim f = AbreFormulario(h)
+            Try
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                Assert.Empty(d.Seen)
+            Finally
+                Cierra(f)
+            End Try
+        End Using
+        Assert.Equal("1 60.0|2 50.0", h.Scalar("SELECT group_concat(IDRamal || ' ' || pk, '|') FROM (SELECT IDRamal, pk FROM Seccionamientos ORDER BY OBJECTID)"))
+    End Sub
+
+    <Fact>
     Public Sub J07_sizes_the_drains_from_the_pipe_bore()
         Dim h As New TestHost(Sample & "UPDATE Arcos SET PN = 10; INSERT INTO Tab_Desagues (ID, DN, Tub_DintMin, Tub_DintMax) VALUES (1, 50, 0, 150), (2, 80, 150, 300), (3, 100, 300, 600);", Terreno())
         Using d As New Dialogs()
