@@ -343,7 +343,7 @@ Partial Public Class frmVentosasDesagues
             System.Threading.Thread.CurrentThread.CurrentCulture = theNewCinfo
 
             Dim oDes As New cDesagues(g_oGlobals.sGeoPath)
-            Dim lD As List(Of cDesagues) = oDes.GetListOfDesagues("")
+            Dim lD As List(Of cDesagues) = oDes.GetListOfDesagues(m_aRed)
 
             ' The typed text is converted with the comma culture set above. A dot is turned into a
             ' comma first, so "0.5" becomes "0,5" and reads as 0.5.

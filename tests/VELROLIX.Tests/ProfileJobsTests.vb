@@ -206,6 +206,28 @@ Public Class ProfileJobsTests
     End Sub
 
     <Fact>
+    Public Sub J07_sizes_only_the_drains_of_the_chosen_network()
+        ' A second network R2 with a branch 1 and a drain of its own.
+        Dim h As New TestHost(Sample & "UPDATE Arcos SET PN = 10; INSERT INTO Tab_Desagues (ID, DN, Tub_DintMin, Tub_DintMax) VALUES (1, 50, 0, 150), (2, 80, 150, 300);" &
+            "INSERT INTO Meta (nomRed) VALUES ('R2');" &
+            "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, IDRamal, FlagNode, idRamalGen, pk, TIPUS_RED) VALUES " &
+            "('POINT ZM (0 -40 100 NaN)', '11', 'RES', 'R2', 0, -40, 100, 1, 0, -1, 0, 'R2'), ('POINT ZM (100 -40 100 NaN)', '12', 'TOM', 'R2', 100, -40, 100, 1, 1, 1, 100, '');" &
+            "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN, PN) VALUES ('MULTILINESTRING ZM ((0 -40 100 0, 100 -40 100 100))', '11', '11', '12', 'R', 'R2', 1, 'PE200', 200, 10);" &
+            "INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R2', 1, 'Sur', 0);" &
+            "INSERT INTO Desagues (SHAPE, IDRamal, pk, IDArc, X, Y, Z, RED) VALUES ('POINT (50 0)', 1, 50, '1', 50, 0, 93, 'R1'), ('POINT (30 -40)', 1, 30, '11', 30, -40, 98, 'R2');", Terreno())
+        Using d As New Dialogs()
+            Dim f = AbreFormulario(h)
+            Try
+                Pulsa(f, f.TabPage3, f.Button2)
+                Assert.Equal({"SIGOPRAM: Dimensionamiento de desagües concluido"}, d.Seen)
+            Finally
+                Cierra(f)
+            End Try
+        End Using
+        Assert.Equal("R1 50.0 80.0|R2 30.0 -", h.Scalar("SELECT group_concat(RED || ' ' || pk || ' ' || ifnull(DN, '-'), '|') FROM (SELECT * FROM Desagues ORDER BY OBJECTID)"))
+    End Sub
+
+    <Fact>
     Public Sub J08_sizes_the_vertical_thrust_block_from_the_thrust_at_the_bend()
         Dim h As New TestHost(Sample & "UPDATE Arcos SET TUB_PEstatica = 60;" &
             "INSERT INTO MacizosV (SHAPE, IDRamal, pk, IDArc, X, Y, Z, RED) VALUES ('POINT (150 0)', 1, 150, '2', 150, 0, 104.5, 'R1');" &
