@@ -122,8 +122,8 @@ Public Class cReporting
     ''' be installed. When bOpen is true, each PDF is opened as soon as it is written.
     ''' </summary>
     Public Sub CreateDocument(ByVal bOpen As Boolean)
+        Dim myAccesApp As Access.Application = Nothing
         Try
-            Dim myAccesApp As Access.Application = Nothing
 
             '
             ' Creating instance of the Class ApplicationClass
@@ -190,6 +190,8 @@ Public Class cReporting
 
         Catch ex As Exception
             MsgBox(ex.Message + vbCrLf + ex.StackTrace)
+            ' A failed export also quits Access, which closes the report database it holds.
+            If Not myAccesApp Is Nothing Then myAccesApp.Quit(1)
         End Try
     End Sub
     ''' <summary>

@@ -33,9 +33,15 @@ Namespace Microsoft.Office.Interop.Access
 
         Private ReadOnly _doCmd As DoCmd
         Friend Connection As SqliteConnection
+        ''' <summary>The instances not quit yet: like an Access process, each runs (with its database open) until Quit,
+        ''' whether or not the caller still holds it.</summary>
+        Private Shared ReadOnly Running As New List(Of ApplicationClass)
 
         Public Sub New()
             _doCmd = New DoCmd(Me)
+            SyncLock Running
+                Running.Add(Me)
+            End SyncLock
         End Sub
 
         Public ReadOnly Property DoCmd As DoCmd Implements Application.DoCmd
@@ -63,6 +69,9 @@ Namespace Microsoft.Office.Interop.Access
 
         Public Sub Quit(Optional [Option] As AcQuitOption = AcQuitOption.acQuitSaveAll) Implements Application.Quit
             CloseCurrentDatabase()
+            SyncLock Running
+                Running.Remove(Me)
+            End SyncLock
         End Sub
 
         ''' <summary>Paths written with backslashes name the same file here.</summary>

@@ -216,6 +216,26 @@ INSERT INTO TAB_Dotaciones (ID_HID, M1, M2, M3, M4, M5, M6, M7, M8, M9, M10, M11
     End Sub
 
     <Fact>
+    Public Sub J47_cmdReport_quits_Access_when_an_export_fails()
+        ' A project whose arcs lack Length_3D: the general report cannot read its view and the export fails.
+        Dim h = Muestra("ALTER TABLE Arcos DROP COLUMN Length_3D;")
+        Using d As New Dialogs(DialogResult.OK, DialogResult.Yes)
+            Registrado(h, "VELROLIX.cmdReport").OnClick()
+            Assert.Contains("Length_3D", String.Join(" ", d.Seen))
+        End Using
+        ' Access was quit: this process holds the report database open no more.
+        Dim sReports As String = IO.Path.Combine(IO.Path.GetDirectoryName(h.GeoPath), "Reports.mdb")
+        Dim lAbiertos As New List(Of String)
+        For Each sFd In IO.Directory.GetFileSystemEntries("/proc/self/fd")
+            Try
+                lAbiertos.Add(New Mono.Unix.UnixSymbolicLinkInfo(sFd).ContentsPath)
+            Catch
+            End Try
+        Next
+        Assert.DoesNotContain(sReports, lAbiertos)
+    End Sub
+
+    <Fact>
     Public Sub J47_cmdReport_builds_the_report_database_and_its_PDFs()
         Dim h = Muestra()
         Using d As New Dialogs(DialogResult.OK, DialogResult.Yes)
