@@ -25,6 +25,8 @@ Public Class frmParqueSolar
     Dim m_MatrizElement As IElement
 
     Private WithEvents m_timerCalculo As New System.Windows.Forms.Timer
+    ' Numbers the PVGIS requests, so that only the answer to the latest one is shown.
+    Dim m_iPeticionPVGis As Integer
 
     Public Sub New()
         InitializeComponent()
@@ -405,6 +407,8 @@ Public Class frmParqueSolar
             Dim m_peakpowerTotal As Double = m_peakpower * m_NumPlacasTotalParque
 
             Dim resultPV As cPVGISResult
+            m_iPeticionPVGis += 1
+            Dim iPeticion As Integer = m_iPeticionPVGis
             Try
                 ' If the request fails the method returns early. The grid, chart, ratio and
                 ' cParqueSolar keep the values from the previous successful run.
@@ -413,6 +417,8 @@ Public Class frmParqueSolar
                 MsgBox("Error llamando a la API: " & ex.Message)
                 Exit Sub
             End Try
+            ' A later request was sent while this one waited: its answer, not this older one, is shown.
+            If iPeticion <> m_iPeticionPVGis Then Exit Sub
 
             'DESDE AQUI EMPEZAMOS CON EL NUEVO CÁLCULO.
             Dim m_ConsumoBombeo As New Dictionary(Of Integer, Double)

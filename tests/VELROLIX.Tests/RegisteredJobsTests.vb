@@ -216,6 +216,69 @@ INSERT INTO TAB_Dotaciones (ID_HID, M1, M2, M3, M4, M5, M6, M7, M8, M9, M10, M11
     End Sub
 
     <Fact>
+    Public Sub J55_frmParqueSolar_keeps_the_answer_of_the_latest_calculation_when_an_older_one_comes_later()
+        Dim h = Muestra()
+        Dim pSrv = PVGIS()
+        ' A PVGIS service that answers the request for one matrix (27 kWp) 2 s late: it asks the stand-in.
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim iPort As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Dim oLento As New Net.HttpListener
+        oLento.Prefixes.Add("http://127.0.0.1:" & iPort & "/")
+        oLento.Start()
+        Dim iRespuestas As Integer = 0
+        Threading.Tasks.Task.Run(Sub()
+                                     Do
+                                         Dim ctx As Net.HttpListenerContext
+                                         Try
+                                             ctx = oLento.GetContext()
+                                         Catch
+                                             Exit Do
+                                         End Try
+                                         Threading.Tasks.Task.Run(Sub()
+                                                                      If ctx.Request.QueryString("peakpower") = "27" Then Threading.Thread.Sleep(2000)
+                                                                      Dim b = New Net.WebClient().DownloadData("http://127.0.0.1:" & pSrv.Port & ctx.Request.Url.PathAndQuery)
+                                                                      ctx.Response.OutputStream.Write(b, 0, b.Length)
+                                                                      ctx.Response.Close()
+                                                                      Threading.Interlocked.Increment(iRespuestas)
+                                                                  End Sub)
+                                     Loop
+                                 End Sub)
+        Dim oSettings = CType(GetType(cmdCopyRight).Assembly.GetType("VELROLIX.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        oSettings("sPVGISUrl") = "http://127.0.0.1:" & iPort & "/api/v5_2/"
+        Try
+            Using d As New Dialogs()
+                Dim t = Activa(h, "VELROLIX.ToolParqueSolar")
+                Dim p As IPoint = New Point
+                p.PutCoords(50, 80)
+                CType(h.App.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).SetCurrentLocation(p)
+                t.OnMouseUp(1, 0, 0, 0)
+                Dim f = Application.OpenForms.Cast(Of Form)().Single(Function(x) x.Name = "frmParqueSolar")
+                Dim g = CType(f.Controls.Find("dgvMensual", True).Single(), DataGridView)
+                Dim txt = f.Controls.Find("TextBox1", True).Single()
+                Espera(Function() txt.Text <> "")
+                ' 3 matrices (81 kWp); the user types 1 and Calcular, then 12 and Calcular before the first answer.
+                Dim dTotal3 As Double = CDbl(g.Rows(0).Cells(13).Value)
+                f.Controls.Find("txtNumMatriz", True).Single().Text = "1"
+                TestHost.Pulsa(f, "Button1")
+                f.Controls.Find("txtNumMatriz", True).Single().Text = "12"
+                TestHost.Pulsa(f, "Button1")
+                Espera(Function() iRespuestas = 3)
+                Dim tFin = Date.Now.AddSeconds(1)
+                Espera(Function() Date.Now > tFin)
+                ' The form shows 12 matrices (324 kWp, four times the production of 3), not the late answer for 1.
+                Assert.Equal("324,0", f.Controls.Find("txtPotParque", True).Single().Text)
+                Assert.InRange(CDbl(g.Rows(0).Cells(13).Value), 4 * dTotal3 - 1, 4 * dTotal3 + 1)
+            End Using
+        Finally
+            TestHost.CerrarFormularios()
+            oLento.Stop()
+            pSrv.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub J47_cmdReport_quits_Access_when_an_export_fails()
         ' A project whose arcs lack Length_3D: the general report cannot read its view and the export fails.
         Dim h = Muestra("ALTER TABLE Arcos DROP COLUMN Length_3D;")
