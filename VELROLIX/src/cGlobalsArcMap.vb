@@ -110,8 +110,8 @@ Partial Public Class cGlobalsArcMap
 
             Dim timgs As String
             If dicEjesRamales.Count > 0 Then
-                ' One buffer is reused for every branch. Any field not assigned in this pass keeps
-                ' the value written for the previous branch.
+                ' Each branch gets a fresh buffer, so no field keeps the value written for the
+                ' previous branch.
                 Dim iFBuffer2 As IFeatureBuffer = Me.oEjesMFClass.CreateFeatureBuffer
                 Dim iFCursor2 As IFeatureCursor = Me.oEjesMFClass.Insert(True) 'ATENCIÓN ESRIGEOMETRYPOLYLINE
                 For Each elem In dicEjesRamales
@@ -161,6 +161,7 @@ Partial Public Class cGlobalsArcMap
                         Dim IMAwareTramo As IMAware = pl_depu
                         IMAwareTramo.MAware = True
 
+                        iFBuffer2 = Me.oEjesMFClass.CreateFeatureBuffer
                         iFBuffer2.Shape = pl_depu
                         iFBuffer2.Value(iFBuffer2.Fields.FindField("Red")) = aRed
                         iFBuffer2.Value(iFBuffer2.Fields.FindField("IDRamal")) = nRamal

@@ -228,6 +228,17 @@ Public Class MenuJobsTests
     End Sub
 
     <Fact>
+    Public Sub Missing_Ejes_ZM_of_a_branch_without_a_table_row_take_no_values_of_the_branch_before()
+        Dim h = Host()
+        h.Execute("DELETE FROM TAB_Ramals WHERE IDRamal=2; UPDATE TAB_Ramals SET clave_obra='K1', Obra='O1', Projecte='P1' WHERE IDRamal=1")
+        Using d As New Dialogs()
+            g_oGlobalsArcGis.CreateMissingEjesZM("R1")
+        End Using
+        Assert.Equal("K1|Principal|C1|O1|P1", h.Scalar("SELECT clave_obra || '|' || Ramal || '|' || contratista || '|' || obra || '|' || projecte FROM Ejes_ZM WHERE IDRamal=1"))
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(clave_obra) + COUNT(Ramal) + COUNT(contratista) + COUNT(obra) + COUNT(projecte) FROM Ejes_ZM WHERE IDRamal=2"))
+    End Sub
+
+    <Fact>
     Public Sub J14_flag_nodes_move_to_the_end_of_their_axis_within_the_safety_limit()
         Dim h = Host()
         h.Execute(EjesZM & ";UPDATE Nodos SET FlagNode=1, idRamalGen=IDRamal WHERE IDNode IN ('N3', 'N4')")
