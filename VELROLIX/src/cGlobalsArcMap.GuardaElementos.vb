@@ -436,6 +436,7 @@ Partial Public Class cGlobalsArcMap
             pFeatureBuffer.Value(pFeatureBuffer.Fields.FindField("TIPO")) = oDesagues.Tipo
             pFeatureBuffer.Value(pFeatureBuffer.Fields.FindField("TAG")) = oDesagues.Tag
             pFeatureBuffer.Value(pFeatureBuffer.Fields.FindField("TAG_Obra")) = oDesagues.Tag_Obra
+            pFeatureBuffer.Value(pFeatureBuffer.Fields.FindField("OBS")) = oDesagues.Obs
             pFeatureBuffer.Value(pFeatureBuffer.Fields.FindField("IDArc")) = oDesagues.IDArc
             pFCursor.InsertFeature(pFeatureBuffer)
         Next

@@ -428,7 +428,7 @@ Public Class ProfileJobsTests
         Dim h As New TestHost(Sample, Terreno())
         Dim sLibro = IO.Path.Combine(IO.Path.GetDirectoryName(h.GeoPath), "Elementos.xlsx")
         EscribeLibro(sLibro, New Object() {1, "Principal", "R1", 120, "V", "", "DN80", "10", "", "", ""},
-                             New Object() {1, "Principal", "R1", 50, "D", "", "100", "10", "", "", ""})
+                             New Object() {1, "Principal", "R1", 50, "D", "Junto al camino", "100", "10", "", "", ""})
         Dim f = AbreFormulario(h)
         Try
             f.TabControl1.SelectedTab = f.TabPage7
@@ -448,6 +448,7 @@ Public Class ProfileJobsTests
         Assert.Equal(120.0, h.Scalar("SELECT X FROM Ventosas WHERE pk = 120 AND IDRamal = 1 AND DN = 'DN80'"))
         Assert.Equal(50.0, h.Scalar("SELECT X FROM Desagues WHERE pk = 50 AND IDRamal = 1"))
         Assert.InRange(CDbl(h.Scalar("SELECT Z FROM Desagues")), 92.0, 94.0)
+        Assert.Equal("Junto al camino", h.Scalar("SELECT obs FROM Desagues"))
     End Sub
 
     <Fact>
