@@ -276,6 +276,7 @@ Partial Public Class cGlobalsArcMap
                     pFeature.Value(pFeature.Fields.FindField("RED")) = aRed
                     pFeature.Value(pFeature.Fields.FindField("ID_PerfilPT")) = oEG.ID_PerfilPT
                     pFeature.Value(pFeature.Fields.FindField("TAG")) = oEG.Tag
+                    pFeature.Value(pFeature.Fields.FindField("TAG_Obra")) = oEG.Tag_Obra
                     pFeature.Value(pFeature.Fields.FindField("OBS")) = oEG.Obs
                     pFeature.Value(pFeature.Fields.FindField("IDArc")) = oEG.IDArc
                     pFeature.Value(pFeature.Fields.FindField("IDEstacion")) = oEG.IdEstacion

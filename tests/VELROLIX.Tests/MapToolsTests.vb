@@ -245,6 +245,15 @@ INSERT INTO Desagues (SHAPE, IDArc, RED, IDRamal, pk, ID_PerfilPT, X, Y) VALUES 
     End Sub
 
     <Fact>
+    Public Sub A_generic_element_saved_again_stores_its_edited_TAG_OBRA()
+        Dim h = Muestra("INSERT INTO ElementosGenericos (SHAPE, RED, IDRamal, pk, X, Y, PROP1, PROP2, Tag_Obra) VALUES ('POINT (50 0)', 'R1', 1, 50, 50, 0, 'Valvula', 'V1', '123D001');")
+        Dim lEG = New cElementosGenericos().GetListOfElements()
+        lEG(0).Tag_Obra = "123D002"
+        g_oGlobalsArcGis.saveElementosGenericos(lEG, "R1", New cTab_Ramals(g_oGlobals.sConnString).GetListOfRamlas("R1"), True)
+        Assert.Equal("123D002|1", h.Scalar("SELECT Tag_Obra || '|' || COUNT(*) FROM ElementosGenericos"))
+    End Sub
+
+    <Fact>
     Public Sub J28_Tool_MacizoV_without_a_profile_takes_Z_from_the_terrain()
         Dim h = Muestra("", MDT)
         Using d As New Dialogs()
