@@ -54,6 +54,8 @@ Partial Public Class cGlobalsArcMap
 
             Dim lEstacionesRaw As New List(Of Object)
             lEstacionesRaw.AddRange(lSecciones)
+            ' The generic elements are read for all networks; only this network's are kept.
+            lElements = lElements.FindAll(Function(w) w.Red = aRed)
             lEstacionesRaw.AddRange(lElements)
             lEstacionesRaw.AddRange(lDesagues)
             lEstacionesRaw.AddRange(lVentosas)

@@ -199,6 +199,18 @@ Public Class MenuJobsTests
         Assert.Equal("D1", h.Scalar("SELECT Tag_Obra FROM Desagues"))
     End Sub
 
+    <Fact>
+    Public Sub J12_stations_of_one_network_leave_the_generic_elements_of_another_alone()
+        Dim h = Host()
+        h.Execute("INSERT INTO Meta (nomRed) VALUES ('R2');" &
+                  "INSERT INTO ElementosGenericos (SHAPE, RED, IDRamal, pk, X, Y, PROP1) VALUES ('POINT (50 500)', 'R2', 1, 50, 50, 500, 'Valvula')")
+        Using d As New Dialogs(DialogResult.Yes, DialogResult.Yes, "20", DialogResult.Yes)
+            h.Command("VELROLIX.cmdEstacionesCrear").OnClick()
+        End Using
+        Assert.Equal("R2", h.Scalar("SELECT group_concat(RED) FROM ElementosGenericos"))
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Estaciones"))
+    End Sub
+
     Private Const EjesZM As String =
         "INSERT INTO Ejes_ZM (SHAPE, RED, IDRamal) VALUES ('MULTILINESTRING ZM ((0 0 100 0, 50 0.3 97.5 0, 100 0 95 0, 205 3 90 0))', 'R1', 1)," &
         "('MULTILINESTRING ZM ((100 0 95 0, 130 25 93 0, 100 80 92 0))', 'R1', 2)"
