@@ -216,11 +216,11 @@ Public NotInheritable Class cmd_ActualizaBD
             Dim sSOR_TAG_Original As String
             sSOR_TAG_Original = sNZ(oHidranTFeature.Value(oHidranTFeature.Fields.FindField("sor_tag")))
             Dim sNodeTom As String
-            ' The Find result is used without a check, so every row's Explotacio must have an
-            ' entry in lTomas_lin.
-            sNodeTom = oSDO.oProjecte.lTomas_lin.Find(Function(w) w.EXPLOTACIO = sExplotacio).IDNode
+            ' A row whose Explotacio has no entry in lTomas_lin (e.g. of another network) gets no
+            ' node and is reported as not found, like a row without its hydrant.
+            sNodeTom = oSDO.oProjecte.lTomas_lin.Find(Function(w) w.EXPLOTACIO = sExplotacio)?.IDNode
             Dim oHidran As cHidrantes = lListaHidrantes.Find(Function(w) w.Agrupacio = sAgrufacio)
-            If Not oHidran Is Nothing Then
+            If Not oHidran Is Nothing AndAlso Not sNodeTom Is Nothing Then
                 ' The new hydrant TAG takes the place of the prefix and the last 4 characters are
                 ' kept. For example, TAG "H12" with original "H07-T001" gives "H12T001". An
                 ' original shorter than 4 characters is kept whole.

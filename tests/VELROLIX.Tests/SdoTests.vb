@@ -172,6 +172,26 @@ Partial Public Class SdoTests
     End Sub
 
     <Fact>
+    Public Sub J34_an_SDO_outlet_the_network_does_not_list_is_reported_and_the_update_goes_on()
+        Dim oHost As New TestHost(Sample)
+        CreaBD(oHost)
+        ' An outlet of another network in the same SDO.gdb, and H1's outlet removed from the project.
+        Using c As New SqliteConnection("Data Source=" & SdoFile(oHost)), cmd = c.CreateCommand()
+            c.Open()
+            cmd.CommandText = "INSERT INTO Tomas_Lin_SDO (SHAPE, agrupacio, explotacio, red, sor_tag) VALUES ('POINT (500 500)', 'OB09-H9', 'OB09-H9-01', 'R2', 'H9T001')"
+            cmd.ExecuteNonQuery()
+        End Using
+        oHost.Execute("DELETE FROM Tomas_Lin WHERE EXPLOTACIO = 'OB01-H1-01'; UPDATE Hidrantes SET pk = 99 WHERE TAG = 'H1'")
+        Dim seen = Click(oHost, "VELROLIX.cmd_ActualizaBD")
+        Dim sSeen = String.Join(vbLf, seen)
+        Assert.True(seen.Last().Contains("Proceso Concluido"), sSeen)
+        Assert.Contains(seen, Function(s) s.Contains("Tag_obra=OB09-H9/H9T001  no encontrada"))
+        Assert.Contains(seen, Function(s) s.Contains("Tag_obra=OB01-H1/") AndAlso s.Contains("no encontrada"))
+        Assert.Equal({"H1|99"}, SdoRows(oHost, "SELECT tag_estacio, pk FROM Hidrantes_SDO").ToArray())
+        Assert.NotEmpty(SdoRows(oHost, "SELECT OBJECTID FROM TramosTuberiasLin_SDO WHERE red = 'R1'"))
+    End Sub
+
+    <Fact>
     Public Sub J35_cmdGridPublica_wizard_marks_a_branch_for_publishing_within_its_PK_range()
         Dim oHost As New TestHost(Sample)
         CreaBD(oHost)
