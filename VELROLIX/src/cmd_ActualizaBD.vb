@@ -132,10 +132,9 @@ Public NotInheritable Class cmd_ActualizaBD
                 ' FindField returns -1 for a missing field and Value(-1) raises, so every class in
                 ' the list must have these fields.
                 Dim iIdEstacion As Integer = oEstacFeature.Value(oEstacFeature.Fields.FindField(sField_ID))
-                ' TAG_OBRA and TAG are converted without sNZ, so these rows are expected to hold
-                ' values in both fields.
-                Dim sTAG_OBRA As String = oEstacFeature.Value(oEstacFeature.Fields.FindField("TAG_OBRA"))
-                Dim sTAG As String = oEstacFeature.Value(oEstacFeature.Fields.FindField("TAG"))
+                ' A null TAG_OBRA or TAG (e.g. a station not yet tagged) reads as "".
+                Dim sTAG_OBRA As String = sNZ(oEstacFeature.Value(oEstacFeature.Fields.FindField("TAG_OBRA")))
+                Dim sTAG As String = sNZ(oEstacFeature.Value(oEstacFeature.Fields.FindField("TAG")))
                 Dim oEstac As cEstaciones
                 ' The match is on the integer station id, and the first match wins. Unmatched rows
                 ' are reported and left unchanged.

@@ -192,6 +192,18 @@ Partial Public Class SdoTests
     End Sub
 
     <Fact>
+    Public Sub J34_a_station_without_works_tag_is_updated_too()
+        Dim oHost As New TestHost(Sample)
+        ' Station E02-VEN has no TAG_OBRA yet.
+        oHost.Execute("UPDATE Estaciones SET tag_obra = NULL WHERE TAG = 'E02-VEN'")
+        CreaBD(oHost)
+        oHost.Execute("UPDATE Estaciones SET pk = 30 WHERE TAG = 'E02-VEN'")
+        Dim seen = Click(oHost, "VELROLIX.cmd_ActualizaBD")
+        Assert.True(seen.Last().Contains("Proceso Concluido"), String.Join(vbLf, seen))
+        Assert.Equal({"E01-VEN|150", "E02-VEN|30"}, SdoRows(oHost, "SELECT tag, pk FROM Estaciones_SDO ORDER BY tag").ToArray())
+    End Sub
+
+    <Fact>
     Public Sub J35_cmdGridPublica_wizard_marks_a_branch_for_publishing_within_its_PK_range()
         Dim oHost As New TestHost(Sample)
         CreaBD(oHost)
