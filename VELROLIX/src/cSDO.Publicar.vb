@@ -52,8 +52,9 @@ Partial Public Class cSDO
         Next
         iSelecOpcion = 1
         If lClavesObra.Count > 1 Then
-            ' Only asked when there are several codes; with one code the choice stays 1.
-            iSelecOpcion = InputBox("Indique la clave_obra a subir: " & vbCrLf & ClaveObra, "SIGOPRAM-SDO", 1)
+            ' Only asked when there are several codes; with one code the choice stays 1. Cancel
+            ' or a text that is no number gives 0.
+            iSelecOpcion = Val(InputBox("Indique la clave_obra a subir: " & vbCrLf & ClaveObra, "SIGOPRAM-SDO", 1))
 
         End If
         ' The choice is 1-based, so 1 maps to item 0 and anything outside 1..Count stops here.
@@ -115,7 +116,7 @@ Partial Public Class cSDO
                 ' accepted.
                 sBorrarAsBuilt = "True"
             ElseIf sModo = "PPI" Then
-                cSDO_Version = InputBox("Entre version SDO. (1 o 2)", "SIGOPRAM", cSDO_Version)
+                cSDO_Version = Val(InputBox("Entre version SDO. (1 o 2)", "SIGOPRAM", cSDO_Version))
 
                 Dim oResBorra As DialogResult = MessageBox.Show("Desea BORRAR los PPIs exsitent al SDO? Se hará BORRADO LÓGICO de los PPIs existentes en la Web.", "SIGOPRAM_SDO", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If oResBorra = vbCancel Then Exit Sub

@@ -323,6 +323,24 @@ Partial Public Class SdoTests
     End Sub
 
     <Fact>
+    Public Sub J37_Cancel_or_text_in_the_works_key_or_version_prompt_does_not_crash()
+        Dim oHost As New TestHost(Sample)
+        CreaBD(oHost)
+        oHost.Execute("UPDATE Ejes_ZM SET clave_obra = 'OB02' WHERE IDRamal = 2; UPDATE TAB_Ramals SET clave_obra = 'OB02' WHERE IDRamal = 2")
+        Dim sBat = Path.Combine(Path.GetDirectoryName(oHost.GeoPath), "py", "Publicar_SDO", "PublicarSDO.bat")
+        ' Continue OK, then Cancel (or a text) in the works key prompt: the choice is refused and nothing is written.
+        For Each oAnswer As Object In {DialogResult.Cancel, "dos"}
+            Dim seen = Click(oHost, "VELROLIX.cmdPublicaSDO", DialogResult.OK, oAnswer)
+            Assert.Contains(seen, Function(s) s.Contains("Selección incorrecta"))
+            Assert.False(File.Exists(sBat))
+        Next
+        ' Works key 1, context layers No, Cancel in the version prompt: the job goes on to the next question (delete the
+        ' web PPIs No) and writes the .bat.
+        Dim sAll = String.Join(vbLf, Publica(oHost, "VELROLIX.cmdPublicaSDO", Path.Combine("Publicar_SDO", "PublicarSDO.bat"), DialogResult.OK, "1", DialogResult.No, DialogResult.Cancel, DialogResult.No))
+        Assert.Contains("SDO_UpLoad_PPI", sAll)
+    End Sub
+
+    <Fact>
     Public Sub J38_cmdPublicaSDOAsBuilt_writes_the_as_built_publishing_bat()
         Dim oHost As New TestHost(Sample)
         CreaBD(oHost)
