@@ -148,10 +148,10 @@ Partial Public Class frmPanelControl
     End Sub
 
     Private Sub Button3_Click_7(sender As Object, e As EventArgs)
-        Dim lEstaciones As New List(Of cEstaciones)
         Dim oFeatureClass As IFeatureClass = Nothing
         Dim oFeatureCursor As IFeatureCursor = Nothing
         For Each s As String In ListBox1.SelectedItems
+            Dim lEstaciones As New List(Of cEstaciones)
             ' Existing stations of this network are deleted first, so running this again rebuilds
             ' them instead of adding duplicates. Single quotes in the network name are doubled for
             ' the SQL literal.
