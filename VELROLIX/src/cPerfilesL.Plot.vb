@@ -629,7 +629,8 @@ Partial Public Class cPerfilesL
                             'Comprueba si tiene un arco de acometida conectado, si es así, lo pone en el perfil
                             For Each oArcFill As cArcos In oNode.lArcsFills
                                 ' An E arc is tagged HID and labelled with the AGRUPACIO of the
-                                ' parcel whose ID_Arqueta equals the arc's end node.
+                                ' parcel whose ID_Arqueta equals the arc's end node, or
+                                ' with an empty label when no parcel has it.
                                 If oArcFill.TIPUS = "E" Then
                                     tiposFill.Add("HID")
                                     Dim oParcelasPKArbit As cParcelas = oProjecte.lParceles.Find(Function(w As cParcelas) w.ID_Arqueta = oArcFill.NFIN)
@@ -637,6 +638,7 @@ Partial Public Class cPerfilesL
                                         labelsFill.Add(oParcelasPKArbit.AGRUPACIO)
                                     Else
                                         MsgBox("Incoherencia en la base de datos!" & vbCrLf & "Acometida IDArc = " & oArcFill.IDArc & ". Existe nodo HID con IDNode = " & oArcFill.NFIN & " y no existen parcelas con ID_Arqueta similar", MsgBoxStyle.Exclamation, "SIGOPRAM")
+                                        labelsFill.Add("")
                                     End If
                                 ElseIf oArcFill.TIPUS = "R" And Not oArcFill.iRamalId = oNode.idRamal Then ' RAMAL QUE EMPIEZA o TERMINA en este ramal
                                     tiposFill.Add("DER")

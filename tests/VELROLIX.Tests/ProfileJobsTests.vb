@@ -100,6 +100,30 @@ Public Class ProfileJobsTests
     End Sub
 
     <Fact>
+    Public Sub J04_a_model_node_whose_service_connection_reaches_no_plot_is_drawn_with_its_other_connections()
+        ' Node 2 also feeds hydrant 5 by a service connection (arc E) that no plot has as its outlet.
+        Dim h As New TestHost(Sample & "UPDATE Nodos SET TIPUS = 'NOD' WHERE IDNode = '2';" &
+            "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z) VALUES ('POINT ZM (100 -20 100 NaN)', '5', 'HID', 'R1', 100, -20, 100);" &
+            "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, TUB_MATERIAL, DN) VALUES ('MULTILINESTRING ZM ((100 0 100 0, 100 -20 100 20))', '4', '2', '5', 'E', 'R1', 'PE200', 200);", Terreno())
+        Using d As New Dialogs()
+            Dim f = AbreFormulario(h)
+            Try
+                f.lstRamales.ClearSelected()
+                f.lstRamales.SetSelected(0, True)
+                f.chkUbicaNodos.Checked = True
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                Assert.Single(d.Seen)
+                Assert.Contains("no existen parcelas", d.Seen(0))
+            Finally
+                Cierra(f)
+            End Try
+        End Using
+        ' The node, the branch leaving it and the hydrant (without a plot name) are drawn, and so is the data strip.
+        Assert.Equal("DER:Norte;HID:;NOD:", h.Scalar("SELECT group_concat(TIPO || ':' || label, ';') FROM (SELECT TIPO, label FROM Perfiles_PT WHERE Layer = 'Nodos' ORDER BY TIPO)"))
+        Assert.True(CLng(h.Scalar("SELECT COUNT(*) FROM Perfiles_Lin WHERE Layer = 'Box_Depth'")) > 0)
+    End Sub
+
+    <Fact>
     Public Sub J05_puts_air_valves_at_the_high_points_and_drains_at_the_low_points()
         Dim h As New TestHost(Sample, Terreno())
         Using d As New Dialogs()
