@@ -408,9 +408,9 @@ Partial Public Class cPerfilesL
                 Dim z_ As Double = lTuberiaPoint.Z
                 Dim oArco_ As cArcos = oProjecte.GetArco2(lTuberiaPoint.IDArc)
                 Dim oTAB_SeccionesTipo As cTab_SeccionesTipo
-                ' A section id missing from lTipo leaves the bed depth at 0, so the label is then
-                ' the bare pipe Z.
-                If lTipo.TryGetValue(oArco_.ID_Seccion, oTAB_SeccionesTipo) Then
+                ' An arc not found, or a section id missing from lTipo, leaves the bed depth at 0,
+                ' so the label is then the bare pipe Z.
+                If oArco_ IsNot Nothing AndAlso lTipo.TryGetValue(oArco_.ID_Seccion, oTAB_SeccionesTipo) Then
                     labeltxt = oTAB_SeccionesTipo.BaseCama
                 End If
                 ' Trench base is pipe Z minus BaseCama. For example, 102.35 - 0.15 gives 102.20.
@@ -485,7 +485,7 @@ Partial Public Class cPerfilesL
                 Dim dBaseCama As Double = 0
                 Dim oArco As cArcos = oProjecte.GetArco2(lTuberiaPoint.IDArc)
                 Dim oTAB_SeccionesTipo As cTab_SeccionesTipo
-                If lTipo.TryGetValue(oArco.ID_Seccion, oTAB_SeccionesTipo) Then
+                If oArco IsNot Nothing AndAlso lTipo.TryGetValue(oArco.ID_Seccion, oTAB_SeccionesTipo) Then
                     dBaseCama = oTAB_SeccionesTipo.BaseCama
                 End If
 
