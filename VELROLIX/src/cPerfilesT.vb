@@ -361,7 +361,7 @@ Public Class cPerfilesT
             oCamadaTUB.SExcavacion = pArea.Area
             oCamadaTUB.SRelleno = 0
             oCamadaTUB.pGeometry = aGeometria
-            oCamadaTUB.H = lSobreAnchoBaseX2 / 1000
+            oCamadaTUB.H = lSobreAnchoBaseX2
             ' Absolute levels: the bottom is at ZBaseZanja + BaseCama and the top one diameter
             ' higher, 100.1 and 100.5 for the example above.
             oCamadaTUB.ZMin = ZBaseZanja + Me.oSecTipo.BaseCama

@@ -468,6 +468,8 @@ Public Class MenuJobsTests
         ' The terrain falls 5 % westwards: across branch 2 (northwards along x 100).
         Dim h = ConPerfiles("ncols 121" & vbLf & "nrows 81" & vbLf & "xllcorner -51.25" & vbLf & "yllcorner -51.25" & vbLf & "cellsize 2.5" & vbLf & "NODATA_value -9999" & vbLf &
                             String.Join(vbLf, Enumerable.Repeat(String.Join(" ", Enumerable.Range(0, 121).Select(Function(c) (100 + 0.05 * (-50 + c * 2.5)).ToString(Globalization.CultureInfo.InvariantCulture))), 81)))
+        ' The pipe catalogue gives PE200 its outer diameter.
+        h.Execute("UPDATE TAB_TUBERIAS SET Dext = 200")
         Try
             Using d As New Dialogs()
                 h.Command("VELROLIX.cmdPerfilesTrans").OnClick()
@@ -489,6 +491,9 @@ Public Class MenuJobsTests
                     f.Height += 200
                     Application.DoEvents()
                     Assert.True(pb.Parent.ClientRectangle.Contains(pb.Bounds))
+                    ' The pipe layer of a section is as high as the pipe's outer diameter (200 mm).
+                    Dim oSeccion = CType(lst.SelectedItem, cPerfilesL).CalculaPerfilTransversal(New cTab_SeccionesTipo().GetListOfSeccionesTipo(True), 50, False, True, 1)
+                    Assert.Equal(0.2, oSeccion.oSecTipo.lCamadas.Single(Function(c) c.Nom = "Pipe").H, 6)
                 Finally
                     f.Close()
                 End Try
