@@ -34,7 +34,7 @@ Partial Public Class cGlobalsArcMap
         Dim lSecciones As List(Of cSeccionament) = clsSec.GetListOfSeccionaments(aRed)
 
         Dim clsElm As New cElementosGenericos
-        Dim lElements As List(Of cElementosGenericos) = clsElm.GetListOfElements()
+        Dim lElements As List(Of cElementosGenericos) = clsElm.GetListOfElements().FindAll(Function(w) w.Red = aRed)
 
 
         Dim clsDes As New cDesagues(oGlobals.sGeoPath)
@@ -54,8 +54,6 @@ Partial Public Class cGlobalsArcMap
 
             Dim lEstacionesRaw As New List(Of Object)
             lEstacionesRaw.AddRange(lSecciones)
-            ' The generic elements are read for all networks; only this network's are kept.
-            lElements = lElements.FindAll(Function(w) w.Red = aRed)
             lEstacionesRaw.AddRange(lElements)
             lEstacionesRaw.AddRange(lDesagues)
             lEstacionesRaw.AddRange(lVentosas)

@@ -162,7 +162,7 @@ Partial Public Class frmPanelControl
             Dim oSeccionament As New cSeccionament
             Dim lSeccionaments As List(Of cSeccionament) = oSeccionament.GetListOfSeccionaments(s)
             Dim oElementoGenerico As New cElementosGenericos
-            Dim lElementosGenericos As List(Of cElementosGenericos) = oElementoGenerico.GetListOfElements()
+            Dim lElementosGenericos As List(Of cElementosGenericos) = oElementoGenerico.GetListOfElements().FindAll(Function(w) w.Red = s)
             Dim oDesague As New cDesagues(g_oGlobals.sGeoPath)
             Dim lDesagues As List(Of cDesagues) = oDesague.GetListOfDesagues(s)
             Dim oVentosas As New cVentosas(g_oGlobals.sGeoPath)

@@ -133,7 +133,7 @@ Partial Public Class frmVentosasDesagues
                         VentosasList.AddRange(oVentosas.GetListOfVentosas(m_aRed))
                         DesaguesList.AddRange(oDesagues.GetListOfDesagues(m_aRed))
                         MacizosVList = oMacizosV.GetListOfMacizosV(m_aRed)
-                        ElementoGenericoList.AddRange(oElementosGenericos.GetListOfElements())
+                        ElementoGenericoList.AddRange(oElementosGenericos.GetListOfElements().FindAll(Function(w) w.Red = m_aRed))
                     End If
 
                 End If
@@ -141,7 +141,7 @@ Partial Public Class frmVentosasDesagues
                 VentosasList = oVentosas.GetListOfVentosas(m_aRed)
                 DesaguesList = oDesagues.GetListOfDesagues(m_aRed)
                 MacizosVList = oMacizosV.GetListOfMacizosV(m_aRed)
-                ElementoGenericoList = oElementosGenericos.GetListOfElements()
+                ElementoGenericoList = oElementosGenericos.GetListOfElements().FindAll(Function(w) w.Red = m_aRed)
             End If
             ' Five steps per branch, matching the five increments in the loop. A skipped branch
             ' adds fewer, so the maximum is never passed.

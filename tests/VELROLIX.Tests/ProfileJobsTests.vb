@@ -197,9 +197,10 @@ Public Class ProfileJobsTests
     End Sub
 
     <Fact>
-    Public Sub J04_keeps_each_sectioning_valve_on_its_own_branch()
+    Public Sub J04_keeps_each_sectioning_valve_and_generic_element_on_its_own_branch_and_network()
         Dim h As New TestHost(Sample & "INSERT INTO Seccionamientos (SHAPE, IDRamal, pk, IDArc, X, Y, Z, RED) VALUES " &
-                              "('POINT (60 0)', 1, 60, '1', 60, 0, 97, 'R1'), ('POINT (100 50)', 2, 50, '3', 100, 50, 99, 'R1');", Terreno())
+                              "('POINT (60 0)', 1, 60, '1', 60, 0, 97, 'R1'), ('POINT (100 50)', 2, 50, '3', 100, 50, 99, 'R1');" &
+                              "INSERT INTO ElementosGenericos (SHAPE, IDRamal, pk, IDArc, RED) VALUES ('POINT (30 -40)', 1, 30, '11', 'R2');", Terreno())
         Using d As New Dialogs()
             Dim f = AbreFormulario(h)
             Try
@@ -210,6 +211,8 @@ Public Class ProfileJobsTests
             End Try
         End Using
         Assert.Equal("1 60.0|2 50.0", h.Scalar("SELECT group_concat(IDRamal || ' ' || pk, '|') FROM (SELECT IDRamal, pk FROM Seccionamientos ORDER BY OBJECTID)"))
+        ' A generic element of another network on a branch 1 stays that network's, once.
+        Assert.Equal("R2", h.Scalar("SELECT group_concat(RED) FROM ElementosGenericos"))
     End Sub
 
     <Fact>
