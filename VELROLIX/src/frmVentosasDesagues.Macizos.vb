@@ -67,13 +67,14 @@ Partial Public Class frmVentosasDesagues
 
             ' This loop covers the blocks of the selected branches, whose slopes were computed
             ' above. The tables must be loaded before it runs.
-            For Each oMac As cMacizosV In bListTotalAdd.FindAll(Function(F) lstRamales.SelectedItems.Cast(Of cTab_Ramals).Any(Function(R) R.IDRamal = F.IDRamal))
+            Dim lRamalesSel As List(Of cTab_Ramals) = lstRamales.SelectedItems.Cast(Of cTab_Ramals).ToList
+            For Each oMac As cMacizosV In bListTotalAdd.FindAll(Function(F) lRamalesSel.Exists(Function(R) R.IDRamal = F.IDRamal))
                 oMac.DimensionaMacizoV(m_oProjecte.lArcos, m_oProjecte.lTab_Tuberias, m_oProjecte.lTab_Macizos, dDensidadTerreno, dCoeficienteSeguridad, dMargenPresion, iTipoTub)
             Next
 
 
             ' Only the selected branches are saved; the blocks of the others keep their stored values.
-            g_oGlobalsArcGis.SaveMacizosV(bListTotalAdd, m_oProjecte.sRED, lstRamales.SelectedItems.Cast(Of cTab_Ramals).ToList, True)
+            g_oGlobalsArcGis.SaveMacizosV(bListTotalAdd, m_oProjecte.sRED, lRamalesSel, True)
             MsgBox("Dimensionamiento de macizos verticales concluido", MsgBoxStyle.Information, "SIGOPRAM")
 
         Catch ex As Exception
