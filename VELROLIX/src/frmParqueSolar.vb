@@ -133,6 +133,9 @@ Public Class frmParqueSolar
         bForHasCompletelyLoaded = True
     End Sub
     Public Sub CalculaTodo(PtCentro As IPoint)
+        ' A box left empty or holding an unfinished number ("-") is not calculated, as with the wheel:
+        ' the form waits for a number instead of failing in the conversions below.
+        If Not {txtNumPlacasPorCadena, txtNumCadenas, txtNumMatriz, txtDisPlacas, txtPasillo, txtH, txtL, txtPeak, txtLoss, txtAngle, txtAspect, txtPMin, txtEfMotor, txtQMax}.All(Function(t) IsNumeric(t.Text)) Then Exit Sub
         ' Order matters: this fills txtdMin, txtHPlanta, txtLTot and txtHTot, which the next call
         ' reads into cParqueSolar and DibujarParqueSolar then uses.
         CalculaDimensionesPlataSolar()
@@ -201,7 +204,7 @@ Public Class frmParqueSolar
         Dim sep = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
 
         ' Control keys, digits, the culture's decimal separator and a minus sign at any position
-        ' pass. Final validity is only checked when CDbl parses the text.
+        ' pass. Final validity is checked when CalculaTodo reads the boxes.
         If Not Char.IsControl(e.KeyChar) AndAlso Not Char.IsDigit(e.KeyChar) AndAlso e.KeyChar.ToString() <> sep AndAlso e.KeyChar <> "-"c Then
             e.Handled = True
         End If

@@ -203,6 +203,15 @@ INSERT INTO TAB_Dotaciones (ID_HID, M1, M2, M3, M4, M5, M6, M7, M8, M9, M10, M11
                 Assert.Equal({10.0, 30.0}, {CDbl(g.Rows(4).Cells(7).Value), CDbl(g.Rows(5).Cells(7).Value)})
                 Dim sRatio = f.Controls.Find("lblRatio", True).Single().Text
                 CType(f.Controls.Find("Button2", True).Single(), Button).PerformClick()
+                ' A box emptied or holding a lone minus sign, typed with the live recalculation on (the form opened
+                ' alone) or off (opened by the tool) and then "Calcular": no error, the calculation waits for a number.
+                Dim txtH = f.Controls.Find("txtH", True).Single()
+                For Each bVivo In {True, False}
+                    CType(f, frmParqueSolar).bForHasCompletelyLoaded = bVivo
+                    txtH.Text = ""
+                    txtH.Text = "-"
+                    CType(f.Controls.Find("Button1", True).Single(), Button).PerformClick()
+                Next
                 f.Close()
                 ' The ratio the form shows is stored.
                 Assert.Equal(CDbl(sRatio), CDbl(h.Scalar("SELECT ratio FROM ParqueSolar")), 6)
