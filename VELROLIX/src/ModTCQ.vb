@@ -271,12 +271,12 @@ Module ModTCQ
                 End Try
 
                 ' The drop has already run, so if the view cannot be created, for instance because
-                ' consultaSQL is Nothing, the object is left absent. That failure is not passed to
-                ' the caller.
+                ' consultaSQL is Nothing, the object is left absent. That failure is shown below.
                 Dim command As New OdbcCommand(nuevaConsulta, connection)
                 command.ExecuteNonQuery()           'ejecuta la consulta
 
             Catch ex As Exception
+                MessageBox.Show("Error al crear la vista " & nombreVista & ": " & ex.Message)
             Finally
                 ' cierra la conexión con la base de datos
                 connection.Close()
