@@ -408,7 +408,8 @@ Partial Public Class cSDO
                 oFBuffer.Value(GetFieldIndexOrThrow(diccCampos, "contratista", "")) = eje.contratista
                 oFBuffer.Value(GetFieldIndexOrThrow(diccCampos, "projecte", "")) = eje.projecte
                 oFBuffer.Value(GetFieldIndexOrThrow(diccCampos, "obra", "")) = eje.obra
-                oFBuffer.Value(GetFieldIndexOrThrow(diccCampos, "executat", "")) = eje.obra
+                ' As for pipe sections and stations: "SI" for an obra "SI" in any case, else "NO".
+                oFBuffer.Value(GetFieldIndexOrThrow(diccCampos, "executat", "")) = If(eje.obra = "SI", "SI", "NO")
                 ' The global key joins the three values with "_". For example, clave_obra "A12",
                 ' red "2" and IDRamal 35 give "A12_2_35". The key cannot be split back apart
                 ' reliably if clave_obra or red itself contains "_".

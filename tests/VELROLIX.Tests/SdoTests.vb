@@ -107,15 +107,17 @@ Partial Public Class SdoTests
         oHost.Execute("INSERT INTO Parcelas (SHAPE, ID_PAR, AGRUPACIO, Explotacio, ID_ARQUETA, AREA_NETA, RED, SDO_Contratistas) VALUES " &
                       "('POLYGON ((200 0, 240 0, 240 40, 200 40, 200 0))', 'P1', 'OB01-H1', 'OB01-H1-01', 'N5', 1600, 'R1', 'CONTR1');" &
                       "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFIN, TIPUS, RED, DN, TUB_MATERIAL) VALUES " &
-                      "('LINESTRING ZM (200 0 100 200, 205 5 100 207)', '4', 'N3', 'N5', 'T', 'R1', 32, '32_PE(PE-10)')")
+                      "('LINESTRING ZM (200 0 100 200, 205 5 100 207)', '4', 'N3', 'N5', 'T', 'R1', 32, '32_PE(PE-10)');" &
+                      "UPDATE Ejes_ZM SET obra = 'si' WHERE IDRamal = 1")
         Dim seen = CreaBD(oHost)
         Dim sSeen = String.Join(vbLf, seen)
         Assert.True(File.Exists(SdoFile(oHost)), sSeen)
         Assert.Equal({"OB01-H1|1600"}, SdoRows(oHost, "SELECT agrupacion, area_neta FROM Parcelas_SDO").ToArray())
         Assert.Equal({"OB01-H1-01"}, SdoRows(oHost, "SELECT explotacio FROM Terciarias_SDO").ToArray())
         Assert.Contains(seen, Function(s) s.Contains("Base de datos creada"))
-        ' Only branch 1 has a 4-character works key: its axis, its hydrant H1 (with its outlet) and its station.
-        Assert.Equal({"1|OB01|SI|CONTR1"}, SdoRows(oHost, "SELECT idramal, clave_obra, projecte, contratista FROM Ejes_ZM_SDO").ToArray())
+        ' Only branch 1 has a 4-character works key: its axis (obra "si": executed), its hydrant H1 (with its outlet)
+        ' and its station.
+        Assert.Equal({"1|OB01|SI|CONTR1|SI"}, SdoRows(oHost, "SELECT idramal, clave_obra, projecte, contratista, executat FROM Ejes_ZM_SDO").ToArray())
         Assert.True({"H1|OB01-H1|1|OB01"}.SequenceEqual(SdoRows(oHost, "SELECT tag_estacio, tag_obra, idramal, clave_obra FROM Hidrantes_SDO")), sSeen)
         ' Every station of the network goes in; one on a branch without a works key gets none.
         Assert.Equal({"E01-VEN|OB01-E1|OB01", "E02-VEN|OB02-E2|"}, SdoRows(oHost, "SELECT tag, tag_obra, clave_obra FROM Estaciones_SDO ORDER BY tag").ToArray())
