@@ -238,10 +238,11 @@ Public Class cMacizosV
         ' This picks the steeper of the two side slopes.
         Dim m As Double = If(Math.Abs(m1) > Math.Abs(m2), Math.Abs(m1), Math.Abs(m2))
         Dim area As Double = Math.PI * (oArcoMacizo.TUB_DInt / 1000) ^ 2 / 4
-        ' When TipoP = 1, the arc's static pressure is used. Otherwise the catalogue maximum
-        ' pressure for the pipe material is used.
+        ' When TipoP = 1, the arc's static pressure plus the margin MargeP (both in m) is used.
+        ' Otherwise the catalogue maximum pressure for the pipe material is used, a limit that
+        ' takes no margin.
         If TipoP = 1 Then
-            pmax = oArcoMacizo.TUB_PEstatica
+            pmax = oArcoMacizo.TUB_PEstatica + MargeP
         Else
             Dim Tuberia As cTuberias = lTab_Tuberias.Find(Function(w As cTuberias) w.Referencia = oArcoMacizo.TUB_Material)
             If Tuberia Is Nothing Then
@@ -250,10 +251,11 @@ Public Class cMacizosV
             End If
             pmax = Tuberia.PMaxima
         End If
-        ' Thrust at a bend deflecting by θ = atan(m) is 2·p·A·sin(θ/2). For example, m = 1
-        ' gives θ = 45° and sin(22.5°) ≈ 0.383. With TUB_DInt = 200 mm, A ≈ 0.0314 m², so
-        ' fuerza ≈ 0.024·pmax.
-        Dim fuerza As Double = 2 * pmax * area * Math.Sin(Math.Atan(m) / 2)
+        ' Thrust at a bend deflecting by θ = atan(m) is 2·p·A·sin(θ/2), times the safety
+        ' coefficient. For example, m = 1 gives θ = 45° and sin(22.5°) ≈ 0.383. With
+        ' TUB_DInt = 200 mm, A ≈ 0.0314 m², so fuerza ≈ 0.024·pmax·coefSegur (0.036·pmax
+        ' with the default 1.5).
+        Dim fuerza As Double = 2 * pmax * area * Math.Sin(Math.Atan(m) / 2) * coefSegur
         ' The volume is the force divided by the concrete density, which defaults to 2.3.
         Dim volumen As Double = fuerza / densidadHormigon
         ' This takes the first table row whose VolMin..VolMax range contains the volume, so
