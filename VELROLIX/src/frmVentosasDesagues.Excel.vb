@@ -365,15 +365,15 @@ Partial Public Class frmVentosasDesagues
             'Just assign tab values !!!!
             Dim oTabDes As New cTab_Desagues
             Dim oLTabDesagues = oTabDes.GetListOfTab_Desagues()
-            ' Every drain returned by GetListOfDesagues is sized, not only those on the selected
-            ' branches.
-            For Each oDesague As cDesagues In lD
+            ' Only the drains on the selected branches are sized.
+            Dim lRamalesSel As List(Of cTab_Ramals) = lstRamales.SelectedItems.Cast(Of cTab_Ramals).ToList
+            For Each oDesague As cDesagues In lD.FindAll(Function(F) lRamalesSel.Exists(Function(R) R.IDRamal = F.IDRamal))
                 oDesague.DimensionaDesague(m_oProjecte.lArcos, oLTabDesagues)
             Next
 
-            ' Saving comes after the loop so that all drains are written with their new sizes in
-            ' one call.
-            g_oGlobalsArcGis.SaveDesagues(lD, m_oProjecte.sRED, m_lTabRamals, True)
+            ' Saving comes after the loop so that the sized drains are written with their new sizes
+            ' in one call; the drains of the other branches keep their stored values.
+            g_oGlobalsArcGis.SaveDesagues(lD, m_oProjecte.sRED, lRamalesSel, True)
 
             MsgBox("Dimensionamiento de desagües concluido", MsgBoxStyle.Information, "SIGOPRAM")
 
