@@ -233,25 +233,26 @@ Public Class ProfileJobsTests
     End Sub
 
     <Fact>
-    Public Sub J07_sizes_only_the_drains_of_the_chosen_network()
-        ' A second network R2 with a branch 1 and a drain of its own.
+    Public Sub J07_sizes_only_the_drains_of_the_chosen_network_and_selected_branches()
+        ' A second network R2 with a branch 1 and a drain of its own; a drain on R1's branch 2, left unselected.
         Dim h As New TestHost(Sample & "UPDATE Arcos SET PN = 10; INSERT INTO Tab_Desagues (ID, DN, Tub_DintMin, Tub_DintMax) VALUES (1, 50, 0, 150), (2, 80, 150, 300);" &
             "INSERT INTO Meta (nomRed) VALUES ('R2');" &
             "INSERT INTO Nodos (SHAPE, IDNode, TIPUS, RED, X, Y, Z, IDRamal, FlagNode, idRamalGen, pk, TIPUS_RED) VALUES " &
             "('POINT ZM (0 -40 100 NaN)', '11', 'RES', 'R2', 0, -40, 100, 1, 0, -1, 0, 'R2'), ('POINT ZM (100 -40 100 NaN)', '12', 'TOM', 'R2', 100, -40, 100, 1, 1, 1, 100, '');" &
             "INSERT INTO Arcos (SHAPE, IDArc, NINI, NFin, TIPUS, RED, IDRamal, TUB_MATERIAL, DN, PN) VALUES ('MULTILINESTRING ZM ((0 -40 100 0, 100 -40 100 100))', '11', '11', '12', 'R', 'R2', 1, 'PE200', 200, 10);" &
             "INSERT INTO TAB_Ramals (Red, IDRamal, Ramal, pkini) VALUES ('R2', 1, 'Sur', 0);" &
-            "INSERT INTO Desagues (SHAPE, IDRamal, pk, IDArc, X, Y, Z, RED) VALUES ('POINT (50 0)', 1, 50, '1', 50, 0, 93, 'R1'), ('POINT (30 -40)', 1, 30, '11', 30, -40, 98, 'R2');", Terreno())
+            "INSERT INTO Desagues (SHAPE, IDRamal, pk, IDArc, X, Y, Z, RED) VALUES ('POINT (50 0)', 1, 50, '1', 50, 0, 93, 'R1'), ('POINT (30 -40)', 1, 30, '11', 30, -40, 98, 'R2'), ('POINT (100 50)', 2, 50, '3', 100, 50, 101, 'R1');", Terreno())
         Using d As New Dialogs()
             Dim f = AbreFormulario(h)
             Try
+                f.lstRamales.SetSelected(f.lstRamales.Items.Cast(Of cTab_Ramals)().ToList().FindIndex(Function(r) r.IDRamal = 2), False)
                 Pulsa(f, f.TabPage3, f.Button2)
                 Assert.Equal({"SIGOPRAM: Dimensionamiento de desagües concluido"}, d.Seen)
             Finally
                 Cierra(f)
             End Try
         End Using
-        Assert.Equal("R1 50.0 80.0|R2 30.0 -", h.Scalar("SELECT group_concat(RED || ' ' || pk || ' ' || ifnull(DN, '-'), '|') FROM (SELECT * FROM Desagues ORDER BY OBJECTID)"))
+        Assert.Equal("R1 50.0 80.0|R2 30.0 -|R1 50.0 -", h.Scalar("SELECT group_concat(RED || ' ' || pk || ' ' || ifnull(DN, '-'), '|') FROM (SELECT * FROM Desagues ORDER BY OBJECTID)"))
     End Sub
 
     <Fact>
@@ -269,11 +270,13 @@ Public Class ProfileJobsTests
                 Cierra(f)
             End Try
         End Using
-        ' Volume = thrust 2·P·A·sin(θ/2) (θ the steeper grade's angle) over the density, and the type of its catalogue row.
+        ' Volume = thrust 2·P·A·sin(θ/2) (θ the steeper grade's angle, P the static 60 m plus the 40 m margin) times the
+        ' safety coefficient 1.5 over the density, and the type of its catalogue row.
         Dim dVol = CDbl(h.Scalar("SELECT Vol FROM MacizosV"))
         Dim dMax = CDbl(h.Scalar("SELECT mMax FROM MacizosV"))
         Assert.True(dMax > 0.01)
-        Assert.Equal(2 * 60 * Math.PI * 0.176 ^ 2 / 4 * Math.Sin(Math.Atan(dMax) / 2) / 2.3, dVol, 6)
+        Assert.Equal(100.0, CDbl(h.Scalar("SELECT P FROM MacizosV")))
+        Assert.Equal(2 * 100 * Math.PI * 0.176 ^ 2 / 4 * Math.Sin(Math.Atan(dMax) / 2) * 1.5 / 2.3, dVol, 6)
         Assert.Equal(h.Scalar("SELECT Tipo FROM Tab_Macizos WHERE VolMin <= " & dVol.ToString(CultureInfo.InvariantCulture) & " AND VolMax >= " & dVol.ToString(CultureInfo.InvariantCulture)),
                      h.Scalar("SELECT TipoMacizo FROM MacizosV"))
     End Sub
