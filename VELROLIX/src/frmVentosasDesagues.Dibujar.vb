@@ -75,7 +75,10 @@ Partial Public Class frmVentosasDesagues
                 If sOpT = 2 Or sOpT = 3 Or sOpT = 4 Then
                     ' The tolerance is entered in centimetres and used in metres, so 10 becomes
                     ' 0.10. It stays 0 for options that do not ask for it.
-                    dToleranciaZVel = InputBox("Tolerancia clave superior (cm)", "SIGOPRAM", 10)
+                    Dim sTolerancia As String = InputBox("Tolerancia clave superior (cm)", "SIGOPRAM", 10)
+                    ' Cancel gives an empty string here too, and stops the drawing.
+                    If sTolerancia = "" Then Exit Sub
+                    dToleranciaZVel = sTolerancia
                     dToleranciaZVel /= 100
                 End If
             End If

@@ -100,6 +100,23 @@ Public Class ProfileJobsTests
     End Sub
 
     <Fact>
+    Public Sub J04_cancelling_the_crown_tolerance_prompt_stops_the_drawing()
+        Dim h As New TestHost(Sample, Terreno())
+        ' "Encaje SI": the warning (OK), trace option 2, then Cancel on its tolerance.
+        Using d As New Dialogs(DialogResult.OK, "2", DialogResult.Cancel)
+            Dim f = AbreFormulario(h)
+            Try
+                f.optEncajaSI.Checked = True
+                Pulsa(f, f.TabPage7, f.cmdOK)
+                Assert.Equal(3, d.Seen.Count)
+            Finally
+                Cierra(f)
+            End Try
+        End Using
+        Assert.Equal(0L, h.Scalar("SELECT COUNT(*) FROM Perfiles_Lin"))
+    End Sub
+
+    <Fact>
     Public Sub J04_a_model_node_whose_service_connection_reaches_no_plot_is_drawn_with_its_other_connections()
         ' Node 2 also feeds hydrant 5 by a service connection (arc E) that no plot has as its outlet.
         Dim h As New TestHost(Sample & "UPDATE Nodos SET TIPUS = 'NOD' WHERE IDNode = '2';" &
