@@ -593,10 +593,10 @@ Partial Public Class cPerfilesL
                 End If
             Next
             ' This list can be empty even when ticks were drawn, since skipped ticks add nothing.
-            ' In that case these calls throw into the Catch.
-            Dim avgScalCub = lMinE.Average()
-            Dim minECub = lMinE.Min()
-            Dim maxECub = lMinE.Max()
+            ' In that case these statistics are 0.
+            Dim avgScalCub = lMinE.DefaultIfEmpty().Average()
+            Dim minECub = lMinE.DefaultIfEmpty().Min()
+            Dim maxECub = lMinE.DefaultIfEmpty().Max()
 
 
             ' Writes the buffered inserts of every band. On the exception path it never runs.

@@ -117,6 +117,21 @@ Public Class ProfileJobsTests
     End Sub
 
     <Fact>
+    Public Sub J04_a_sheet_whose_pipe_has_no_height_keeps_its_data_strip()
+        ' The pipe line holds only the no-data height -9999: no cover value, the other bands are still stored.
+        Dim h As New TestHost(Sample)
+        Dim lAV = Enumerable.Range(0, 3).Select(Function(i) New cArcosVertices With {.pkIn = i * 50, .Z = -9999, .IDArc = "1", .iRamal = 1}).ToList()
+        Dim oPerfil As New cPerfilesL(New cProjecte(g_oGlobals.sConnString, "R1", g_oGlobals)) With {.oGAM = g_oGlobalsArcGis, .RamalID = 1, .Red = "R1", .lTuberiaAV = lAV}
+        Using d As New Dialogs()
+            GetType(cPerfilesL).GetMethod("DibujaGuitarra", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                Invoke(oPerfil, New Object() {lAV, 0.0, 1, 0, 0.0, 0.0, 0.0, 100.0, 0.0, 100.0, 20})
+            Assert.Empty(d.Seen)
+        End Using
+        ' Terrain and cover ticks every 20 m over 0..100 m, and one more at the end.
+        Assert.Equal("7 7", h.Scalar("SELECT SUM(Layer = 'Box_MDT') || ' ' || SUM(Layer = 'Box_PipeCover') FROM Perfiles_Lin"))
+    End Sub
+
+    <Fact>
     Public Sub J04_a_model_node_whose_service_connection_reaches_no_plot_is_drawn_with_its_other_connections()
         ' Node 2 also feeds hydrant 5 by a service connection (arc E) that no plot has as its outlet.
         Dim h As New TestHost(Sample & "UPDATE Nodos SET TIPUS = 'NOD' WHERE IDNode = '2';" &
