@@ -120,7 +120,9 @@ Partial Public Class cGlobalsArcMap
                         lEstacioID = lEstacionesRaw.FindAll(Function(w) w.tag_obra = currEstacio.tag_obra)
                         lEstacioID.ForEach(Sub(w) w.idestacion = MaxEstacionID)
                     Else
-                        lEstacioID = lEstacionesRaw.FindAll(Function(w) w.tag_obra = currEstacio.tag_obra)
+                        ' Equipment without a tag joins only the untagged equipment not yet in a station
+                        ' within radioBusqueda of it, as in Distancia mode.
+                        lEstacioID = lEstacionesRaw.FindAll(Function(w) w.idEstacion <= 0 AndAlso w.tag_obra = currEstacio.tag_obra AndAlso Math.Sqrt((w.X - currEstacio.X) ^ 2 + (w.Y - currEstacio.Y) ^ 2) <= radioBusqueda)
                         lEstacioID.ForEach(Sub(w) w.idestacion = MaxEstacionID)
                         lEstacioID.Add(currEstacio)
                     End If

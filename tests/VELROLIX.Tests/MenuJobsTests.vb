@@ -200,6 +200,18 @@ Public Class MenuJobsTests
     End Sub
 
     <Fact>
+    Public Sub J12_by_TAG_untagged_equipment_shares_a_station_only_at_the_same_spot()
+        Dim h = Host()
+        h.Execute("INSERT INTO Ventosas (SHAPE, ID, RED, IDRamal, pk, X, Y, Tag_Obra) VALUES ('POINT ZM (50 0 0 0)', 1, 'R1', 1, 50, 50, 0, ''), ('POINT ZM (100 45 0 0)', 2, 'R1', 2, 45, 100, 45, NULL);" &
+                  "INSERT INTO Desagues (SHAPE, ID, RED, IDRamal, pk, X, Y) VALUES ('POINT ZM (50 0 0 0)', 1, 'R1', 1, 50, 50, 0)")
+        Using d As New Dialogs(DialogResult.No, DialogResult.No)
+            h.Command("VELROLIX.cmdEstacionesCrear").OnClick()
+        End Using
+        ' The drain and the air valve at the same point make one station, the other air valve its own; each counted once.
+        Assert.Equal("1:2;2:1", h.Scalar("SELECT group_concat(IDRamal || ':' || NEquips, ';') FROM (SELECT * FROM Estaciones ORDER BY IDRamal)"))
+    End Sub
+
+    <Fact>
     Public Sub J12_stations_of_one_network_leave_the_generic_elements_of_another_alone()
         Dim h = Host()
         h.Execute("INSERT INTO Meta (nomRed) VALUES ('R2');" &
