@@ -18,12 +18,6 @@ Partial Public Class cGlobalsArcMap
 
     Public Sub CrearCapaEstaciones(aRed As String, t As tipoAgregaEstacion, radioBusqueda As Double, deleteExisting As Boolean)
 
-        If deleteExisting Then
-            ' Only this network's rows are deleted. Quotes in the name are doubled for the SQL
-            ' literal.
-            oWorkspace.ExecuteSQL("DELETE * FROM Estaciones Where Red='" & Replace(aRed, "'", "''") & "'")
-        End If
-
         Dim lEstaciones As New List(Of cEstaciones)
 
         Dim oProjecte As New cProjecte(oGlobals.sConnString, aRed, oGlobals, 2, True, False, False, True, False, Nothing, False, False)
@@ -43,11 +37,11 @@ Partial Public Class cGlobalsArcMap
         Dim clsVen As New cVentosas(oGlobals.sGeoPath)
         Dim lVentosas As List(Of cVentosas) = clsVen.GetListOfVentosas(aRed)
 
-        ' Read after the DELETE above, so with deleteExisting the deleted stations no longer count
+        ' With deleteExisting the stations deleted below are not read, so they do not count
         ' towards MaxEstacionID.
         Dim lEstacionesExist As New List(Of cEstaciones)
         Dim clsEst As New cEstaciones(oGlobals.sConnString)
-        lEstacionesExist = clsEst.GetListOfEstaciones(aRed)
+        If Not deleteExisting Then lEstacionesExist = clsEst.GetListOfEstaciones(aRed)
 
 
         Try
@@ -92,8 +86,7 @@ Partial Public Class cGlobalsArcMap
 
             Next
 
-            ' Any ambiguity stops the run before anything is written, but with deleteExisting the
-            ' network's stations have already been deleted by this point.
+            ' Any ambiguity stops the run before anything is written or deleted.
             If msg <> "" Then
                 MsgBox(msg, MsgBoxStyle.Exclamation, "SIGOPRAM")
                 Exit Sub
@@ -159,8 +152,8 @@ Partial Public Class cGlobalsArcMap
                     'No existeix l'input per al Ramal_Id = auxEst.IDRamal
                     aNomRamal = "Ramal ID=" & CStr(auxEst.IDRamal)
                     MsgBox("Faltya información en la tabla de Ramales. No se encontra Ramal_ID=" & CStr(auxEst.IDRamal), MsgBoxStyle.Critical, "SIGOPRAM")
-                    ' A missing branch aborts the whole run before any station is written. Past
-                    ' this point, auxRamal is never Nothing.
+                    ' A missing branch aborts the whole run before any station is deleted or
+                    ' written. Past this point, auxRamal is never Nothing.
                     Exit Sub
                 Else
                     aNomRamal = auxRamal.NomRamal
@@ -228,6 +221,12 @@ Partial Public Class cGlobalsArcMap
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
             Exit Sub
         End Try
+
+        If deleteExisting Then
+            ' Only this network's rows are deleted, and only once the new stations are built. Quotes
+            ' in the name are doubled for the SQL literal.
+            oWorkspace.ExecuteSQL("DELETE * FROM Estaciones Where Red='" & Replace(aRed, "'", "''") & "'")
+        End If
 
         'Write Estacions Table
 

@@ -212,6 +212,18 @@ Public Class MenuJobsTests
     End Sub
 
     <Fact>
+    Public Sub J12_a_run_stopped_by_a_missing_branch_keeps_the_stations_it_was_to_delete()
+        Dim h = Host()
+        h.Execute("INSERT INTO Estaciones (SHAPE, ID, RED, IDRamal, pk, X, Y, tag_obra) VALUES ('POINT (60 0)', 1, 'R1', 1, 60, 60, 0, 'E1');" &
+                  "INSERT INTO Ventosas (SHAPE, ID, RED, IDRamal, pk, X, Y) VALUES ('POINT ZM (50 0 0 0)', 1, 'R1', 9, 50, 50, 0)")
+        Using d As New Dialogs(DialogResult.Yes, DialogResult.Yes, "20", DialogResult.Yes)
+            h.Command("VELROLIX.cmdEstacionesCrear").OnClick()
+            Assert.Contains(d.Seen, Function(s) s.Contains("Ramal_ID=9"))
+        End Using
+        Assert.Equal(1L, h.Scalar("SELECT COUNT(*) FROM Estaciones WHERE tag_obra='E1'"))
+    End Sub
+
+    <Fact>
     Public Sub J12_stations_of_one_network_leave_the_generic_elements_of_another_alone()
         Dim h = Host()
         h.Execute("INSERT INTO Meta (nomRed) VALUES ('R2');" &
