@@ -81,11 +81,11 @@ Public Class frm_SeccionesTipo
     End Sub
 
     ''' <summary>
-    ''' Drawing is skipped when the type has no materials.
+    ''' Drawing is skipped when there is no current type or it has no materials.
     ''' </summary>
     Private Sub cmdDibujar_Click(sender As Object, e As EventArgs) Handles cmdDibujar.Click
 
-        If m_oSecTipo.lMateriales.Count > 0 Then
+        If m_oSecTipo IsNot Nothing AndAlso m_oSecTipo.lMateriales.Count > 0 Then
             m_oSecTipo.CalcularSecTipo(m_oSecTipo, txtDN.Text, txtProfTotal_Zanja.Text, 0)
             m_oSecTipo.DibujaSeccionTipo(PictureBox1, False, m_oSecTipo.Nom & " DN: " & txtDN.Text)
         End If
@@ -105,9 +105,11 @@ Public Class frm_SeccionesTipo
 
     Private Sub cmdAdd_Click(sender As Object, e As EventArgs) Handles cmdAdd.Click
         Dim st As New cTab_SeccionesTipo(m_oSecTipo)
-        ' The new type copies the current one and takes the next ID after the largest in the list.
-        ' Its name is left blank.
-        st.ID = m_lSecTipo.Max(Function(w) w.ID) + 1
+        ' The new type copies the current one (the defaults, with the four materials "0" that Guardar
+        ' needs, when there is none) and takes the next ID after the largest in the list (1 in an
+        ' empty list). Its name is left blank.
+        If st.lMateriales.Count = 0 Then st.lMateriales.AddRange({"0", "0", "0", "0"})
+        st.ID = If(m_lSecTipo.Count > 0, m_lSecTipo.Max(Function(w) w.ID), 0) + 1
         st.Nom = ""
         m_lSecTipo.Add(st)
         m_oSecTipo = st
@@ -117,8 +119,8 @@ Public Class frm_SeccionesTipo
     ''' Raises m_bIsLoading while the grid is rebound. The source is cleared first so the grid picks
     ''' up items added to or removed from the list, and its position is refreshed (after a removal
     ''' Mono's grid took its current row past the list's end). The selected row becomes the current
-    ''' one and its type is shown in the boxes and drawn. A selectedRow below 0 leaves m_oSecTipo
-    ''' unchanged.
+    ''' one and its type is shown in the boxes and drawn. A selectedRow below 0 (an empty list)
+    ''' leaves no current type.
     ''' </summary>
     Private Sub FillDGrid(ByVal selectedRow As Integer)
         m_bIsLoading = True
@@ -135,6 +137,8 @@ Public Class frm_SeccionesTipo
             m_oSecTipo = m_lSecTipo(selectedRow)
             FillForm(m_oSecTipo)
             cmdDibujar_Click(Nothing, Nothing)
+        Else
+            m_oSecTipo = Nothing
         End If
         m_bIsLoading = False
     End Sub
@@ -153,9 +157,10 @@ Public Class frm_SeccionesTipo
     ''' <summary>
     ''' Copies every box back into the current type and redraws it. Boxes labelled in cm are divided
     ''' by 100 to get metres (txtE1 "10" gives BaseCama 0.1). The others are taken as typed. Any
-    ''' text that is not numeric becomes 0.
+    ''' text that is not numeric becomes 0. With no current type (an empty list) it does nothing.
     ''' </summary>
     Private Sub dIBUJA()
+        If m_oSecTipo Is Nothing Then Exit Sub
         m_oSecTipo.BaseCama = If(IsNumeric(txtE1.Text), txtE1.Text / 100, 0)
         m_oSecTipo.H1Extra = If(IsNumeric(txtZona1Extra.Text), txtZona1Extra.Text / 100, 0)
         m_oSecTipo.SobreAnchoBase = If(IsNumeric(txtd.Text), txtd.Text / 100, 0)
@@ -213,8 +218,8 @@ Public Class frm_SeccionesTipo
     End Sub
 
     Private Sub cmdRemove_Click(sender As Object, e As EventArgs) Handles cmdRemove.Click
-        ' Removal is ignored while the grid is being rebound.
-        If m_bIsLoading Then Exit Sub
+        ' Removal is ignored while the grid is being rebound or when no cell is selected.
+        If m_bIsLoading OrElse DataGridView1.SelectedCells.Count = 0 Then Exit Sub
         Dim i As Integer = DataGridView1.SelectedCells(0).RowIndex
         m_lSecTipo.RemoveAt(i)
         ' Keeps the same index selected, or the last row if the removed row was last (removing
@@ -224,17 +229,18 @@ Public Class frm_SeccionesTipo
     End Sub
 
     ''' <summary>
-    ''' Reloads the list from its source, discarding unsaved edits, and selects the first row.
+    ''' Reloads the list from its source, discarding unsaved edits, and selects the first row if any.
     ''' </summary>
     Private Sub cmdCancelar_Click(sender As Object, e As EventArgs) Handles cmdCancelar.Click
         Dim sTmp As New cTab_SeccionesTipo
         m_lSecTipo = sTmp.GetListOfSeccionesTipo(True)
-        FillDGrid(0)
+        FillDGrid(If(m_lSecTipo.Count > 0, 0, -1))
     End Sub
 
     Private Sub cmdGuardar_Click(sender As Object, e As EventArgs) Handles cmdGuardar.Click
-        ' Saves the whole list, not just the selected type.
-        m_oSecTipo.Guardar(m_lSecTipo)
+        ' Saves the whole list, not just the selected type (an emptied list too, with no type selected).
+        Dim sTmp As New cTab_SeccionesTipo
+        sTmp.Guardar(m_lSecTipo)
     End Sub
 
     Private Sub frm_SeccionesTipo_SizeChanged(sender As Object, e As EventArgs) Handles Me.SizeChanged
@@ -243,12 +249,13 @@ Public Class frm_SeccionesTipo
 
     ''' <summary>
     ''' Each wheel notch steps the value by 0.01 for the depth and txtZH3 boxes, 0.1 for the slopes
-    ''' and 1 for the rest (depth "3" scrolled up becomes 3.01). It then redraws.
+    ''' and 1 for the rest (depth "3" scrolled up becomes 3.01); text that is not numeric counts as
+    ''' 0. It then redraws.
     ''' </summary>
     Private Sub txtProfTotal_MouseWheel(sender As Object, e As MouseEventArgs) Handles txtd.MouseWheel, txtPend2.MouseWheel, txtPend1.MouseWheel, txtProfTotal_Zanja.MouseWheel, txtTV.MouseWheel, txtZH3.MouseWheel, txtE1.MouseWheel, txtE2.MouseWheel, txtAlfa.MouseWheel, txtDN.MouseWheel, txta.MouseWheel, txtH3Corte.MouseWheel, txtZona1Extra.MouseWheel
 
 
-        Dim iVal As Double = sender.Text
+        Dim iVal As Double = If(IsNumeric(sender.Text), sender.Text, 0)
         Dim z As Double = 1
 
         If UCase(sender.name) = UCase("txtProfTotal_Zanja") Or UCase(sender.name) = UCase("txtZH3") Then
@@ -294,6 +301,7 @@ Public Class frm_SeccionesTipo
     ''' Redraws at the new size using the values now in the boxes.
     ''' </summary>
     Private Sub frm_SeccionesTipo_ResizeEnd(sender As Object, e As EventArgs) Handles Me.ResizeEnd
+        If m_oSecTipo Is Nothing Then Exit Sub
         m_oSecTipo.CalcularSecTipo(m_oSecTipo, txtDN.Text, txtProfTotal_Zanja.Text, 0)
         m_oSecTipo.DibujaSeccionTipo(PictureBox1, False, m_oSecTipo.Nom & " DN: " & txtDN.Text)
     End Sub

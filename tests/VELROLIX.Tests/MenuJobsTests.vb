@@ -387,6 +387,43 @@ Public Class MenuJobsTests
     End Sub
 
     <Fact>
+    Public Sub J21_with_every_type_removed_the_form_goes_on_and_adds_type_1()
+        Dim h = Host("")
+        Using d As New Dialogs()
+            h.Command("VELROLIX.cmdTab_SeccionTipo").OnClick()
+            Dim f = theSeccionesTipoForm
+            Dim Box = Function(s As String) f.Controls.Find(s, True)(0)
+            Dim Llama = Sub(o As Object, m As String, a As EventArgs) o.GetType().GetMethod(m, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(o, {a})
+            Dim Rueda = Function(s As String)
+                            Box("txtH3Corte").Text = s
+                            Llama(Box("txtH3Corte"), "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 0, 0, 120))
+                            Return Box("txtH3Corte").Text
+                        End Function
+            Dim tipo = CType(CType(Box("DataGridView1"), DataGridView).DataSource, List(Of cTab_SeccionesTipo))(0)
+            Try
+                ' A key after the last type is removed changes no type; "-" again, saving the empty list and
+                ' Cancelar (reloading it) go on, and so do drawing, a key, the wheel and a resize with no type.
+                TestHost.Pulsa(f, "cmdRemove")
+                Box("txtDN").Text = "250"
+                Llama(Box("txtDN"), "OnKeyUp", New KeyEventArgs(Keys.D0))
+                For Each s In {"cmdRemove", "cmdGuardar", "cmdCancelar", "cmdDibujar"}
+                    TestHost.Pulsa(f, s)
+                Next
+                Llama(Box("txtDN"), "OnKeyUp", New KeyEventArgs(Keys.D0))
+                ' The wheel reads "1,5" as 1.5 and text that is no number as 0.
+                Assert.Equal({"2,5", "1"}, {Rueda("1,5"), Rueda("0a")})
+                Llama(f, "OnResizeEnd", EventArgs.Empty)
+                TestHost.Pulsa(f, "cmdAdd")
+                TestHost.Pulsa(f, "cmdGuardar")
+            Finally
+                f.Close()
+            End Try
+            Assert.Equal(100.0, tipo.DExt_mm)
+        End Using
+        Assert.Equal("1::100.0:0", h.Scalar("SELECT group_concat(ID || ':' || Nom || ':' || DExtmm || ':' || Mat1, ';') FROM Tab_SeccionesTipo"))
+    End Sub
+
+    <Fact>
     Public Sub J16_service_connections_follow_their_axis_from_the_main_axis_to_the_plot()
         Dim h = Host()
         h.Execute(EjesZM & ";INSERT INTO Hidrantes (SHAPE, AGRUPACIO, RED) VALUES ('POINT ZM (150 30 0 0)', 'P01H001', 'R1');" &
