@@ -133,6 +133,7 @@ Public Class frmPerfilesTrans
             If cbxPK.SelectedIndex <> 0 Then
                 ' Every item after index 0 is a Double added from GetPKList.
                 Dim oPk As Double = cbxPK.SelectedItem
+                If lstPerfilesL.SelectedItems.Count = 0 Then Exit Sub
                 Dim oPerfilL As cPerfilesL = lstPerfilesL.SelectedItems(0)
                 '---- todos los pk's
                 Dim oPerfilesTrans As New cPerfilesT
@@ -280,14 +281,15 @@ Public Class frmPerfilesTrans
         Next
         ProgressBar2.PerformStep()
         ' This is called on the last branch of the loop, but it receives the sections of every
-        ' selected branch. At least one branch must be selected.
-        oPerfilL.GuardaPerfilesTrans(lPerfilesT, GetPlotTipo)
+        ' selected branch. With no branch selected nothing is saved.
+        If Not oPerfilL Is Nothing Then oPerfilL.GuardaPerfilesTrans(lPerfilesT, GetPlotTipo)
         ProgressBar1.Value = 0
         ProgressBar2.Value = 0
     End Sub
 
     Private Sub cmdDibujarPerfilPK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdDibujarPerfilPK.Click
 
+        If lstPerfilesL.SelectedItems.Count = 0 Then Exit Sub
         Dim OPerfil As cPerfilesL = lstPerfilesL.SelectedItems(0)
 
         Dim oPerfilesT As New cPerfilesT
@@ -348,6 +350,7 @@ Public Class frmPerfilesTrans
     Private Sub cbxPK_KeyUp(sender As Object, e As KeyEventArgs) Handles cbxPK.KeyUp
         If e.KeyCode = Keys.Enter Then
             '---- todos los pk's
+            If lstPerfilesL.SelectedItems.Count = 0 Then Exit Sub
             Dim oPerfilL As cPerfilesL = lstPerfilesL.SelectedItems(0)
             If IsNumeric(cbxPK.Text) Then
                 Dim oPk As Double = cbxPK.Text
