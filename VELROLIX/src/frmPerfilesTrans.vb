@@ -177,8 +177,11 @@ Public Class frmPerfilesTrans
         cbxPK.Items.Clear()
         cbxPK.Items.Add("Todos")
 
-        ' The spacing is parsed with the comma-decimal culture set at load.
-        Dim vD As Double = txtDeltaPK.Text
+        ' The spacing is parsed with the comma-decimal culture set at load. An empty or non-numeric
+        ' box, or a spacing that rounds to no whole metre (GetPKList's step), lists no pks.
+        Dim vD As Double
+        If IsNumeric(txtDeltaPK.Text) Then vD = txtDeltaPK.Text
+        If Math.Round(vD) <= 0 Then Exit Sub
         Dim lPks As List(Of Double) = oPerfilL.GetPKList(vD)
 
         For Each vpk In lPks
@@ -226,6 +229,12 @@ Public Class frmPerfilesTrans
         Return oConfig
     End Function
     Private Sub cmdPerfilesTrans_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPerfilesTrans.Click
+        ' A spacing that lists no pks (see lstRamales_SelectedIndexChanged) is refused before any
+        ' section is deleted.
+        If Not IsNumeric(txtDeltaPK.Text) OrElse Math.Round(CDbl(txtDeltaPK.Text)) <= 0 Then
+            MsgBox("Intervalo no válido", MsgBoxStyle.Exclamation, "SIGOPRAM")
+            Exit Sub
+        End If
         g_dpkPerfilesT = CDbl(txtDeltaPK.Text)
 
         Dim oPerfilL As cPerfilesL
@@ -437,6 +446,7 @@ Public Class frmPerfilesTrans
     ''' current network.
     ''' </summary>
     Private Sub Button1_Click_2(sender As Object, e As EventArgs) Handles Button1.Click
+        If Not IsNumeric(txtInsertPK.Text) Then Exit Sub
         Dim vPk = CDbl(txtInsertPK.Text)
         For Each oPerfL As cPerfilesL In lstPerfilesL.SelectedItems
             g_oGlobalsArcGis.oWorkspace.ExecuteSQL("INSERT INTO TAB_PerfilesTrans_pks (RED, IDRAMAL, PK) VALUES ('" & Replace(m_aRed, "'", "''") & "', " & oPerfL.RamalID & ", " & Replace(vPk, ",", ".") & ")")
