@@ -229,13 +229,14 @@ Public Class frmPerfilesTrans
         Return oConfig
     End Function
     Private Sub cmdPerfilesTrans_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPerfilesTrans.Click
-        ' A spacing that lists no pks (see lstRamales_SelectedIndexChanged) is refused before any
-        ' section is deleted.
+        ' A spacing that lists no pks (see lstRamales_SelectedIndexChanged) is refused, and the
+        ' layout is read, before any section is deleted: a layout box it cannot read deletes none.
         If Not IsNumeric(txtDeltaPK.Text) OrElse Math.Round(CDbl(txtDeltaPK.Text)) <= 0 Then
             MsgBox("Intervalo no válido", MsgBoxStyle.Exclamation, "SIGOPRAM")
             Exit Sub
         End If
         g_dpkPerfilesT = CDbl(txtDeltaPK.Text)
+        Dim oPlotConfig As cPerfilTransPlotConfig = GetPlotTipo()
 
         Dim oPerfilL As cPerfilesL
         Dim lPerfilesT As New List(Of cPerfilesT)
@@ -291,7 +292,7 @@ Public Class frmPerfilesTrans
         ProgressBar2.PerformStep()
         ' This is called on the last branch of the loop, but it receives the sections of every
         ' selected branch. With no branch selected nothing is saved.
-        If Not oPerfilL Is Nothing Then oPerfilL.GuardaPerfilesTrans(lPerfilesT, GetPlotTipo)
+        If Not oPerfilL Is Nothing Then oPerfilL.GuardaPerfilesTrans(lPerfilesT, oPlotConfig)
         ProgressBar1.Value = 0
         ProgressBar2.Value = 0
     End Sub
@@ -306,6 +307,14 @@ Public Class frmPerfilesTrans
 
         If IsNumeric(cbxPK.Text) Then
             Dim oPK As Double = cbxPK.Text
+            ' The section is computed and the layout read first: at a pk whose arcs have no known
+            ' section type, or with a layout box that cannot be read, nothing is deleted or registered.
+            oPerfilesT = OPerfil.CalculaPerfilTransversal(m_lSecTipo, oPK, False, True, FEscala)
+            If oPerfilesT.oSecTipo Is Nothing Then
+                MsgBox("Arcos del ramal " & OPerfil.RamalID & " (pk: " & oPK & ") con sección tipo desconocida!", MsgBoxStyle.Exclamation, "SIGOPRAM")
+                Exit Sub
+            End If
+            Dim oPlotConfig As cPerfilTransPlotConfig = GetPlotTipo()
             Dim oQFilter As IQueryFilter = New QueryFilter
             oQFilter.WhereClause = "RED='" & Replace(m_aRed, "'", "''") & "' and IDRamal =" & OPerfil.RamalID & " And PK = " & Replace(oPK, ",", ".")
             ' Whether the section already existed is checked before the deletes below, so
@@ -315,15 +324,14 @@ Public Class frmPerfilesTrans
             End If
 
             ' Old rows at this pk are removed from both section tables. The pk is registered as a
-            ' singular pk before the section is recomputed and inserted.
+            ' singular pk before the section is inserted.
             g_oGlobalsArcGis.oWorkspace.ExecuteSQL("DELETE * FROM PerfilesTrans wHERE RED='" & Replace(m_aRed, "'", "''") & "' and IDRamal =" & OPerfil.RamalID & " And PK = " & Replace(oPK, ",", "."))
             g_oGlobalsArcGis.oWorkspace.ExecuteSQL("DELETE * FROM PerfilesTrans_pT wHeRE RED='" & Replace(m_aRed, "'", "''") & "' and IDRamal =" & OPerfil.RamalID & " And PK = " & Replace(oPK, ",", "."))
 
             g_oGlobalsArcGis.oWorkspace.ExecuteSQL("INSERT INTO TAB_PerfilesTrans_pks (RED, IDRAMAL, PK) VALUES ('" & Replace(m_aRed, "'", "''") & "', " & OPerfil.RamalID & ", " & Replace(oPK, ",", ".") & ")")
 
-            oPerfilesT = OPerfil.CalculaPerfilTransversal(m_lSecTipo, oPK, False, True, FEscala)
             oPerfilesT.oSecTipo.DibujaSeccionTipo(PictureBox1, True, oPerfilesT.Titulo)
-            OPerfil.InsertaPerfilTrans(oPerfilesT, bExisteix, GetPlotTipo)
+            OPerfil.InsertaPerfilTrans(oPerfilesT, bExisteix, oPlotConfig)
         End If
 
     End Sub
