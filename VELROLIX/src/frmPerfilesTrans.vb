@@ -373,7 +373,11 @@ Public Class frmPerfilesTrans
                 Dim oPk As Double = cbxPK.Text
                 Dim oPerfilesTrans As New cPerfilesT
                 oPerfilesTrans = oPerfilL.CalculaPerfilTransversal(m_lSecTipo, oPk, False, False, FEscala)
-                oPerfilesTrans.oSecTipo.DibujaSeccionTipo(PictureBox1, True, oPerfilesTrans.Titulo & ")")
+                If oPerfilesTrans.oSecTipo Is Nothing Then
+                    MsgBox("Arcos del ramal " & oPerfilL.RamalID & " (pk: " & oPk & ") con sección tipo desconocida!", MsgBoxStyle.Exclamation, "SIGOPRAM")
+                    Exit Sub
+                End If
+                oPerfilesTrans.oSecTipo.DibujaSeccionTipo(PictureBox1, True, oPerfilesTrans.Titulo)
             End If
         End If
 
@@ -388,7 +392,7 @@ Public Class frmPerfilesTrans
             Dim oPk As Double = cbxPK.Text
             Dim oPerfilesTrans As New cPerfilesT
             oPerfilesTrans = oPerfilL.CalculaPerfilTransversal(m_lSecTipo, oPk, False, False, FEscala)
-            oPerfilesTrans.oSecTipo.DibujaSeccionTipo(PictureBox1, True, oPerfilesTrans.Titulo)
+            If Not oPerfilesTrans.oSecTipo Is Nothing Then oPerfilesTrans.oSecTipo.DibujaSeccionTipo(PictureBox1, True, oPerfilesTrans.Titulo)
         End If
     End Sub
 
