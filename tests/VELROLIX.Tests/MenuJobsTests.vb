@@ -548,6 +548,9 @@ Public Class MenuJobsTests
                     f.Controls.Find("cbxPK", True)(0).Text = "100"
                     GetType(Form).GetMethod("OnResizeEnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
                     Assert.Equal(bGen, Img())
+                    ' Enter in the PK box draws it so too, title and all.
+                    GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.Controls.Find("cbxPK", True)(0), {New KeyEventArgs(Keys.Enter)})
+                    Assert.Equal(bGen, Img())
                     Assert.True(pb.Parent.ClientRectangle.Contains(pb.Bounds))
                     f.Height += 200
                     Application.DoEvents()
@@ -617,6 +620,42 @@ Public Class MenuJobsTests
                 Finally
                     f.Close()
                 End Try
+            End Using
+            ' With its arc's section type gone, pk 50 is told and keeps its section; with no branch selected or an
+            ' empty box nothing is done.
+            h.Execute("UPDATE Arcos SET ID_Seccion=NULL")
+            Using d As New Dialogs()
+                h.Command("VELROLIX.cmdPerfilesTrans").OnClick()
+                Dim f = thePerfilesTransForm
+                Try
+                    Dim cbx = CType(f.Controls.Find("cbxPK", True)(0), ComboBox)
+                    Dim Enter = Sub() GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cbx, {New KeyEventArgs(Keys.Enter)})
+                    cbx.Text = "50"
+                    PulsaEnPagina(f, "cmdDibujarPerfilPK")
+                    Enter()
+                    GetType(Form).GetMethod("OnResizeEnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                    Dim lst = CType(f.Controls.Find("lstPerfilesL", True)(0), ListBox)
+                    lst.ClearSelected()
+                    PulsaEnPagina(f, "cmdDibujarPerfilPK")
+                    Enter()
+                    cbx.SelectedIndex = 1
+                    GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cbx, {EventArgs.Empty})
+                    CType(f.Controls.Find("cmdPerfilesTrans", True)(0), Button).PerformClick()
+                    f.Controls.Find("txtDeltaPK", True)(0).Text = ""
+                    lst.SetSelected(0, True)
+                    Assert.Equal(1, cbx.Items.Count)
+                    CType(f.Controls.Find("cmdPerfilesTrans", True)(0), Button).PerformClick()
+                    PulsaEnPagina(f, "Button1")
+                    ' A layout box it cannot read stops Generar before anything is deleted.
+                    f.Controls.Find("txtDeltaPK", True)(0).Text = "25"
+                    CType(f.Controls.Find("optLinea", True)(0), RadioButton).Checked = True
+                    f.Controls.Find("txtMargenEntrePerfil", True)(0).Text = ""
+                    Assert.Throws(Of InvalidCastException)(Sub() CType(f.Controls.Find("cmdPerfilesTrans", True)(0), Button).PerformClick())
+                Finally
+                    f.Close()
+                End Try
+                Assert.Equal(2, d.Seen.Where(Function(s) s.Contains("sección tipo desconocida")).Count())
+                Assert.Contains(d.Seen, Function(s) s.Contains("Intervalo no válido"))
             End Using
             ' The singular PK 82,5 is kept and its section written in its place: the section after it moves on.
             Assert.Equal("2:82.5", h.Scalar("SELECT group_concat(IDRamal || ':' || PK) FROM TAB_PerfilesTrans_pks"))
